@@ -307,7 +307,7 @@ Partial Public Class frmExport
         Dim Proc As Process
         Proc = New Process
         Proc.StartInfo.FileName = "explorer.exe"
-        Proc.StartInfo.Arguments = Application.StartupPath + "\" + "Export\" + tmpFolder + "\"
+        Proc.StartInfo.Arguments = IO.Path.Combine(Application.StartupPath, "Export", tmpFolder)
         Proc.Start()
         ' Blocks the form until the launched explorer process exits. The cursor reset below waits
         ' for it.
@@ -333,10 +333,8 @@ Partial Public Class frmExport
             ds.Clear()
             ds = ClsBusiness.Lc_Business.checkDup3("M_PERSON", "PCUCODE, PID")
             If ds.Tables(0).Rows.Count > 0 Then
-                ' Starts at index 1, so the first row returned by checkDup3 is never passed to
-                ' updateDup3. Every later row is passed, with a filter on its own PCUCODE and PID
-                ' plus its ROWID.
-                For tmpI = 1 To ds.Tables(0).Rows.Count - 1
+                ' Every row is passed, with a filter on its own PCUCODE and PID plus its ROWID.
+                For tmpI = 0 To ds.Tables(0).Rows.Count - 1
                     filter = "PCUCODE = '" + ds.Tables(0).Rows(tmpI)("PCUCODE").ToString + "' AND PID = '" + _
                             ds.Tables(0).Rows(tmpI)("PID").ToString + "'"
                     rowId = ds.Tables(0).Rows(tmpI)("ROWID").ToString

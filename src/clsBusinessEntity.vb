@@ -4,7 +4,7 @@ Public Class clsBusinessEntity
 
     Public Shared Lc_BusinessEntity As New clsBusinessEntity
 
-    Private Lc_myComm As New OleDb.OleDbCommand
+    Private Lc_myComm As OleDb.OleDbCommand
     Dim Lc_myComm_MySql As New MySqlClient.MySqlCommand
 
     Dim Lc_myTr As OleDb.OleDbTransaction

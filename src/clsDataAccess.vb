@@ -8,7 +8,7 @@ Imports MySql.Data.MySqlClient
 ''' </summary>
 Public Class clsDataAccess
     Public Shared Lc_DataAcc As New clsDataAccess
-    Public Shared G_ConnMDB As New OleDbConnection
+    Public Shared G_ConnMDB As OleDbConnection
     Public Shared G_DBPathName As String
     Public Shared G_DBUserName As String = "root"
     Public Shared G_DBPassword As String = "root"

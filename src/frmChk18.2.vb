@@ -7,6 +7,7 @@ Imports ZipForge2003Lib
 
 Partial Public Class frmChk18
     Inherits System.Windows.Forms.Form
+    Dim tmpAmount As Integer
 
     ''' <summary>
     ''' Runs every check on the UI thread in one pass, so the status bar and lists repaint only
@@ -51,8 +52,8 @@ Partial Public Class frmChk18
         clsBusinessEntity.Lc_BusinessEntity.update_CODE_ID("M_PERSON", tmpFilenameSend)
         ToolStripProgressBar1.Value = 100
 
-        getDB_Conn()
-        ds = countM_UPLOAD2("M_PERSON", tmpFilenameSend)
+        Lc_DataAcc.getDB_Conn()
+        ds = Lc_Business.countM_UPLOAD2("M_PERSON", tmpFilenameSend)
         ' The count query must return one row with a non-null AMOUNT: a missing row, or DBNull
         ' passed to CInt, throws and stops the run. The format adds thousands separators, so 12345
         ' becomes "12,345".
@@ -61,7 +62,7 @@ Partial Public Class frmChk18
         ' holds add-on counts shown in ListView3.
         clsBusinessEntity.Lc_BusinessEntity.updateCheck("PERSON", CStr(tmpAmount), "1", tmpFilenameSend)
 
-        ds = SelectM_UPLOAD("1", tmpFilenameSend)
+        ds = Lc_Business.SelectM_UPLOAD("1", tmpFilenameSend)
         DisplayData(ds)
         ListView1.Refresh()
 
@@ -129,14 +130,14 @@ Partial Public Class frmChk18
         clsBusinessEntity.Lc_BusinessEntity.update_CODE_ID("M_DIAG", tmpFilenameSend)
         clsBusinessEntity.Lc_BusinessEntity.update_CODE_ID("M_SERVICE", tmpFilenameSend)
 
-        ds = countM_UPLOAD2("M_SERVICE", tmpFilenameSend)
+        ds = Lc_Business.countM_UPLOAD2("M_SERVICE", tmpFilenameSend)
         tmpAmount = CInt(ds.Tables(0).Rows(0).Item("AMOUNT")).ToString("#,##0")
         clsBusinessEntity.Lc_BusinessEntity.updateCheck("SERVICE", CStr(tmpAmount), "1", tmpFilenameSend)
-        ds = countM_UPLOAD2("M_DIAG", tmpFilenameSend)
+        ds = Lc_Business.countM_UPLOAD2("M_DIAG", tmpFilenameSend)
         tmpAmount = CInt(ds.Tables(0).Rows(0).Item("AMOUNT")).ToString("#,##0")
         clsBusinessEntity.Lc_BusinessEntity.updateCheck("DIAG", CStr(tmpAmount), "1", tmpFilenameSend)
 
-        ds = SelectM_UPLOAD("1", tmpFilenameSend)
+        ds = Lc_Business.SelectM_UPLOAD("1", tmpFilenameSend)
         DisplayData(ds)
         ListView1.Refresh()
 
@@ -156,11 +157,11 @@ Partial Public Class frmChk18
         clsBusinessEntity.Lc_BusinessEntity.update_CODE_ID("M_PROCED", tmpFilenameSend)
         ToolStripProgressBar1.Value = 100
 
-        ds = countM_UPLOAD2("M_PROCED", tmpFilenameSend)
+        ds = Lc_Business.countM_UPLOAD2("M_PROCED", tmpFilenameSend)
         tmpAmount = CInt(ds.Tables(0).Rows(0).Item("AMOUNT")).ToString("#,##0")
         clsBusinessEntity.Lc_BusinessEntity.updateCheck("PROCED", CStr(tmpAmount), "1", tmpFilenameSend)
 
-        ds = SelectM_UPLOAD("1", tmpFilenameSend)
+        ds = Lc_Business.SelectM_UPLOAD("1", tmpFilenameSend)
         DisplayData(ds)
         ListView1.Refresh()
 
@@ -179,10 +180,10 @@ Partial Public Class frmChk18
         ToolStripProgressBar1.Value = 80
         clsBusinessEntity.Lc_BusinessEntity.update_CODE_ID("M_DRUG", tmpFilenameSend)
         ToolStripProgressBar1.Value = 100
-        ds = countM_UPLOAD2("M_DRUG", tmpFilenameSend)
+        ds = Lc_Business.countM_UPLOAD2("M_DRUG", tmpFilenameSend)
         tmpAmount = CInt(ds.Tables(0).Rows(0).Item("AMOUNT")).ToString("#,##0")
         clsBusinessEntity.Lc_BusinessEntity.updateCheck("DRUG", CStr(tmpAmount), "1", tmpFilenameSend)
-        ds = SelectM_UPLOAD("1", tmpFilenameSend)
+        ds = Lc_Business.SelectM_UPLOAD("1", tmpFilenameSend)
         DisplayData(ds)
         ListView1.Refresh()
 
@@ -224,10 +225,10 @@ Partial Public Class frmChk18
 
         clsBusinessEntity.Lc_BusinessEntity.update_CODE_ID("M_EPI", tmpFilenameSend)
         ToolStripProgressBar1.Value = 100
-        ds = countM_UPLOAD2("M_EPI", tmpFilenameSend)
+        ds = Lc_Business.countM_UPLOAD2("M_EPI", tmpFilenameSend)
         tmpAmount = CInt(ds.Tables(0).Rows(0).Item("AMOUNT")).ToString("#,##0")
         clsBusinessEntity.Lc_BusinessEntity.updateCheck("EPI", CStr(tmpAmount), "1", tmpFilenameSend)
-        ds = SelectM_UPLOAD("1", tmpFilenameSend)
+        ds = Lc_Business.SelectM_UPLOAD("1", tmpFilenameSend)
         DisplayData(ds)
         ListView1.Refresh()
 
@@ -257,11 +258,11 @@ Partial Public Class frmChk18
         ToolStripProgressBar1.Value = 89
         clsBusinessEntity.Lc_BusinessEntity.update_CODE_ID("M_ANC", tmpFilenameSend)
         ToolStripProgressBar1.Value = 100
-        ds = countM_UPLOAD2("M_ANC", tmpFilenameSend)
+        ds = Lc_Business.countM_UPLOAD2("M_ANC", tmpFilenameSend)
 
         tmpAmount = CInt(ds.Tables(0).Rows(0).Item("AMOUNT")).ToString("#,##0")
         clsBusinessEntity.Lc_BusinessEntity.updateCheck("ANC", CStr(tmpAmount), "1", tmpFilenameSend)
-        ds = SelectM_UPLOAD("1", tmpFilenameSend)
+        ds = Lc_Business.SelectM_UPLOAD("1", tmpFilenameSend)
         DisplayData(ds)
         ListView1.Refresh()
 
@@ -293,10 +294,10 @@ Partial Public Class frmChk18
         ToolStripProgressBar1.Value = 89
         clsBusinessEntity.Lc_BusinessEntity.update_CODE_ID("M_FP", tmpFilenameSend)
         ToolStripProgressBar1.Value = 100
-        ds = countM_UPLOAD2("M_FP", tmpFilenameSend)
+        ds = Lc_Business.countM_UPLOAD2("M_FP", tmpFilenameSend)
         tmpAmount = CInt(ds.Tables(0).Rows(0).Item("AMOUNT")).ToString("#,##0")
         clsBusinessEntity.Lc_BusinessEntity.updateCheck("FP", CStr(tmpAmount), "1", tmpFilenameSend)
-        ds = SelectM_UPLOAD("1", tmpFilenameSend)
+        ds = Lc_Business.SelectM_UPLOAD("1", tmpFilenameSend)
         DisplayData(ds)
         ListView1.Refresh()
 
@@ -345,10 +346,10 @@ Partial Public Class frmChk18
         DupAction("M_PP", "PCUCODE,PID,GRAVIDA", ",PP9299", "PP")
         DupAction2("M_PP", "PCUCODE,PID,GRAVIDA", ",PP9299", "PP")
 
-        ds = countM_UPLOAD2("M_PP", tmpFilenameSend)
+        ds = Lc_Business.countM_UPLOAD2("M_PP", tmpFilenameSend)
         tmpAmount = CInt(ds.Tables(0).Rows(0).Item("AMOUNT")).ToString("#,##0")
         clsBusinessEntity.Lc_BusinessEntity.updateCheck("PP", CStr(tmpAmount), "1", tmpFilenameSend)
-        ds = SelectM_UPLOAD("1", tmpFilenameSend)
+        ds = Lc_Business.SelectM_UPLOAD("1", tmpFilenameSend)
         DisplayData(ds)
         ListView1.Refresh()
 
@@ -388,10 +389,10 @@ Partial Public Class frmChk18
         ToolStripProgressBar1.Value = 100
         DupAction("M_MCH", "PCUCODE,PID,GRAVIDA", ",MC9299", "MCH")
         DupAction2("M_MCH", "PCUCODE,PID,GRAVIDA", ",MC9299", "MCH")
-        ds = countM_UPLOAD2("M_MCH", tmpFilenameSend)
+        ds = Lc_Business.countM_UPLOAD2("M_MCH", tmpFilenameSend)
         tmpAmount = CInt(ds.Tables(0).Rows(0).Item("AMOUNT")).ToString("#,##0")
         clsBusinessEntity.Lc_BusinessEntity.updateCheck("MCH", CStr(tmpAmount), "1", tmpFilenameSend)
-        ds = SelectM_UPLOAD("1", tmpFilenameSend)
+        ds = Lc_Business.SelectM_UPLOAD("1", tmpFilenameSend)
         DisplayData(ds)
         ListView1.Refresh()
 
@@ -402,35 +403,35 @@ Partial Public Class frmChk18
         StatusStrip1.Refresh()
         ' Add-on counts come from the add-on columns of M_SERVICE, not from the DRUG and PROCED
         ' tables themselves.
-        ds = countAddOn("M_SERVICE", "PROCED_AF", tmpFilenameSend)
+        ds = Lc_Business.countAddOn("M_SERVICE", "PROCED_AF", tmpFilenameSend)
         tmpAmount = CInt(ds.Tables(0).Rows(0).Item("AMOUNT")).ToString("#,##0")
         clsBusinessEntity.Lc_BusinessEntity.updateCheck("PROCED", CStr(tmpAmount), "A", tmpFilenameSend)
         ToolStripProgressBar1.Value = 33
-        ds = SelectM_UPLOAD("A", tmpFilenameSend)
+        ds = Lc_Business.SelectM_UPLOAD("A", tmpFilenameSend)
         DisplayData4(ds)
         ListView3.Refresh()
 
-        ds = countAddOn("M_SERVICE", "DRUG_AF", tmpFilenameSend)
+        ds = Lc_Business.countAddOn("M_SERVICE", "DRUG_AF", tmpFilenameSend)
         tmpAmount = CInt(ds.Tables(0).Rows(0).Item("AMOUNT")).ToString("#,##0")
         clsBusinessEntity.Lc_BusinessEntity.updateCheck("DRUG", CStr(tmpAmount), "A", tmpFilenameSend)
         ToolStripProgressBar1.Value = 67
-        ds = SelectM_UPLOAD("A", tmpFilenameSend)
+        ds = Lc_Business.SelectM_UPLOAD("A", tmpFilenameSend)
         DisplayData4(ds)
         ListView3.Refresh()
 
 
-        ds = countAddOn("M_SERVICE", "REFER_AF", tmpFilenameSend)
+        ds = Lc_Business.countAddOn("M_SERVICE", "REFER_AF", tmpFilenameSend)
         tmpAmount = CInt(ds.Tables(0).Rows(0).Item("AMOUNT")).ToString("#,##0")
         clsBusinessEntity.Lc_BusinessEntity.updateCheck("REFER", CStr(tmpAmount), "A", tmpFilenameSend)
         ToolStripProgressBar1.Value = 100
-        ds = SelectM_UPLOAD("A", tmpFilenameSend)
+        ds = Lc_Business.SelectM_UPLOAD("A", tmpFilenameSend)
         DisplayData4(ds)
         ListView3.Refresh()
 
         ' Upload records are updated only once every file has been checked and counted;
         ' update_status_af then runs for each of the ten tables.
-        UpdateM_UPLOAD("M_UPLOAD", tmpFilenameSend)
-        UpdateM_UPLOAD2("M_FILES_UPLOAD", tmpFilenameSend)
+        Lc_Business.UpdateM_UPLOAD("M_UPLOAD", tmpFilenameSend)
+        Lc_Business.UpdateM_UPLOAD2("M_FILES_UPLOAD", tmpFilenameSend)
 
         clsBusinessEntity.Lc_BusinessEntity.update_status_af("M_PERSON", tmpFilenameSend)
         clsBusinessEntity.Lc_BusinessEntity.update_status_af("M_SERVICE", tmpFilenameSend)

@@ -22,7 +22,7 @@ Partial Public Class frmChk18
             dtsCheckDup = ClsBusiness.Lc_Business.checkDup(strTable, strField, strFile)
 
             If dtsCheckDup.Tables(0).Rows.Count > 0 Then
-                For i = 1 To dtsCheckDup.Tables(0).Rows.Count - 1
+                For i = 0 To dtsCheckDup.Tables(0).Rows.Count - 1
                     strField_Value = dtsCheckDup.Tables(0).Rows(i)(strField).ToString
                     clsBusinessEntity.Lc_BusinessEntity.updateDup(strTable, strField, strField_Value, strErrorCode, tmpFilenameSend)
                 Next
@@ -130,7 +130,7 @@ Partial Public Class frmChk18
                         strWhere = "PCUCODE = '" & dtsCheckDup.Tables(0).Rows(i).Item("PCUCODE").ToString & _
                                                       "' AND PID = '" & dtsCheckDup.Tables(0).Rows(i).Item("PID").ToString & _
                                                       "' AND GRAVIDA = '" & dtsCheckDup.Tables(0).Rows(i).Item("GRAVIDA").ToString & "'"
-                        strRowID = dtsCheckDup.Tables(0).Rows(i).Item("GRAVIDA").ToString
+                        strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
                         clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend)
 
                     ElseIf strFile = "MCH" Then
@@ -138,7 +138,7 @@ Partial Public Class frmChk18
                         strWhere = "PCUCODE = '" & dtsCheckDup.Tables(0).Rows(i).Item("PCUCODE").ToString & _
                                                       "' AND PID = '" & dtsCheckDup.Tables(0).Rows(i).Item("PID").ToString & _
                                                       "' AND GRAVIDA = '" & dtsCheckDup.Tables(0).Rows(i).Item("GRAVIDA").ToString & "'"
-                        strRowID = dtsCheckDup.Tables(0).Rows(i).Item("GRAVIDA").ToString
+                        strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
                         clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend)
 
 
@@ -249,7 +249,7 @@ Partial Public Class frmChk18
                         strWhere = "PCUCODE = '" & dtsCheckDup.Tables(0).Rows(i).Item("PCUCODE").ToString & _
                                                       "' AND PID = '" & dtsCheckDup.Tables(0).Rows(i).Item("PID").ToString & _
                                                       "' AND GRAVIDA = '" & dtsCheckDup.Tables(0).Rows(i).Item("GRAVIDA").ToString & "'"
-                        strRowID = dtsCheckDup.Tables(0).Rows(i).Item("GRAVIDA").ToString
+                        strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
                         clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend)
 
                     ElseIf strFile = "MCH" Then
@@ -257,7 +257,7 @@ Partial Public Class frmChk18
                         strWhere = "PCUCODE = '" & dtsCheckDup.Tables(0).Rows(i).Item("PCUCODE").ToString & _
                                                       "' AND PID = '" & dtsCheckDup.Tables(0).Rows(i).Item("PID").ToString & _
                                                       "' AND GRAVIDA = '" & dtsCheckDup.Tables(0).Rows(i).Item("GRAVIDA").ToString & "'"
-                        strRowID = dtsCheckDup.Tables(0).Rows(i).Item("GRAVIDA").ToString
+                        strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
                         clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend)
 
 

@@ -5,6 +5,53 @@ Partial Public Class frmChk18
 
     Friend WithEvents ListView1 As System.Windows.Forms.ListView
 
+    Private Sub frmChk18_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ToolStripProgressBar1.Visible = False
+
+        With ListView1
+            .Columns.Add("แฟ้ม", 60, HorizontalAlignment.Center)
+            .Columns.Add("จำนวน", 65, HorizontalAlignment.Center)
+            .Columns.Add("ข้อมูลที่ไม่ผ่าน", 85, HorizontalAlignment.Center)
+            .Columns.Add("ผ่านร้อยละ", 80, HorizontalAlignment.Center)
+        End With
+        ListView1.View = View.Details
+        ListView1.GridLines = True
+
+        With ListView3
+            .Columns.Add("CODE", 60, HorizontalAlignment.Center)
+            .Columns.Add("คำอธิบาย", 360, HorizontalAlignment.Left)
+            .Columns.Add("การแก้ไข", 300, HorizontalAlignment.Left)
+        End With
+        ListView3.View = View.Details
+        ListView3.GridLines = True
+
+        With ListView4
+            .Columns.Add("รายการ Add On", 150, HorizontalAlignment.Left)
+            .Columns.Add("Point", 140, HorizontalAlignment.Center)
+        End With
+        ListView4.View = View.Details
+        ListView4.GridLines = True
+
+        clsDataAccess.Lc_DataAcc.getDB_Conn()
+        Dim ds As DataSet
+
+        ds = Lc_Business.SelectM_UPLOAD("1", tmpFilenameSend)
+        DisplayData(ds)
+
+        ds = Lc_Business.SelectM_UPLOAD("A", tmpFilenameSend)
+        DisplayData4(ds)
+
+        ' With no index chosen ListView1_Click would build an empty STATUS filter.
+        cboSelect.SelectedIndex = 0
+
+        If tmpFileStatus = "1" Then
+            cmdCheck.Enabled = False
+        Else
+            cmdCheck.Enabled = True
+        End If
+        Me.Text = Me.Text & " ชื่อไฟล์ : " & tmpFilename_send & " นำเข้าเมื่อ : " & tmpDate_send
+    End Sub
+
     Private Sub DisplayData(ByVal ds As DataSet)
 
         Try

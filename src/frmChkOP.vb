@@ -37,14 +37,14 @@ Public Class frmChkOP
         Me.ListView4.View = View.Details
         Me.ListView4.GridLines = True
 
-        getDB_Conn()
+        Lc_DataAcc.getDB_Conn()
         Dim ds As DataSet
 
-        ds = SelectM_UPLOAD("2", tmpFilenameSend)
+        ds = Lc_Business.SelectM_UPLOAD("2", tmpFilenameSend)
         ' ประมวผลและแสดงผล
         DisplayData(ds)
 
-        ds = SelectM_UPLOAD("B", tmpFilenameSend)
+        ds = Lc_Business.SelectM_UPLOAD("B", tmpFilenameSend)
         DisplayData4(ds)
 
         Me.cboSelect.SelectedIndex = 0
@@ -110,66 +110,66 @@ Public Class frmChkOP
         Me.ToolStripProgressBar1.Visible = True
         Me.StatusStrip1.Refresh()
 
-        update_CODE_ID2("M_PERSON", tmpFilenameSend)
+        Lc_BusinessEntity.update_CODE_ID2("M_PERSON", tmpFilenameSend)
 
         Me.ToolStripProgressBar1.Value = 17
         DupActionPerson("M_PERSON", "CID", ",PE9202")
         Me.ToolStripProgressBar1.Value = 33
         DupActionPerson("M_PERSON", "PID", ",PE9203")
         Me.ToolStripProgressBar1.Value = 50
-        checkPersonRelate("M_PERSON", "M_SERVICE", tmpFilenameSend)
+        Lc_BusinessEntity.checkPersonRelate("M_PERSON", "M_SERVICE", tmpFilenameSend)
         Me.ToolStripProgressBar1.Value = 67
-        checkNotNull("M_PERSON", ",PE9200", "PERSON_USE", tmpFilenameSend)
+        Lc_BusinessEntity.checkNotNull("M_PERSON", ",PE9200", "PERSON_USE", tmpFilenameSend)
         Me.ToolStripProgressBar1.Value = 83
-        update_CODE_ID("M_PERSON", tmpFilenameSend)
+        Lc_BusinessEntity.update_CODE_ID("M_PERSON", tmpFilenameSend)
         Me.ToolStripProgressBar1.Value = 100
 
-        getDB_Conn()
-        ds = countM_UPLOAD2("M_PERSON", tmpFilenameSend)
+        Lc_DataAcc.getDB_Conn()
+        ds = Lc_Business.countM_UPLOAD2("M_PERSON", tmpFilenameSend)
         tmpAmount = CType(ds.Tables(0).Rows(0).Item("AMOUNT"), Int32).ToString("#,##0")
-        updateCheck("PERSON", tmpAmount, "2", tmpFilenameSend)
-        ds = SelectM_UPLOAD("2", tmpFilenameSend)
+        Lc_BusinessEntity.updateCheck("PERSON", tmpAmount, "2", tmpFilenameSend)
+        ds = Lc_Business.SelectM_UPLOAD("2", tmpFilenameSend)
         DisplayData(ds)
         Me.ListView1.Refresh()
 
         sbr1.Text = "ประมวลผลแฟ้ม SERVICE,DIAG"
         Me.ToolStripProgressBar1.Value = 0
         Me.StatusStrip1.Refresh()
-        update_CODE_ID2("M_DIAG", tmpFilenameSend)
+        Lc_BusinessEntity.update_CODE_ID2("M_DIAG", tmpFilenameSend)
         Me.ToolStripProgressBar1.Value = 6
-        checkRelateData("M_DIAG", ",DX9230", "DIAGCODE", "CODE", "L_ICD10", tmpFilenameSend)
+        Lc_BusinessEntity.checkRelateData("M_DIAG", ",DX9230", "DIAGCODE", "CODE", "L_ICD10", tmpFilenameSend)
         Me.ToolStripProgressBar1.Value = 11
 
-        checkDiagSEX("M_DIAG", "M_PERSON", "1", "F", ",DX9232a", tmpFilenameSend)
+        Lc_BusinessEntity.checkDiagSEX("M_DIAG", "M_PERSON", "1", "F", ",DX9232a", tmpFilenameSend)
         Me.ToolStripProgressBar1.Value = 17
-        checkDiagSEX("M_DIAG", "M_PERSON", "2", "M", ",DX9232b", tmpFilenameSend)
+        Lc_BusinessEntity.checkDiagSEX("M_DIAG", "M_PERSON", "2", "M", ",DX9232b", tmpFilenameSend)
         Me.ToolStripProgressBar1.Value = 22
 
-        checkDiagAge("M_DIAG", "M_PERSON", ",DX9232c", tmpFilenameSend)
+        Lc_BusinessEntity.checkDiagAge("M_DIAG", "M_PERSON", ",DX9232c", tmpFilenameSend)
         Me.ToolStripProgressBar1.Value = 28
 
-        checkDiagAgeDay("M_DIAG", "M_PERSON", ",DX9232c", tmpFilenameSend)
+        Lc_BusinessEntity.checkDiagAgeDay("M_DIAG", "M_PERSON", ",DX9232c", tmpFilenameSend)
         Me.ToolStripProgressBar1.Value = 33
-        checkNotInValue("M_DIAG", ",DX9231", "DIAGTYPE", "'1','2','3','4','5'", tmpFilenameSend)
+        Lc_BusinessEntity.checkNotInValue("M_DIAG", ",DX9231", "DIAGTYPE", "'1','2','3','4','5'", tmpFilenameSend)
         Me.ToolStripProgressBar1.Value = 39
 
         Me.ToolStripProgressBar1.Value = 44
-        update_CODE_ID2("M_SERVICE", tmpFilenameSend)
+        Lc_BusinessEntity.update_CODE_ID2("M_SERVICE", tmpFilenameSend)
         Me.ToolStripProgressBar1.Value = 50
-        checkRelatePerson("M_SERVICE", "M_PERSON", ",OP9200", tmpFilenameSend)
+        Lc_BusinessEntity.checkRelatePerson("M_SERVICE", "M_PERSON", ",OP9200", tmpFilenameSend)
         Me.ToolStripProgressBar1.Value = 56
-        checkRelateData("M_SERVICE", ",OP9201", "PCUCODE", "PCUCODE", "L_HOSPITALS", tmpFilenameSend)
+        Lc_BusinessEntity.checkRelateData("M_SERVICE", ",OP9201", "PCUCODE", "PCUCODE", "L_HOSPITALS", tmpFilenameSend)
         Me.ToolStripProgressBar1.Value = 61
-        checkYear("M_SERVICE", ",OP9205", "DATE_SERV", tmpFilenameSend)
+        Lc_BusinessEntity.checkYear("M_SERVICE", ",OP9205", "DATE_SERV", tmpFilenameSend)
         Me.ToolStripProgressBar1.Value = 67
-        checkRelateData("M_SERVICE", ",OP9206", "SUBCLINIC", "CLINIC_CODE", "L_CLINIC", tmpFilenameSend)
+        Lc_BusinessEntity.checkRelateData("M_SERVICE", ",OP9206", "SUBCLINIC", "CLINIC_CODE", "L_CLINIC", tmpFilenameSend)
         Me.ToolStripProgressBar1.Value = 72
-        checkServiceRelate("M_SERVICE", "M_DIAG", "A.PCUCODE = B.PCUCODE AND A.PID = B.PID AND A.SEQ = B.SEQ AND A.DATE_SERV = B.DATE_SERV AND A.CLINIC = B.CLINIC", ",OP9230", tmpFilenameSend)
-        checkServiceRelate("M_DIAG", "M_SERVICE", "A.PCUCODE = B.PCUCODE AND A.PID = B.PID AND A.SEQ = B.SEQ AND A.DATE_SERV = B.DATE_SERV AND A.CLINIC = B.CLINIC", ",DX9200", tmpFilenameSend)
+        Lc_BusinessEntity.checkServiceRelate("M_SERVICE", "M_DIAG", "A.PCUCODE = B.PCUCODE AND A.PID = B.PID AND A.SEQ = B.SEQ AND A.DATE_SERV = B.DATE_SERV AND A.CLINIC = B.CLINIC", ",OP9230", tmpFilenameSend)
+        Lc_BusinessEntity.checkServiceRelate("M_DIAG", "M_SERVICE", "A.PCUCODE = B.PCUCODE AND A.PID = B.PID AND A.SEQ = B.SEQ AND A.DATE_SERV = B.DATE_SERV AND A.CLINIC = B.CLINIC", ",DX9200", tmpFilenameSend)
         Me.ToolStripProgressBar1.Value = 78
-        checkRelateDataForRefer("M_SERVICE", ",RF9225", "REFERIN = '1' AND REFINHOS", "PCUCODE", "L_HOSPITALS", tmpFilenameSend)
+        Lc_BusinessEntity.checkRelateDataForRefer("M_SERVICE", ",RF9225", "REFERIN = '1' AND REFINHOS", "PCUCODE", "L_HOSPITALS", tmpFilenameSend)
         Me.ToolStripProgressBar1.Value = 83
-        checkRelateDataForRefer("M_SERVICE", ",RF9226", "REFEROUT = '1' AND REFOUHOS", "PCUCODE", "L_HOSPITALS", tmpFilenameSend)
+        Lc_BusinessEntity.checkRelateDataForRefer("M_SERVICE", ",RF9226", "REFEROUT = '1' AND REFOUHOS", "PCUCODE", "L_HOSPITALS", tmpFilenameSend)
         Me.ToolStripProgressBar1.Value = 89
         DupAction("M_SERVICE", "PCUCODE,PID,SEQ,DATE_SERV,CLINIC", ",OP9299", "SERVICE")
         DupAction2("M_SERVICE", "PCUCODE,PID,SEQ,DATE_SERV,CLINIC", ",OP9299", "SERVICE")
@@ -177,38 +177,38 @@ Public Class frmChkOP
         DupAction("M_DIAG", "PCUCODE,PID,SEQ,DATE_SERV,DIAGCODE,CLINIC", ",DX9299", "DIAG")
         DupAction2("M_DIAG", "PCUCODE,PID,SEQ,DATE_SERV,DIAGCODE,CLINIC", ",DX9299", "DIAG")
         Me.ToolStripProgressBar1.Value = 100
-        update_CODE_ID("M_DIAG", tmpFilenameSend)
-        update_CODE_ID("M_SERVICE", tmpFilenameSend)
+        Lc_BusinessEntity.update_CODE_ID("M_DIAG", tmpFilenameSend)
+        Lc_BusinessEntity.update_CODE_ID("M_SERVICE", tmpFilenameSend)
 
-        ds = countM_UPLOAD2("M_SERVICE", tmpFilenameSend)
+        ds = Lc_Business.countM_UPLOAD2("M_SERVICE", tmpFilenameSend)
         tmpAmount = CType(ds.Tables(0).Rows(0).Item("AMOUNT"), Int32).ToString("#,##0")
-        updateCheck("SERVICE", tmpAmount, "2", tmpFilenameSend)
-        ds = countM_UPLOAD2("M_DIAG", tmpFilenameSend)
+        Lc_BusinessEntity.updateCheck("SERVICE", tmpAmount, "2", tmpFilenameSend)
+        ds = Lc_Business.countM_UPLOAD2("M_DIAG", tmpFilenameSend)
         tmpAmount = CType(ds.Tables(0).Rows(0).Item("AMOUNT"), Int32).ToString("#,##0")
-        updateCheck("DIAG", tmpAmount, "2", tmpFilenameSend)
-        ds = SelectM_UPLOAD("2", tmpFilenameSend)
+        Lc_BusinessEntity.updateCheck("DIAG", tmpAmount, "2", tmpFilenameSend)
+        ds = Lc_Business.SelectM_UPLOAD("2", tmpFilenameSend)
         DisplayData(ds)
         Me.ListView1.Refresh()
 
         sbr1.Text = "ประมวลผลแฟ้ม PROCED"
         Me.ToolStripProgressBar1.Value = 0
         Me.StatusStrip1.Refresh()
-        update_CODE_ID2("M_PROCED", tmpFilenameSend)
+        Lc_BusinessEntity.update_CODE_ID2("M_PROCED", tmpFilenameSend)
         Me.ToolStripProgressBar1.Value = 20
-        checkServiceRelate("M_PROCED", "M_SERVICE", "A.PCUCODE = B.PCUCODE AND A.PID = B.PID AND A.SEQ = B.SEQ AND A.DATE_SERV = B.DATE_SERV AND A.CLINIC = B.CLINIC", ",PX9200", tmpFilenameSend)
+        Lc_BusinessEntity.checkServiceRelate("M_PROCED", "M_SERVICE", "A.PCUCODE = B.PCUCODE AND A.PID = B.PID AND A.SEQ = B.SEQ AND A.DATE_SERV = B.DATE_SERV AND A.CLINIC = B.CLINIC", ",PX9200", tmpFilenameSend)
         Me.ToolStripProgressBar1.Value = 40
-        checkRelateData("M_PROCED", ",PX9230", "PROCED", "CODE", "L_ICD9", tmpFilenameSend)
+        Lc_BusinessEntity.checkRelateData("M_PROCED", ",PX9230", "PROCED", "CODE", "L_ICD9", tmpFilenameSend)
         Me.ToolStripProgressBar1.Value = 60
         DupAction("M_PROCED", "PCUCODE,PID,SEQ,DATE_SERV,PROCED,CLINIC", ",PX9299", "PROCED")
         DupAction2("M_PROCED", "PCUCODE,PID,SEQ,DATE_SERV,PROCED,CLINIC", ",PX9299", "PROCED")
         Me.ToolStripProgressBar1.Value = 80
-        update_CODE_ID("M_PROCED", tmpFilenameSend)
+        Lc_BusinessEntity.update_CODE_ID("M_PROCED", tmpFilenameSend)
         Me.ToolStripProgressBar1.Value = 100
 
-        ds = countM_UPLOAD2("M_PROCED", tmpFilenameSend)
+        ds = Lc_Business.countM_UPLOAD2("M_PROCED", tmpFilenameSend)
         tmpAmount = CType(ds.Tables(0).Rows(0).Item("AMOUNT"), Int32).ToString("#,##0")
-        updateCheck("PROCED", tmpAmount, "2", tmpFilenameSend)
-        ds = SelectM_UPLOAD("2", tmpFilenameSend)
+        Lc_BusinessEntity.updateCheck("PROCED", tmpAmount, "2", tmpFilenameSend)
+        ds = Lc_Business.SelectM_UPLOAD("2", tmpFilenameSend)
         DisplayData(ds)
         Me.ListView1.Refresh()
 
@@ -216,23 +216,23 @@ Public Class frmChkOP
         sbr1.Text = "ประมวลผลแฟ้ม DRUG"
         Me.ToolStripProgressBar1.Value = 0
         Me.StatusStrip1.Refresh()
-        update_CODE_ID2("M_DRUG", tmpFilenameSend)
+        Lc_BusinessEntity.update_CODE_ID2("M_DRUG", tmpFilenameSend)
         Me.ToolStripProgressBar1.Value = 20
-        checkServiceRelate("M_DRUG", "M_SERVICE", "A.PCUCODE = B.PCUCODE AND A.PID = B.PID AND A.SEQ = B.SEQ AND A.DATE_SERV = B.DATE_SERV AND A.CLINIC = B.CLINIC", ",RX9200", tmpFilenameSend)
+        Lc_BusinessEntity.checkServiceRelate("M_DRUG", "M_SERVICE", "A.PCUCODE = B.PCUCODE AND A.PID = B.PID AND A.SEQ = B.SEQ AND A.DATE_SERV = B.DATE_SERV AND A.CLINIC = B.CLINIC", ",RX9200", tmpFilenameSend)
         Me.ToolStripProgressBar1.Value = 40
-        checkRelateData("M_DRUG", ",RX9230", "DIDSTD", "STD_CODE", "L_DRUGS", tmpFilenameSend)
+        Lc_BusinessEntity.checkRelateData("M_DRUG", ",RX9230", "DIDSTD", "STD_CODE", "L_DRUGS", tmpFilenameSend)
         Me.ToolStripProgressBar1.Value = 60
         DupAction("M_DRUG", "PCUCODE,PID,SEQ,DATE_SERV,DIDSTD,CLINIC", ",RX9299", "DRUG")
         DupAction2("M_DRUG", "PCUCODE,PID,SEQ,DATE_SERV,DIDSTD,CLINIC", ",RX9299", "DRUG")
         Me.ToolStripProgressBar1.Value = 80
-        update_CODE_ID("M_DRUG", tmpFilenameSend)
+        Lc_BusinessEntity.update_CODE_ID("M_DRUG", tmpFilenameSend)
         Me.ToolStripProgressBar1.Value = 100
 
-        ds = countM_UPLOAD2("M_DRUG", tmpFilenameSend)
+        ds = Lc_Business.countM_UPLOAD2("M_DRUG", tmpFilenameSend)
         tmpAmount = CType(ds.Tables(0).Rows(0).Item("AMOUNT"), Int32).ToString("#,##0")
-        updateCheck("DRUG", tmpAmount, "2", tmpFilenameSend)
+        Lc_BusinessEntity.updateCheck("DRUG", tmpAmount, "2", tmpFilenameSend)
 
-        ds = SelectM_UPLOAD("2", tmpFilenameSend)
+        ds = Lc_Business.SelectM_UPLOAD("2", tmpFilenameSend)
         DisplayData(ds)
         Me.ListView1.Refresh()
 
@@ -240,49 +240,49 @@ Public Class frmChkOP
         Me.ToolStripProgressBar1.Value = 0
         Me.StatusStrip1.Refresh()
 
-        checkAddon("M_SERVICE", "M_DRUG", "DRUG_AF", tmpFilenameSend)
+        Lc_BusinessEntity.checkAddon("M_SERVICE", "M_DRUG", "DRUG_AF", tmpFilenameSend)
         Me.ToolStripProgressBar1.Value = 33
-        checkAddon("M_SERVICE", "M_PROCED", "PROCED_AF", tmpFilenameSend)
+        Lc_BusinessEntity.checkAddon("M_SERVICE", "M_PROCED", "PROCED_AF", tmpFilenameSend)
         Me.ToolStripProgressBar1.Value = 67
-        checkAddon2("M_SERVICE", "REFER_AF", tmpFilenameSend)
+        Lc_BusinessEntity.checkAddon2("M_SERVICE", "REFER_AF", tmpFilenameSend)
         Me.ToolStripProgressBar1.Value = 100
 
         sbr1.Text = "ประมวลผล OP Add On"
         Me.ToolStripProgressBar1.Value = 0
         Me.StatusStrip1.Refresh()
-        ds = countAddOn("M_SERVICE", "PROCED_AF", tmpFilenameSend)
+        ds = Lc_Business.countAddOn("M_SERVICE", "PROCED_AF", tmpFilenameSend)
         tmpAmount = CType(ds.Tables(0).Rows(0).Item("AMOUNT"), Int32).ToString("#,##0")
-        updateCheck("PROCED", tmpAmount, "B", tmpFilenameSend)
+        Lc_BusinessEntity.updateCheck("PROCED", tmpAmount, "B", tmpFilenameSend)
         Me.ToolStripProgressBar1.Value = 33
-        ds = SelectM_UPLOAD("B", tmpFilenameSend)
+        ds = Lc_Business.SelectM_UPLOAD("B", tmpFilenameSend)
         DisplayData4(ds)
 
         Me.ListView3.Refresh()
-        ds = countAddOn("M_SERVICE", "DRUG_AF", tmpFilenameSend)
+        ds = Lc_Business.countAddOn("M_SERVICE", "DRUG_AF", tmpFilenameSend)
         tmpAmount = CType(ds.Tables(0).Rows(0).Item("AMOUNT"), Int32).ToString("#,##0")
-        updateCheck("DRUG", tmpAmount, "B", tmpFilenameSend)
+        Lc_BusinessEntity.updateCheck("DRUG", tmpAmount, "B", tmpFilenameSend)
         Me.ToolStripProgressBar1.Value = 67
-        ds = SelectM_UPLOAD("B", tmpFilenameSend)
+        ds = Lc_Business.SelectM_UPLOAD("B", tmpFilenameSend)
         DisplayData4(ds)
 
         Me.ListView3.Refresh()
-        ds = countAddOn("M_SERVICE", "REFER_AF", tmpFilenameSend)
+        ds = Lc_Business.countAddOn("M_SERVICE", "REFER_AF", tmpFilenameSend)
         tmpAmount = CType(ds.Tables(0).Rows(0).Item("AMOUNT"), Int32).ToString("#,##0")
-        updateCheck("REFER", tmpAmount, "B", tmpFilenameSend)
+        Lc_BusinessEntity.updateCheck("REFER", tmpAmount, "B", tmpFilenameSend)
         Me.ToolStripProgressBar1.Value = 100
-        ds = SelectM_UPLOAD("B", tmpFilenameSend)
+        ds = Lc_Business.SelectM_UPLOAD("B", tmpFilenameSend)
         DisplayData4(ds)
         Me.ListView3.Refresh()
 
-        UpdateM_UPLOAD("M_UPLOAD", tmpFilenameSend)
-        UpdateM_UPLOAD2("M_FILES_UPLOAD", tmpFilenameSend)
+        Lc_Business.UpdateM_UPLOAD("M_UPLOAD", tmpFilenameSend)
+        Lc_Business.UpdateM_UPLOAD2("M_FILES_UPLOAD", tmpFilenameSend)
 
 
-        update_status_af("M_PERSON", tmpFilenameSend)
-        update_status_af("M_SERVICE", tmpFilenameSend)
-        update_status_af("M_DIAG", tmpFilenameSend)
-        update_status_af("M_PROCED", tmpFilenameSend)
-        update_status_af("M_DRUG", tmpFilenameSend)
+        Lc_BusinessEntity.update_status_af("M_PERSON", tmpFilenameSend)
+        Lc_BusinessEntity.update_status_af("M_SERVICE", tmpFilenameSend)
+        Lc_BusinessEntity.update_status_af("M_DIAG", tmpFilenameSend)
+        Lc_BusinessEntity.update_status_af("M_PROCED", tmpFilenameSend)
+        Lc_BusinessEntity.update_status_af("M_DRUG", tmpFilenameSend)
 
         mtime = Date.Now - start
         Me.ToolStripProgressBar1.Visible = False
@@ -297,12 +297,12 @@ Public Class frmChkOP
         Dim strRowID As String
         Dim i As Integer
         Try
-            getDB_Conn()
+            Lc_DataAcc.getDB_Conn()
             ds = New DataSet            ' สร้างชุดข้อมูล
             ds.Clear()                  ' ล้างชุดข้อมู1
-            ds = checkDup(strTable, strField, tmpFilenameSend)
+            ds = Lc_Business.checkDup(strTable, strField, tmpFilenameSend)
             If ds.Tables(0).Rows.Count > 0 Then
-                For i = 1 To ds.Tables(0).Rows.Count - 1
+                For i = 0 To ds.Tables(0).Rows.Count - 1
                     If strFile = "DIAG" Then
 
                         strPrimaryKey = "PCUCODE = '" + ds.Tables(0).Rows(i).Item("PCUCODE").ToString + "' AND PID = '" + ds.Tables(0).Rows(i).Item("PID").ToString + _
@@ -310,27 +310,27 @@ Public Class frmChkOP
                         "' AND DIAGCODE = '" + ds.Tables(0).Rows(i).Item("DIAGCODE").ToString + "' AND CLINIC = '" + ds.Tables(0).Rows(i).Item("CLINIC").ToString + "'"
                         strRowID = ds.Tables(0).Rows(i).Item("ROWID").ToString
 
-                        updateDup2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend)
+                        Lc_BusinessEntity.updateDup2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend)
 
                     ElseIf strFile = "SERVICE" Then
                         strPrimaryKey = "PCUCODE = '" + ds.Tables(0).Rows(i).Item("PCUCODE").ToString + "' AND PID = '" + ds.Tables(0).Rows(i).Item("PID").ToString + _
                         "' AND SEQ = '" + ds.Tables(0).Rows(i).Item("SEQ").ToString + "' AND DATE_SERV = '" + ds.Tables(0).Rows(i).Item("DATE_SERV").ToString + _
                          "' AND CLINIC = '" + ds.Tables(0).Rows(i).Item("CLINIC").ToString + "'"
                         strRowID = ds.Tables(0).Rows(i).Item("ROWID").ToString
-                        updateDup2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend)
+                        Lc_BusinessEntity.updateDup2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend)
 
                     ElseIf strFile = "PROCED" Then
                         strPrimaryKey = "PCUCODE = '" + ds.Tables(0).Rows(i).Item("PCUCODE").ToString + "' AND PID = '" + ds.Tables(0).Rows(i).Item("PID").ToString + _
                         "' AND SEQ = '" + ds.Tables(0).Rows(i).Item("SEQ").ToString + "' AND DATE_SERV = '" + ds.Tables(0).Rows(i).Item("DATE_SERV").ToString + "' AND PROCED = '" + ds.Tables(0).Rows(i).Item("PROCED").ToString + "' AND CLINIC = '" + ds.Tables(0).Rows(i).Item("CLINIC").ToString + "'"
                         strRowID = ds.Tables(0).Rows(i).Item("ROWID").ToString
-                        updateDup2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend)
+                        Lc_BusinessEntity.updateDup2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend)
 
                     ElseIf strFile = "DRUG" Then
                         strPrimaryKey = "PCUCODE = '" + ds.Tables(0).Rows(i).Item("PCUCODE").ToString + "' AND PID = '" + ds.Tables(0).Rows(i).Item("PID").ToString + _
                         "' AND SEQ = '" + ds.Tables(0).Rows(i).Item("SEQ").ToString + "' AND DATE_SERV = '" + ds.Tables(0).Rows(i).Item("DATE_SERV").ToString + _
                         "' AND DIDSTD = '" + ds.Tables(0).Rows(i).Item("DIDSTD").ToString + "' AND CLINIC = '" + ds.Tables(0).Rows(i).Item("CLINIC").ToString + "'"
                         strRowID = ds.Tables(0).Rows(i).Item("ROWID").ToString
-                        updateDup2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend)
+                        Lc_BusinessEntity.updateDup2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend)
                     End If
                 Next
             End If
@@ -344,39 +344,39 @@ Public Class frmChkOP
         Dim strRowID As String
         Dim i As Integer
         Try
-            getDB_Conn()
+            Lc_DataAcc.getDB_Conn()
             ds = New DataSet            ' สร้างชุดข้อมูล
             ds.Clear()                  ' ล้างชุดข้อมู1
-            ds = checkDup2(strTable, strField)
+            ds = Lc_Business.checkDup2(strTable, strField)
             If ds.Tables(0).Rows.Count > 0 Then
-                For i = 1 To ds.Tables(0).Rows.Count - 1
+                For i = 0 To ds.Tables(0).Rows.Count - 1
                     If strFile = "DIAG" Then
 
                         strPrimaryKey = "PCUCODE = '" + ds.Tables(0).Rows(i).Item("PCUCODE").ToString + "' AND PID = '" + ds.Tables(0).Rows(i).Item("PID").ToString + _
                         "' AND SEQ = '" + ds.Tables(0).Rows(i).Item("SEQ").ToString + "' AND DATE_SERV = '" + ds.Tables(0).Rows(i).Item("DATE_SERV").ToString + _
                         "' AND DIAGCODE = '" + ds.Tables(0).Rows(i).Item("DIAGCODE").ToString + "' AND CLINIC = '" + ds.Tables(0).Rows(i).Item("CLINIC").ToString + "'"
                         strRowID = ds.Tables(0).Rows(i).Item("ROWID").ToString
-                        updateDup_2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend)
+                        Lc_BusinessEntity.updateDup_2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend)
 
                     ElseIf strFile = "SERVICE" Then
                         strPrimaryKey = "PCUCODE = '" + ds.Tables(0).Rows(i).Item("PCUCODE").ToString + "' AND PID = '" + ds.Tables(0).Rows(i).Item("PID").ToString + _
                         "' AND SEQ = '" + ds.Tables(0).Rows(i).Item("SEQ").ToString + "' AND DATE_SERV = '" + ds.Tables(0).Rows(i).Item("DATE_SERV").ToString + _
                          "' AND CLINIC = '" + ds.Tables(0).Rows(i).Item("CLINIC").ToString + "'"
                         strRowID = ds.Tables(0).Rows(i).Item("ROWID").ToString
-                        updateDup_2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend)
+                        Lc_BusinessEntity.updateDup_2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend)
 
                     ElseIf strFile = "PROCED" Then
                         strPrimaryKey = "PCUCODE = '" + ds.Tables(0).Rows(i).Item("PCUCODE").ToString + "' AND PID = '" + ds.Tables(0).Rows(i).Item("PID").ToString + _
                         "' AND SEQ = '" + ds.Tables(0).Rows(i).Item("SEQ").ToString + "' AND DATE_SERV = '" + ds.Tables(0).Rows(i).Item("DATE_SERV").ToString + "' AND PROCED = '" + ds.Tables(0).Rows(i).Item("PROCED").ToString + "' AND CLINIC = '" + ds.Tables(0).Rows(i).Item("CLINIC").ToString + "'"
                         strRowID = ds.Tables(0).Rows(i).Item("ROWID").ToString
-                        updateDup_2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend)
+                        Lc_BusinessEntity.updateDup_2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend)
 
                     ElseIf strFile = "DRUG" Then
                         strPrimaryKey = "PCUCODE = '" + ds.Tables(0).Rows(i).Item("PCUCODE").ToString + "' AND PID = '" + ds.Tables(0).Rows(i).Item("PID").ToString + _
                         "' AND SEQ = '" + ds.Tables(0).Rows(i).Item("SEQ").ToString + "' AND DATE_SERV = '" + ds.Tables(0).Rows(i).Item("DATE_SERV").ToString + _
                         "' AND DIDSTD = '" + ds.Tables(0).Rows(i).Item("DIDSTD").ToString + "' AND CLINIC = '" + ds.Tables(0).Rows(i).Item("CLINIC").ToString + "'"
                         strRowID = ds.Tables(0).Rows(i).Item("ROWID").ToString
-                        updateDup_2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend)
+                        Lc_BusinessEntity.updateDup_2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend)
                     End If
 
                 Next
@@ -390,14 +390,14 @@ Public Class frmChkOP
         Dim strPrimaryKey As String
         Dim i As Integer
         Try
-            getDB_Conn()
+            Lc_DataAcc.getDB_Conn()
             ds = New DataSet            ' สร้างชุดข้อมูล
             ds.Clear()                  ' ล้างชุดข้อมู1
-            ds = checkDup(strTable, strField, tmpFilenameSend)
+            ds = Lc_Business.checkDup(strTable, strField, tmpFilenameSend)
             If ds.Tables(0).Rows.Count > 0 Then
-                For i = 1 To ds.Tables(0).Rows.Count - 1
+                For i = 0 To ds.Tables(0).Rows.Count - 1
                     strPrimaryKey = ds.Tables(0).Rows(i).Item(strField).ToString
-                    updateDup(strTable, strField, strPrimaryKey, strErrorCode, tmpFilenameSend)
+                    Lc_BusinessEntity.updateDup(strTable, strField, strPrimaryKey, strErrorCode, tmpFilenameSend)
                 Next
             End If
         Catch ex As Exception
@@ -523,11 +523,11 @@ Public Class frmChkOP
         End If
         Me.lblTable.Text = "แฟ้ม " & tmpFile
         tmpFile2 = "M_" & tmpFile
-        getDB_Conn()
+        Lc_DataAcc.getDB_Conn()
         If tmpFile = "PERSON" Then
-            ds = SelectData(tmpFile2, tmpDataType, tmpFilenameSend)
+            ds = Lc_Business.SelectData(tmpFile2, tmpDataType, tmpFilenameSend)
         Else
-            ds = SelectData2(tmpFile2, "M_PERSON", tmpDataType, tmpFilenameSend)
+            ds = Lc_Business.SelectData2(tmpFile2, "M_PERSON", tmpDataType, tmpFilenameSend)
         End If
 
         DisplayData2(ds)
@@ -764,8 +764,8 @@ Public Class frmChkOP
             Else
                 arrKeep = strVal.Split(",")
                 For Each strCode In arrKeep
-                    getDB_Conn()
-                    ds = SelectErrorCODE(strCode)
+                    Lc_DataAcc.getDB_Conn()
+                    ds = Lc_Business.SelectErrorCODE(strCode)
                     DisplayData3(ds)
                 Next
             End If

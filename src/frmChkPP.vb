@@ -519,7 +519,7 @@ Public Class frmChkPP
                             & "' AND GRAVIDA = '" & EscapeSqlValue(ds2.Tables(0).Rows(i).Item("GRAVIDA").ToString) _
                             & "'"
 
-                        strRowID = ds2.Tables(0).Rows(i).Item("GRAVIDA").ToString
+                        strRowID = ds2.Tables(0).Rows(i).Item("ROWID").ToString
 
                         'Call business method บันทึกข้อมูลลง Database;
                         clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strCaseWhere, strRowID, strErrorCode, tmpFilenameSend)
@@ -530,7 +530,7 @@ Public Class frmChkPP
                             & "' AND GRAVIDA = '" & EscapeSqlValue(ds2.Tables(0).Rows(i).Item("GRAVIDA").ToString) _
                             & "'"
 
-                        strRowID = ds2.Tables(0).Rows(i).Item("GRAVIDA").ToString
+                        strRowID = ds2.Tables(0).Rows(i).Item("ROWID").ToString
 
                         'Call business method บันทึกข้อมูลลง Database;
                         clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strCaseWhere, strRowID, strErrorCode, tmpFilenameSend)
@@ -618,7 +618,7 @@ Public Class frmChkPP
                             & "' AND GRAVIDA = '" & EscapeSqlValue(ds2.Tables(0).Rows(i).Item("GRAVIDA").ToString) _
                             & "'"
 
-                        strRowID = ds2.Tables(0).Rows(i).Item("GRAVIDA").ToString
+                        strRowID = ds2.Tables(0).Rows(i).Item("ROWID").ToString
 
                         'Call business method บันทึกข้อมูลลง Database;
                         clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strCaseWhere, strRowID, strErrorCode, tmpFilenameSend)
@@ -629,7 +629,7 @@ Public Class frmChkPP
                             & "' AND GRAVIDA = '" & EscapeSqlValue(ds2.Tables(0).Rows(i).Item("GRAVIDA").ToString) _
                             & "'"
 
-                        strRowID = ds2.Tables(0).Rows(i).Item("GRAVIDA").ToString
+                        strRowID = ds2.Tables(0).Rows(i).Item("ROWID").ToString
 
                         'Call business method บันทึกข้อมูลลง Database;
                         clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strCaseWhere, strRowID, strErrorCode, tmpFilenameSend)
@@ -668,7 +668,7 @@ Public Class frmChkPP
 
             If ds2.Tables(0).Rows.Count > 0 Then
 
-                For i As Integer = 1 To (ds2.Tables(0).Rows.Count - 1)
+                For i As Integer = 0 To (ds2.Tables(0).Rows.Count - 1)
 
                     'Check ค่าข้อมูลซ้ำ
                     strCaseWhere = ds2.Tables(0).Rows(i).Item(strField).ToString

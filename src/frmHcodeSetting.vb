@@ -6,10 +6,10 @@ Public Class frmHcodeSetting
 
     Private Sub frmHcodeSetting_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
-            getDB_Conn()
+            Lc_DataAcc.getDB_Conn()
 
             Dim dt As DataSet
-            dt = ConfigHcode()
+            dt = Lc_Business.ConfigHcode()
 
             If dt.Tables(0).Rows.Count > 0 Then
                 txtHcode.Text = dt.Tables(0).Rows(0).Item("hcode").ToString
@@ -36,7 +36,7 @@ Public Class frmHcodeSetting
 
             Dim chk As Boolean = False
 
-            dt = FnTableHospital2(txtHcode.Text.Trim)
+            dt = Lc_Business.FnTableHospital2(txtHcode.Text.Trim)
 
             If dt.Tables(0).Rows.Count > 0 Then
                 ' The typed code is replaced by the record's pcucode, so Save stores the looked-up
@@ -48,7 +48,7 @@ Public Class frmHcodeSetting
                 txtProvinceID.Text = dt.Tables(0).Rows(0).Item("PROVINCE_ID").ToString().Trim() & "00"
                 chk = True
                 dt.Dispose()
-                dt = FnTableProvince(txtProvinceID.Text.Trim)
+                dt = Lc_Business.FnTableProvince(txtProvinceID.Text.Trim)
                 If dt.Tables(0).Rows.Count > 0 Then
                     txtProvinceName.Text = dt.Tables(0).Rows(0).Item("province_name").ToString().Trim()
                     chk = True
@@ -80,8 +80,8 @@ Public Class frmHcodeSetting
             Dim _Msg As String = ""
             ' Existing configuration is deleted first; only the insert's result decides the
             ' message shown.
-            Dim chk As Boolean = Delete_ConfigHcode()
-            chk = InstTables_L_CONFIGHCODE(txtHcode.Text, txtProvinceID.Text)
+            Dim chk As Boolean = Lc_BusinessEntity.Delete_ConfigHcode()
+            chk = Lc_BusinessEntity.InstTables_L_CONFIGHCODE(txtHcode.Text, txtProvinceID.Text)
             If chk = True Then
                 MessageBox.Show("บันทึกเสร็จเรียบร้อยแล้ว โปรแกรมจะปิดเพื่อเข้าระบบใหม่ !!!", "ผลการทำงาน", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 ' End stops the whole process after closing, so the user has to start the program

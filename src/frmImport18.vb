@@ -587,7 +587,7 @@ Public Class frmImport18
                     Else
                         strCLINIC = ""
                     End If
-                    Dim tmpSERVICE As String = tmpDataClinic
+                    Dim tmpSERVICE As String = strCLINIC
                     tmpError = str01 & "," & str02 & "," & str09 & "," & str11 & "," & str12 & "..."
                     Dim tmpSPROVIDER As String = tmpRowID
                     ' The array restores file order 0 to 19, then adds tmpSERVICE and the batch

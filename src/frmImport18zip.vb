@@ -481,9 +481,9 @@ Public Class frmImport18zip
                     Dim S2_21 As String = strArr5(19)
                     'MODIFY 10.01to11
                     If S2_19.ToString.Trim <> "" Then
-                        Dim DISCHARGE As String = strArr5(17).ToString.Substring(0, 3)
+                        tmpDataClinic = strArr5(17).ToString.Substring(0, 3)
                     Else
-                        Dim DISCHARGE As String = ""
+                        tmpDataClinic = ""
                     End If
                     Dim S2_22 As String = tmpDataClinic
                     tmpError = S2_2 & "," & S2_3 & "," & S2_4 & "," & S2_5 & "," & S2_6 & "..."

@@ -359,7 +359,7 @@ Public Class frmImportPP
             clsBusinessEntity.Lc_BusinessEntity.checkNotInValue("M_PERSON", ",PE3107", "SEX", "'1','2'", tmpROWid)
             clsBusinessEntity.Lc_BusinessEntity.checkDate("M_PERSON", ",PE3109", "BIRTH", tmpROWid)
             clsBusinessEntity.Lc_BusinessEntity.checkNotInValue("M_PERSON", ",PE3140", "MSTATUS", "'9','1','2','3','4','5','6'", tmpROWid)
-            clsBusinessEntity.Lc_BusinessEntity.checkDIGIT("M_PERSON", ",PE31111", "OCCUPA", "3", tmpROWid)
+            clsBusinessEntity.Lc_BusinessEntity.checkDIGIT("M_PERSON", ",PE3111", "OCCUPA", "3", tmpROWid)
             clsBusinessEntity.Lc_BusinessEntity.checkDIGIT("M_PERSON", ",PE3112", "NATION", "3", tmpROWid)
             clsBusinessEntity.Lc_BusinessEntity.checkNotInValue("M_PERSON", ",PE3140", "TYPEAREA", "'0','1','2','3','4'", tmpROWid)
             clsBusinessEntity.Lc_BusinessEntity.update_CODE_ID("M_PERSON", tmpROWid)

@@ -1,0 +1,73 @@
+Imports MySql.Data.MySqlClient
+
+''' <summary>
+''' What the tests share: the database the program uses, and the message boxes its forms show.
+''' </summary>
+Public Module TestSupport
+    Public Const ConnString As String = "server=127.0.0.1;port=3306;user id=fenteza;password=fenteza;database=FENTEZA2554;charset=utf8"
+
+    ''' <summary>
+    ''' Empties every table but l_province and points the program at the test database.
+    ''' </summary>
+    Public Sub ResetDatabase()
+        clsDataAccess.G_DBIPServer = "127.0.0.1"
+        clsDataAccess.G_DBPortServer = "3306"
+        clsDataAccess.G_DBUserName = "fenteza"
+        clsDataAccess.G_DBPassword = "fenteza"
+        ClsVariableShare.XmlConfigDbPath = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Config", "ConfigDB.xml")
+        For Each r As DataRow In Query("SHOW TABLES").Rows
+            If Not r(0).ToString().Equals("l_province", StringComparison.OrdinalIgnoreCase) Then Exec("TRUNCATE " & r(0).ToString())
+        Next
+    End Sub
+
+    Public Sub Exec(ByVal sql As String, ByVal ParamArray args() As Object)
+        Using cn As New MySqlConnection(ConnString), cmd As New MySqlCommand(sql, cn)
+            For i As Integer = 0 To args.Length - 1
+                cmd.Parameters.AddWithValue("@p" & i, args(i))
+            Next
+            cn.Open()
+            cmd.ExecuteNonQuery()
+        End Using
+    End Sub
+
+    Public Function Query(ByVal sql As String, ByVal ParamArray args() As Object) As DataTable
+        Dim dt As New DataTable
+        Using cn As New MySqlConnection(ConnString), adp As New MySqlDataAdapter(sql, cn)
+            For i As Integer = 0 To args.Length - 1
+                adp.SelectCommand.Parameters.AddWithValue("@p" & i, args(i))
+            Next
+            adp.Fill(dt)
+        End Using
+        Return dt
+    End Function
+
+    Public Function Scalar(ByVal sql As String, ByVal ParamArray args() As Object) As String
+        Dim dt As DataTable = Query(sql, args)
+        Return If(dt.Rows.Count = 0, Nothing, dt.Rows(0)(0).ToString())
+    End Function
+
+    ''' <summary>
+    ''' Runs an action on this thread and answers each message box it shows with the given button
+    ''' (or closes it); returns the texts of the boxes in the order shown.
+    ''' </summary>
+    Public Function Answering(ByVal action As Action, Optional ByVal answer As DialogResult = DialogResult.OK) As List(Of String)
+        Dim texts As New List(Of String)
+        Dim timer As New Timer With {.Interval = 50}
+        AddHandler timer.Tick,
+            Sub()
+                For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
+                    If f.GetType().Name <> "MessageBoxForm" Then Continue For
+                    texts.Add(CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)))
+                    Dim b As Button = f.Controls.OfType(Of Button)().FirstOrDefault(Function(x) x.DialogResult = answer)
+                    If b IsNot Nothing Then b.PerformClick() Else f.Close()
+                Next
+            End Sub
+        timer.Start()
+        Try
+            action()
+        Finally
+            timer.Dispose()
+        End Try
+        Return texts
+    End Function
+End Module
