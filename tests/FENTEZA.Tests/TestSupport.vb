@@ -4,14 +4,18 @@ Imports MySql.Data.MySqlClient
 ''' What the tests share: the database the program uses, and the message boxes its forms show.
 ''' </summary>
 Public Module TestSupport
-    Public Const ConnString As String = "server=127.0.0.1;port=3306;user id=fenteza;password=fenteza;database=FENTEZA2554;charset=utf8"
+    ''' <summary>
+    ''' The test server's port: 3306, or FENTEZA_DB_PORT where a developer runs a server of their own.
+    ''' </summary>
+    Public ReadOnly DbPort As String = If(Environment.GetEnvironmentVariable("FENTEZA_DB_PORT"), "3306")
+    Public ReadOnly ConnString As String = "server=127.0.0.1;port=" & DbPort & ";user id=fenteza;password=fenteza;database=FENTEZA2554;charset=utf8"
 
     ''' <summary>
     ''' Empties every table but l_province and points the program at the test database.
     ''' </summary>
     Public Sub ResetDatabase()
         clsDataAccess.G_DBIPServer = "127.0.0.1"
-        clsDataAccess.G_DBPortServer = "3306"
+        clsDataAccess.G_DBPortServer = DbPort
         clsDataAccess.G_DBUserName = "fenteza"
         clsDataAccess.G_DBPassword = "fenteza"
         ClsVariableShare.XmlConfigDbPath = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Config", "ConfigDB.xml")
