@@ -52,18 +52,24 @@ Public Module TestSupport
 
     ''' <summary>
     ''' Runs an action on this thread and answers each message box it shows with the given button
-    ''' (or closes it); returns the texts of the boxes in the order shown.
+    ''' (or closes it); returns the texts of the boxes in the order shown. Any other modal form the
+    ''' action opens is handed once to onDialog, which must close it.
     ''' </summary>
-    Public Function Answering(ByVal action As Action, Optional ByVal answer As DialogResult = DialogResult.OK) As List(Of String)
+    Public Function Answering(ByVal action As Action, Optional ByVal answer As DialogResult = DialogResult.OK, Optional ByVal onDialog As Action(Of Form) = Nothing) As List(Of String)
         Dim texts As New List(Of String)
+        Dim seen As New HashSet(Of Form)
         Dim timer As New Timer With {.Interval = 50}
         AddHandler timer.Tick,
             Sub()
                 For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
-                    If f.GetType().Name <> "MessageBoxForm" Then Continue For
-                    texts.Add(CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)))
-                    Dim b As Button = f.Controls.OfType(Of Button)().FirstOrDefault(Function(x) x.DialogResult = answer)
-                    If b IsNot Nothing Then b.PerformClick() Else f.Close()
+                    If Not f.Modal OrElse Not seen.Add(f) Then Continue For
+                    If f.GetType().Name = "MessageBoxForm" Then
+                        texts.Add(CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)))
+                        Dim b As Button = f.Controls.OfType(Of Button)().FirstOrDefault(Function(x) x.DialogResult = answer)
+                        If b IsNot Nothing Then b.PerformClick() Else f.Close()
+                    ElseIf onDialog IsNot Nothing Then
+                        onDialog(f)
+                    End If
                 Next
             End Sub
         timer.Start()
@@ -74,4 +80,13 @@ Public Module TestSupport
         End Try
         Return texts
     End Function
+
+    ''' <summary>
+    ''' Raises a control's event as a user's action does, through its protected On... method
+    ''' (e.g. "OnClick" of a ListView whose item the test has selected).
+    ''' </summary>
+    Public Sub Raise(ByVal ctl As Control, ByVal onMethod As String, Optional ByVal e As EventArgs = Nothing)
+        If e Is Nothing Then e = EventArgs.Empty
+        ctl.GetType().GetMethod(onMethod, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, New Type() {e.GetType()}, Nothing).Invoke(ctl, New Object() {e})
+    End Sub
 End Module
