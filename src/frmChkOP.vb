@@ -860,4 +860,7 @@ Public Class frmChkOP
         LoadValidateResult(strVal)
     End Sub
 
+    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
+        ExportListViewToCsv(Me.ListView2)
+    End Sub
 End Class

@@ -1257,4 +1257,7 @@ Public Class frmChkPP
         Call LoadValidateResult(tmpValidate)
 
     End Sub
+    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
+        ExportListViewToCsv(Me.ListView2)
+    End Sub
 End Class

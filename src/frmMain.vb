@@ -200,4 +200,12 @@ Public Class frmMain
         Dim frmFm As New frmFileManage
         frmFm.ShowDialog()
     End Sub
+    Private Sub SubMenuExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SubMenuExit.Click
+        ' Closing the main form ends the program (ShutDownStyle AfterMainFormCloses).
+        Me.Close()
+    End Sub
+
+    Private Sub SubMenuAbout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SubMenuAbout.Click
+        MessageBox.Show(Me.Text, "เกี่ยวกับโปรแกรม", MessageBoxButtons.OK, MessageBoxIcon.Information)
+    End Sub
 End Class
