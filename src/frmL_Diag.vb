@@ -166,6 +166,7 @@ Public Class frmL_Diag
                 fileListUC(i) = Path.GetFileNameWithoutExtension(chkFileList(i)).ToUpper
             Next
             If Array.IndexOf(fileListUC, "ICD10_OP") = -1 Then
+                tmpSubDir = Application.StartupPath & "\Import" ' a zip with no subfolder leaves the walk's tmpSubDir unset
                 GetFilesRecursive(Application.StartupPath & "\Import") 'เข้าวนลูปตัดเอาเฉพาะ txt
                 chkFileList = Directory.GetFiles(tmpSubDir, "*.txt")
                 fileListUC = DirectCast(chkFileList.Clone(), String())

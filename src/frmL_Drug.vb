@@ -168,6 +168,7 @@ Public Class frmL_Drug
 
 
             If Array.IndexOf(fileListUC, "DRUGS") = -1 Then
+                tmpSubDir = Application.StartupPath & "\Import" ' a zip with no subfolder leaves the walk's tmpSubDir unset
                 GetFilesRecursive(Application.StartupPath & "\Import")
                 chkFileList = Directory.GetFiles(tmpSubDir, "*.txt")
 

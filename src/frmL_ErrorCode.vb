@@ -120,6 +120,7 @@ Public Class frmL_ErrorCode
                 ' This call is made for tmpSubDir, which ends as the last subdirectory pushed
                 ' during the walk. Only that one folder is searched next, so ErrorCode.txt must
                 ' sit there when it is not at the top level.
+                tmpSubDir = Application.StartupPath & "\Import" ' a zip with no subfolder leaves the walk's tmpSubDir unset
                 GetFilesRecursive(Application.StartupPath & "\Import")
                 chkFileList = Directory.GetFiles(tmpSubDir, "*.txt")
                 fileListUC = CType(Me.chkFileList.Clone, String())

@@ -83,6 +83,8 @@ Public Class frmL_Hospital
             Dim tmpFilename As String = openFile.FileName
             Dim finfo As System.IO.FileInfo = New System.IO.FileInfo(tmpFilename)
             sbr1.Text = openFile.FileName
+        Else
+            Exit Sub
         End If
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         If Not (Directory.Exists(Application.StartupPath & "\Import")) Then
@@ -104,6 +106,7 @@ Public Class frmL_Hospital
             '--กรณีไม่พบไฟล์ต้องการ ให้หาใน $SubDir
             If Array.IndexOf(fileListUC, "HOSPITALS") = -1 Then
                 '--หาข้อมูลในโฟลเดอร์ย่อย
+                tmpSubDir = Application.StartupPath & "\Import" ' a zip with no subfolder leaves the walk's tmpSubDir unset
                 GetFilesRecursive(Application.StartupPath & "\Import")
                 chkFileList = Directory.GetFiles(tmpSubDir, "*.txt")
                 fileListUC = chkFileList.Clone()

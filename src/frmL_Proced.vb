@@ -75,6 +75,8 @@ Public Class frmL_Proced
             Dim aAllFile As New System.IO.FileInfo(file)
 
             sbr1.Text = openFile.FileName
+        Else
+            Exit Sub
         End If
         Cursor.Current = Cursors.WaitCursor
         If Not IO.Directory.Exists(Application.StartupPath & "\Import") Then
@@ -96,6 +98,7 @@ Public Class frmL_Proced
 
 
             If Array.IndexOf(fileListUC, "ICD9_OP") = -1 Then
+                tmpSubDir = Application.StartupPath & "\Import" ' a zip with no subfolder leaves the walk's tmpSubDir unset
                 GetFilesRecursive(Application.StartupPath & "\Import")
                 chkFileList = Directory.GetFiles(tmpSubDir, "*.txt")
                 fileListUC = chkFileList.Clone

@@ -18,7 +18,9 @@ Public Module TestSupport
         clsDataAccess.G_DBPortServer = DbPort
         clsDataAccess.G_DBUserName = "fenteza"
         clsDataAccess.G_DBPassword = "fenteza"
-        ClsVariableShare.XmlConfigDbPath = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Config", "ConfigDB.xml")
+        ' The shipped settings file, with the test server's port.
+        ClsVariableShare.XmlConfigDbPath = Path.Combine(Path.GetTempPath(), "FENTEZA-ConfigDB.xml")
+        File.WriteAllText(ClsVariableShare.XmlConfigDbPath, File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Config", "ConfigDB.xml")).Replace("<Port>3306</Port>", "<Port>" & DbPort & "</Port>"))
         For Each r As DataRow In Query("SHOW TABLES").Rows
             If Not r(0).ToString().Equals("l_province", StringComparison.OrdinalIgnoreCase) Then Exec("TRUNCATE " & r(0).ToString())
         Next

@@ -1,0 +1,90 @@
+Imports ICSharpCode.SharpZipLib.Zip
+
+Public Class LookupTests
+    ' The forms unzip into Application.StartupPath\Import: in the test process the runner's folder.
+    Private ReadOnly importDir As String = Path.Combine(Application.StartupPath, "Import")
+
+    Public Sub New()
+        ResetDatabase()
+    End Sub
+
+    ''' <summary>Answers the form's OpenFileDialog as a user does: types the file's path and clicks Open.</summary>
+    Private Shared Function PickFile(ByVal file As String) As Action(Of Form)
+        Return Sub(d)
+                   d.Controls.OfType(Of ComboBox)().Single(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
+                   d.Controls.OfType(Of Button)().Single(Function(b) b.Text = "Open").PerformClick()
+               End Sub
+    End Function
+
+    Private Shared Function Texts(ByVal lv As ListView) As String
+        Return String.Join(" ", lv.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
+    End Function
+
+    ' Each form imports its file from a zip (dropping the header line where it deletes one),
+    ' lists the table and searches it.
+    <Theory>
+    <InlineData("frmL_Hospital", "l_hospitals", "HOSPITALS.txt", "PCUCODE|NAME|PROVINCE_ID|AMPUR_ID|TAMBON_ID|HOSP_TYPE" & vbCrLf & "04321|A|10|01|01|8" & vbCrLf & "04322|B|10|01|02|8" & vbCrLf, "B", "04322")>
+    <InlineData("frmL_Diag", "l_icd10", "ICD10_OP.txt", "CODE|DESC_R|WHO|10TM|10TMD|SEX|AGEMIN|AGEMAX|AGEDMIN|NOTE|SCORE_0|SCORE_1" & vbCrLf & "J00|Cold|Y|Y|N|0|0|200|0||1|1" & vbCrLf & "A09|Diarrhoea|Y|Y|N|0|0|200|0||1|1" & vbCrLf, "cold", "J00")>
+    <InlineData("frmL_Proced", "l_icd9", "ICD9_OP.txt", "NO|CODE|DESC_R|ICD10_ORI|OTHAI|ODATE" & vbCrLf & "1|9059|Suture|Y|N|20100101" & vbCrLf & "2|8703|Xray|Y|N|20100101" & vbCrLf, "8703", "8703")>
+    <InlineData("frmL_Drug", "l_drugs", "DRUGS.txt", "STD_CODE|TRADENAME|DRUGNAME|STRENGTH|UNIT|DGDSFNM|COMP" & vbCrLf & "101|Para|Paracetamol|500 mg|tab|TABLET|GPO" & vbCrLf & "102|Amox|Amoxicillin|250 mg|cap|CAPSULE|GPO" & vbCrLf, "Amox", "102")>
+    <InlineData("frmL_ErrorCode", "l_error_code", "ErrorCode.txt", "E01|No PID|Fill PID" & vbCrLf & "E02|No SEQ|Fill SEQ" & vbCrLf, "E02", "E02")>
+    Public Sub ImportListAndSearch(ByVal form As String, ByVal table As String, ByVal entry As String, ByVal lines As String, ByVal search As String, ByVal found As String)
+        Dim tmp As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Directory.CreateDirectory(tmp)
+        Dim zipFile As String = Path.Combine(tmp, "lookup.zip")
+        Using z As New ZipOutputStream(File.Create(zipFile))
+            z.PutNextEntry(New ZipEntry(entry))
+            Dim b As Byte() = System.Text.Encoding.Default.GetBytes(lines)
+            z.Write(b, 0, b.Length)
+        End Using
+        Dim existed As Boolean = Directory.Exists(importDir)
+        Dim f As Form = CType(Activator.CreateInstance(GetType(frmMain).Assembly.GetType("FENTEZA." & form)), Form)
+        Dim ctl = Function(name As String) f.Controls.Find(name, True).Single()
+        Try
+            Answering(Sub() f.Show())
+            Assert.Equal({"นำเข้าข้อมูลเสร็จเรียบร้อย จำนวน 2 รายการ"}, Answering(Sub() CType(ctl("cmdInput"), Button).PerformClick(), DialogResult.OK, PickFile(zipFile)))
+            Assert.Equal("2", Scalar("SELECT COUNT(*) FROM " & table))
+            Assert.Equal(2, CType(ctl("ListView1"), ListView).Items.Count)
+            Assert.Equal("จำนวนข้อมูล 2 รายการ", ctl("lblAmount").Text)
+            ctl("txtSearch").Text = search
+            Assert.Empty(Answering(Sub() CType(ctl("cmdSearch"), Button).PerformClick()))
+            Assert.Equal(found, Texts(CType(ctl("ListView1"), ListView)))
+        Finally
+            f.Close()
+            Directory.Delete(tmp, True)
+            If existed Then File.Delete(Path.Combine(importDir, entry)) Else Directory.Delete(importDir, True)
+        End Try
+    End Sub
+
+    ' Cancelling the file dialog leaves the table as it was.
+    <Theory>
+    <InlineData("frmL_Hospital", "l_hospitals")>
+    <InlineData("frmL_Diag", "l_icd10")>
+    <InlineData("frmL_Proced", "l_icd9")>
+    <InlineData("frmL_Drug", "l_drugs")>
+    <InlineData("frmL_ErrorCode", "l_error_code")>
+    Public Sub CancelledPickImportsNothing(ByVal form As String, ByVal table As String)
+        Exec("INSERT INTO " & table & " (FILENAME) VALUES ('')")
+        Dim f As Form = CType(Activator.CreateInstance(GetType(frmMain).Assembly.GetType("FENTEZA." & form)), Form)
+        Answering(Sub() f.Show())
+        Assert.Empty(Answering(Sub() CType(f.Controls.Find("cmdInput", True).Single(), Button).PerformClick(), DialogResult.OK, Sub(d) d.Controls.OfType(Of Button)().Single(Function(b) b.Text = "Cancel").PerformClick()))
+        Assert.Equal("1", Scalar("SELECT COUNT(*) FROM " & table))
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub ZipWithoutTheFileSaysWhichIsMissing()
+        Dim zipFile As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".zip")
+        Using z As New ZipOutputStream(File.Create(zipFile))
+            z.PutNextEntry(New ZipEntry("OTHER.txt"))
+        End Using
+        Dim existed As Boolean = Directory.Exists(importDir)
+        Dim f As New frmL_Drug
+        Answering(Sub() f.Show())
+        Dim shown = Answering(Sub() f.cmdInput.PerformClick(), DialogResult.OK, PickFile(zipFile))
+        f.Close()
+        File.Delete(zipFile)
+        If existed Then File.Delete(Path.Combine(importDir, "OTHER.txt")) Else Directory.Delete(importDir, True)
+        Assert.Equal({"ไฟล์ไม่ครบ ขาดไฟล์ DRUGS"}, shown)
+    End Sub
+End Class
