@@ -156,7 +156,7 @@ Public Class frmImportOP
             Next
 
             ' The folder name relative to the Import folder, used for the name match below.
-            test.Text = tmpSubDir.ToString.Replace(Application.StartupPath & "\Import\", "")
+            test.Text = tmpSubDir.ToString.Replace(Application.StartupPath & "\Import" & Path.DirectorySeparatorChar, "")
 
             ' The package must unpack into a folder named after the first 24 characters of the zip
             ' name. Any other name stops the import here, before anything is written to the

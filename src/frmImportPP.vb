@@ -135,7 +135,7 @@ Public Class frmImportPP
 
                     ' The hidden test box holds the extracted folder's name relative to the Import
                     ' folder, for comparison with the package name.
-                    test.Text = tmpSubDir.ToString.Replace(Application.StartupPath & "\Import\", "")
+                    test.Text = tmpSubDir.ToString.Replace(Application.StartupPath & "\Import" & Path.DirectorySeparatorChar, "")
 
                     ' The first 24 characters of the package name must equal the extracted folder
                     ' name. With the 28-character length rule, that leaves 4 characters for an
