@@ -67,7 +67,7 @@ Public Module TestSupport
                     If Not f.Modal OrElse Not seen.Add(f) Then Continue For
                     If f.GetType().Name = "MessageBoxForm" Then
                         texts.Add(CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)))
-                        Dim b As Button = f.Controls.OfType(Of Button)().FirstOrDefault(Function(x) x.DialogResult = answer)
+                        Dim b As Button = f.Controls.OfType(Of Button)().FirstOrDefault(Function(x) x.Text.Replace("&", "") = answer.ToString())
                         If b IsNot Nothing Then b.PerformClick() Else f.Close()
                     ElseIf onDialog IsNot Nothing Then
                         onDialog(f)

@@ -1,0 +1,129 @@
+Imports ICSharpCode.SharpZipLib.Zip
+
+''' <summary>
+''' The check of an 18-file batch (frmChk18): a batch imported through frmImport18zip, then checked
+''' with cmdCheck as a user does after clicking the batch in frmChk.
+''' </summary>
+Public Class Check18Tests
+    Public Sub New()
+        ResetDatabase()
+        Exec("INSERT INTO l_hospitals (PCUCODE, NAME) VALUES ('04321', 'TEST')")
+        Exec("INSERT INTO l_clinic (CLINIC_CODE) VALUES ('010')")
+        Exec("INSERT INTO l_icd10 (CODE, CHK_ICD, AGEDUSE) VALUES ('J00', 'N', 'N')")
+    End Sub
+
+    <Fact>
+    Public Sub CheckShowsCountsErrorsAndExplanation()
+        ' Person 2 is used by no file (PE9200); visit 2 lies before the date window (OP9205), so
+        ' its diagnosis has no valid visit (DX9200).
+        Exec("INSERT INTO l_error_code (CODE_ID, `EXPLAIN`, REMARK) VALUES ('OP9205', 'DATE_SERV out of range', 'fix the date')")
+        Dim id As String = ImportBatch({Person("1111111111111", "1"), Person("2222222222222", "2")},
+                                       {Service("1", "1", "20110315"), Service("1", "2", "20100915")},
+                                       {Diag("1", "1", "20110315"), Diag("1", "2", "20100915")}, {})
+        Dim f As frmChk18 = Checked(id)
+
+        Dim row = Function(name As String) f.ListView1.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = name).SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(s) s.Text).ToArray()
+        Assert.Equal({"PERSON", "2", "1", "50.00"}, row("PERSON"))
+        Assert.Equal({"SERVICE", "2", "1", "50.00"}, row("SERVICE"))
+        Assert.Equal({"DIAG", "2", "1", "50.00"}, row("DIAG"))
+        Assert.Equal({"PP", "0", "0", "100.00"}, row("PP"))
+        Assert.Equal("1,1,1", String.Join(",", Query("SELECT ERROR FROM m_upload WHERE TYPE = '1' AND FILENAME IN ('PERSON','SERVICE','DIAG') AND UPLOAD_ID = @p0 AND STATUS = '1'", id).Rows.Cast(Of DataRow)().Select(Function(r) r(0))))
+        Assert.Equal("1", Scalar("SELECT STATUS FROM m_files_upload WHERE ROWID = @p0", id))
+        Assert.Equal({"2:", "1:PE9200"}, Rows("M_PERSON"))
+        Assert.Equal({"2:", "1:OP9205"}, Rows("M_SERVICE"))
+        Assert.Equal({"2:", "1:DX9200"}, Rows("M_DIAG"))
+
+        f.ListView1.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = "SERVICE").Selected = True
+        Assert.Empty(Answering(Sub() Raise(f.ListView1, "OnClick")))
+        Assert.Equal(1, f.ListView2.Items.Count)
+        Assert.Equal("20100915", f.ListView2.Items(0).SubItems(10).Text)
+        Assert.Equal("OP9205", f.ListView2.Items(0).SubItems(2).Text)
+        Assert.Empty(Answering(Sub()
+                                   f.ListView2.Items(0).Selected = True
+                                   Raise(f.ListView2, "OnClick")
+                               End Sub))
+        Assert.Equal(1, f.ListView3.Items.Count)
+        Assert.Equal({"OP9205", "DATE_SERV out of range", "fix the date"}, f.ListView3.Items(0).SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(s) s.Text).ToArray())
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub DuplicatesFlagOnlyTheRightRecords()
+        ' Two groups of persons share a CID; person 5 has two PP groups, each a repeated
+        ' PCUCODE+PID+GRAVIDA, the second starting at a ROWID above its GRAVIDA.
+        Dim id As String = ImportBatch({Person("1111111111111", "1"), Person("1111111111111", "2"), Person("3333333333333", "3"), Person("3333333333333", "4"), Person("5555555555555", "5")},
+                                       {}, {}, {Pp("5", "2"), Pp("5", "2"), Pp("5", "1"), Pp("5", "1")})
+        Checked(id).Close()
+
+        ' Every person holding a duplicated CID is flagged (first group too); they are used by no
+        ' file either.
+        Assert.Equal({"1:PE9202,PE9200", "1:PE9202,PE9200", "1:PE9202,PE9200", "1:PE9202,PE9200", "2:"}, Rows("M_PERSON"))
+        ' Only the later record of each PP group is flagged. The PP duplicates run after
+        ' update_CODE_ID, so their code keeps its leading comma.
+        Assert.Equal({"2:", "1:,PP9299", "2:", "1:,PP9299"}, Rows("M_PP"))
+    End Sub
+
+    Private Shared Function Rows(ByVal table As String) As String()
+        Return Query("SELECT STATUS, CODE_ID FROM " & table & " ORDER BY ROWID").Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString() & ":" & r(1).ToString()).ToArray()
+    End Function
+
+    Private Shared Function Person(ByVal cid As String, ByVal pid As String) As String
+        Return String.Join("|", {"04321", cid, pid, "1", "MR", "A", "B", pid, "1", "19800101", "1", "1", "01", "01", "10", "1", "001", "099", "099", "1", "1", "1", "", "", "", "", "", "", "", "", "", "1", "20110301"})
+    End Function
+
+    Private Shared Function Service(ByVal pid As String, ByVal seq As String, ByVal dateServ As String) As String
+        Return String.Join("|", {"04321", pid, seq, dateServ, "1", "1", "1", "100.00", "UC", "", "04321", "0.00", "0", "", "0", "", "20110301", "01000", "1", "100.00"})
+    End Function
+
+    Private Shared Function Diag(ByVal pid As String, ByVal seq As String, ByVal dateServ As String) As String
+        Return String.Join("|", {"04321", pid, seq, dateServ, "1", "J00", "20110301", "01000"})
+    End Function
+
+    Private Shared Function Pp(ByVal pid As String, ByVal gravida As String) As String
+        Return String.Join("|", {"04321", pid, "", gravida, "20110301", "1", "04321", "1", "1", "3000", "", "", "20110305", "", "", "1", "20110310"})
+    End Function
+
+    ''' <summary>
+    ''' Writes the ten files into a zip and imports it with frmImport18zip; returns the batch id.
+    ''' </summary>
+    Private Shared Function ImportBatch(ByVal person() As String, ByVal service() As String, ByVal diag() As String, ByVal pp() As String) As String
+        Dim zip As String = Path.Combine(Path.GetTempPath(), "hc18-" & Guid.NewGuid().ToString("N") & ".zip")
+        Dim files As New Dictionary(Of String, String()) From {{"PERSON", person}, {"SERVICE", service}, {"DIAG", diag}, {"PP", pp}}
+        Using zs As New ZipOutputStream(File.Create(zip))
+            For Each name As String In {"PERSON", "SERVICE", "DIAG", "PROCED", "DRUG", "EPI", "ANC", "FP", "PP", "MCH"}
+                zs.PutNextEntry(New ZipEntry(name & ".txt"))
+                Dim b() As Byte = Text.Encoding.UTF8.GetBytes(If(files.ContainsKey(name), String.Join(vbLf, files(name)), ""))
+                zs.Write(b, 0, b.Length)
+            Next
+        End Using
+        Dim f As New frmImport18zip
+        Dim shown = Answering(Sub()
+                                  f.Show()
+                                  f.txtFilename.Text = Path.GetFileName(zip)
+                                  f.sbr1.Text = zip
+                                  f.cmdImport.PerformClick()
+                              End Sub)
+        f.Close()
+        File.Delete(zip)
+        Assert.Equal({"นำเข้าข้อมูลเสร็จเรียบร้อย"}, shown)
+        Return Scalar("SELECT ROWID FROM m_files_upload")
+    End Function
+
+    ''' <summary>
+    ''' Sets the batch as frmChk does when it is clicked, opens frmChk18 and presses its check button.
+    ''' </summary>
+    Private Shared Function Checked(ByVal id As String) As frmChk18
+        Dim b As DataRow = Query("SELECT UPLOAD_ID, STATUS, FILENAME_SEND, MIN(DATE_SEND) FROM m_upload WHERE UPLOAD_ID = @p0 GROUP BY UPLOAD_ID", id).Rows(0)
+        mdConfig.tmpFilenameSend = b(0).ToString()
+        mdConfig.tmpFileStatus = b(1).ToString()
+        mdConfig.tmpFilename_send = b(2).ToString()
+        mdConfig.tmpDate_send = b(3).ToString()
+        Dim f As New frmChk18
+        Assert.Empty(Answering(Sub()
+                                   f.Show()
+                                   Assert.True(f.cmdCheck.Enabled)
+                                   f.cmdCheck.PerformClick()
+                               End Sub))
+        Return f
+    End Function
+End Class
