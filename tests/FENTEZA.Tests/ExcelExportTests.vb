@@ -18,10 +18,7 @@ Public Class ExcelExportTests
                                   f.ListView1.Items(0).Selected = True
                                   Raise(f.ListView1, "OnClick")
                                   f.Button3.PerformClick()
-                              End Sub, , Sub(d)
-                                             d.Controls.OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle <> ComboBoxStyle.DropDownList).Text = csv
-                                             d.Controls.OfType(Of Button)().First(Function(b) b.Text = "Save").PerformClick()
-                                         End Sub)
+                              End Sub, , PickFile(csv))
         f.Close()
         Assert.Empty(shown)
         Dim bytes As Byte() = File.ReadAllBytes(csv)

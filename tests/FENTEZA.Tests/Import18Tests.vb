@@ -112,11 +112,7 @@ Public Class Import18Tests
                                   f.Show()
                                   f.cmdBrowse.PerformClick()
                                   f.cmdImport.PerformClick()
-                              End Sub, onDialog:=Sub(d)
-                                                     ' Mono's open-file dialog: type the path into its file name box, press Open.
-                                                     d.Controls.OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = zip
-                                                     CType(d.AcceptButton, Button).PerformClick()
-                                                 End Sub)
+                              End Sub, onDialog:=PickFile(zip))
         Assert.Equal(Path.GetFileName(zip), f.txtFilename.Text)
         Assert.Equal({"นำเข้าข้อมูลเสร็จเรียบร้อย"}, shown)
         Assert.Equal(Path.GetFileName(zip), Scalar("SELECT FILENAME FROM m_files_upload WHERE ROWID = 1"))

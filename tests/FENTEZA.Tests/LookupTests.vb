@@ -8,14 +8,6 @@ Public Class LookupTests
         ResetDatabase()
     End Sub
 
-    ''' <summary>Answers the form's OpenFileDialog as a user does: types the file's path and clicks Open.</summary>
-    Private Shared Function PickFile(ByVal file As String) As Action(Of Form)
-        Return Sub(d)
-                   d.Controls.OfType(Of ComboBox)().Single(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
-                   d.Controls.OfType(Of Button)().Single(Function(b) b.Text = "Open").PerformClick()
-               End Sub
-    End Function
-
     Private Shared Function Texts(ByVal lv As ListView) As String
         Return String.Join(" ", lv.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
     End Function

@@ -182,11 +182,7 @@ Public Class PackageTests
     ''' </summary>
     Private Function Import(ByVal f As Form, ByVal browseButton As Button, ByVal importButton As Button, ByVal zip As String) As List(Of String)
         Answering(Sub() f.Show())
-        Answering(Sub() browseButton.PerformClick(), onDialog:=
-            Sub(d)
-                d.Controls.OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = zip
-                d.Controls.OfType(Of Button)().First(Function(b) b.Text = "Open").PerformClick()
-            End Sub)
+        Answering(Sub() browseButton.PerformClick(), onDialog:=PickFile(zip))
         Return Answering(Sub() importButton.PerformClick())
     End Function
 

@@ -84,6 +84,17 @@ Public Module TestSupport
     End Function
 
     ''' <summary>
+    ''' Answers a file dialog (a modal form under Mono) as a user does: types the path into its
+    ''' file-name box and presses its Open or Save button.
+    ''' </summary>
+    Public Function PickFile(ByVal file As String) As Action(Of Form)
+        Return Sub(d)
+                   d.Controls.OfType(Of ComboBox)().First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
+                   CType(d.AcceptButton, Button).PerformClick()
+               End Sub
+    End Function
+
+    ''' <summary>
     ''' Raises a control's event as a user's action does, through its protected On... method
     ''' (e.g. "OnClick" of a ListView whose item the test has selected).
     ''' </summary>
