@@ -1,5 +1,3 @@
-Imports ICSharpCode.SharpZipLib.Zip
-
 ''' <summary>
 ''' The check of an 18-file batch (frmChk18): a batch imported through frmImport18zip, then checked
 ''' with cmdCheck as a user does after clicking the batch in frmChk.
@@ -89,13 +87,7 @@ Public Class Check18Tests
     Private Shared Function ImportBatch(ByVal person() As String, ByVal service() As String, ByVal diag() As String, ByVal pp() As String) As String
         Dim zip As String = Path.Combine(Path.GetTempPath(), "hc18-" & Guid.NewGuid().ToString("N") & ".zip")
         Dim files As New Dictionary(Of String, String()) From {{"PERSON", person}, {"SERVICE", service}, {"DIAG", diag}, {"PP", pp}}
-        Using zs As New ZipOutputStream(File.Create(zip))
-            For Each name As String In {"PERSON", "SERVICE", "DIAG", "PROCED", "DRUG", "EPI", "ANC", "FP", "PP", "MCH"}
-                zs.PutNextEntry(New ZipEntry(name & ".txt"))
-                Dim b() As Byte = Text.Encoding.UTF8.GetBytes(If(files.ContainsKey(name), String.Join(vbLf, files(name)), ""))
-                zs.Write(b, 0, b.Length)
-            Next
-        End Using
+        WriteZip(zip, {"PERSON", "SERVICE", "DIAG", "PROCED", "DRUG", "EPI", "ANC", "FP", "PP", "MCH"}.SelectMany(Function(name) {name & ".txt", If(files.ContainsKey(name), String.Join(vbLf, files(name)), "")}).ToArray())
         Dim f As New frmImport18zip
         Dim shown = Answering(Sub()
                                   f.Show()

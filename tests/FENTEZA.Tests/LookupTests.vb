@@ -1,5 +1,3 @@
-Imports ICSharpCode.SharpZipLib.Zip
-
 Public Class LookupTests
     ' The forms unzip into Application.StartupPath\Import: in the test process the runner's folder.
     Private ReadOnly importDir As String = Path.Combine(Application.StartupPath, "Import")
@@ -24,11 +22,7 @@ Public Class LookupTests
         Dim tmp As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         Directory.CreateDirectory(tmp)
         Dim zipFile As String = Path.Combine(tmp, "lookup.zip")
-        Using z As New ZipOutputStream(File.Create(zipFile))
-            z.PutNextEntry(New ZipEntry(entry))
-            Dim b As Byte() = System.Text.Encoding.Default.GetBytes(lines)
-            z.Write(b, 0, b.Length)
-        End Using
+        WriteZip(zipFile, entry, lines)
         Dim existed As Boolean = Directory.Exists(importDir)
         Dim f As Form = CType(Activator.CreateInstance(GetType(frmMain).Assembly.GetType("FENTEZA." & form)), Form)
         Dim ctl = Function(name As String) f.Controls.Find(name, True).Single()
@@ -67,9 +61,7 @@ Public Class LookupTests
     <Fact>
     Public Sub ZipWithoutTheFileSaysWhichIsMissing()
         Dim zipFile As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".zip")
-        Using z As New ZipOutputStream(File.Create(zipFile))
-            z.PutNextEntry(New ZipEntry("OTHER.txt"))
-        End Using
+        WriteZip(zipFile, "OTHER.txt", "")
         Dim existed As Boolean = Directory.Exists(importDir)
         Dim f As New frmL_Drug
         Answering(Sub() f.Show())

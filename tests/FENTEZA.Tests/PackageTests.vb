@@ -1,5 +1,3 @@
-Imports ICSharpCode.SharpZipLib.Zip
-
 ''' <summary>
 ''' OP and PP packages: import (frmImportOP, frmImportPP) and check (frmChk -> frmChkOP, frmChkPP).
 ''' The text files fill the M_ tables by column position, so each line below is written in the
@@ -166,13 +164,7 @@ Public Class PackageTests
         Directory.CreateDirectory(dir)
         Dim folder As String = prefix & "043212011011500000" & "001"
         Dim zip As String = Path.Combine(dir, folder & ".zip")
-        Using s As New ZipOutputStream(File.Create(zip))
-            For i As Integer = 0 To nameText.Length - 1 Step 2
-                s.PutNextEntry(New ZipEntry(folder & "/" & nameText(i) & ".txt"))
-                Dim b() As Byte = Text.Encoding.UTF8.GetBytes(nameText(i + 1) & vbLf)
-                s.Write(b, 0, b.Length)
-            Next
-        End Using
+        WriteZip(zip, nameText.Select(Function(t, i) If(i Mod 2 = 0, folder & "/" & t & ".txt", t & vbLf)).ToArray())
         Return zip
     End Function
 

@@ -84,6 +84,19 @@ Public Module TestSupport
     End Function
 
     ''' <summary>
+    ''' Writes a zip of the given entries: pairs of entry name and UTF-8 text.
+    ''' </summary>
+    Public Sub WriteZip(ByVal zip As String, ByVal ParamArray nameText() As String)
+        Using z As New ICSharpCode.SharpZipLib.Zip.ZipOutputStream(File.Create(zip))
+            For i As Integer = 0 To nameText.Length - 1 Step 2
+                z.PutNextEntry(New ICSharpCode.SharpZipLib.Zip.ZipEntry(nameText(i)))
+                Dim b() As Byte = Text.Encoding.UTF8.GetBytes(nameText(i + 1))
+                z.Write(b, 0, b.Length)
+            Next
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' Answers a file dialog (a modal form under Mono) as a user does: types the path into its
     ''' file-name box and presses its Open or Save button.
     ''' </summary>
