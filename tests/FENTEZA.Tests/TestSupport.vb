@@ -55,9 +55,9 @@ Public Module TestSupport
     ''' <summary>
     ''' Runs an action on this thread and answers each message box it shows with the given button
     ''' (or closes it); returns the texts of the boxes in the order shown. Any other modal form the
-    ''' action opens is handed once to onDialog, which must close it.
+    ''' action opens is handed once to onDialog, which must close it. The boxes' titles go to titles if given.
     ''' </summary>
-    Public Function Answering(ByVal action As Action, Optional ByVal answer As DialogResult = DialogResult.OK, Optional ByVal onDialog As Action(Of Form) = Nothing) As List(Of String)
+    Public Function Answering(ByVal action As Action, Optional ByVal answer As DialogResult = DialogResult.OK, Optional ByVal onDialog As Action(Of Form) = Nothing, Optional ByVal titles As List(Of String) = Nothing) As List(Of String)
         Dim texts As New List(Of String)
         Dim seen As New HashSet(Of Form)
         Dim timer As New Timer With {.Interval = 50}
@@ -67,6 +67,7 @@ Public Module TestSupport
                     If Not f.Modal OrElse Not seen.Add(f) Then Continue For
                     If f.GetType().Name = "MessageBoxForm" Then
                         texts.Add(CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)))
+                        If titles IsNot Nothing Then titles.Add(f.Text)
                         Dim b As Button = f.Controls.OfType(Of Button)().FirstOrDefault(Function(x) x.Text.Replace("&", "") = answer.ToString())
                         If b IsNot Nothing Then b.PerformClick() Else f.Close()
                     ElseIf onDialog IsNot Nothing Then
