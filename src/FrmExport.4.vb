@@ -175,7 +175,7 @@ Partial Public Class frmExport
 
         ' M_PERSON duplicates are handled before either PERSON.txt is written, so both person
         ' files see the result.
-        DupAction()
+        If Not DupAction() Then Exit Sub
 
         Path = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_OP + "\PERSON.txt"
         Path2 = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_OP + "\SERVICE.txt"
@@ -191,20 +191,22 @@ Partial Public Class frmExport
 
         ' PERSON, SERVICE and DIAG are written on every run that passes the check above, whatever
         ' CheckService holds.
-        Exp_Person(Path)
-        Exp_Service(Path2)
+        ' A file whose writing failed has been reported; the export stops there, before anything
+        ' is marked sent or zipped.
+        If Not Exp_Person(Path) Then Exit Sub
+        If Not Exp_Service(Path2) Then Exit Sub
 
-        Exp_Diag(Path3)
-        If CheckProced = True Then Exp_Proced(Path4)
-        If CheckDrug = True Then Exp_Drug(Path5)
+        If Not Exp_Diag(Path3) Then Exit Sub
+        If CheckProced = True AndAlso Not Exp_Proced(Path4) Then Exit Sub
+        If CheckDrug = True AndAlso Not Exp_Drug(Path5) Then Exit Sub
 
-        If CheckEpi = True Then Exp_Epi(Path6)
-        If CheckAnc = True Then Exp_Anc(Path7)
-        If CheckFp = True Then Exp_Fp(Path8)
-        If CheckMch = True Then Exp_Mch(Path9)
-        If CheckPP = True Then Exp_Pp(Path10)
+        If CheckEpi = True AndAlso Not Exp_Epi(Path6) Then Exit Sub
+        If CheckAnc = True AndAlso Not Exp_Anc(Path7) Then Exit Sub
+        If CheckFp = True AndAlso Not Exp_Fp(Path8) Then Exit Sub
+        If CheckMch = True AndAlso Not Exp_Mch(Path9) Then Exit Sub
+        If CheckPP = True AndAlso Not Exp_Pp(Path10) Then Exit Sub
         ' The prevention folder gets its own PERSON.txt whenever any prevention file is written.
-        If CheckEpi = True Or CheckAnc = True Or CheckFp = True Or CheckPP = True Or CheckMch = True Then Exp_Person_pp(Path11)
+        If (CheckEpi = True Or CheckAnc = True Or CheckFp = True Or CheckPP = True Or CheckMch = True) AndAlso Not Exp_Person_pp(Path11) Then Exit Sub
         ' Every table is marked here, even one whose Check flag was false. This happens only after
         ' all text files are written.
         ClsBusinessEntity.Lc_BusinessEntity.update2to3("M_SERVICE")
@@ -281,8 +283,9 @@ Partial Public Class frmExport
             Zip1.CloseArchive()
 
         Catch ex As ComponentAce.Compression.Archiver.ArchiverException
-            Console.WriteLine("Message: {0} Error code: {1}", ex.Message, ex.ErrorCode)
-            Console.ReadLine()
+            ' The unzipped folders are kept: they are the only copy of the files.
+            MessageBox.Show(ex.Message, "Error002", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Exit Sub
         End Try
         ' The FPP_ folder exists only when a prevention flag was set, so the FPP zip is made only
         ' then.
@@ -295,13 +298,13 @@ Partial Public Class frmExport
                 Zip1.CloseArchive()
 
             Catch ex As ComponentAce.Compression.Archiver.ArchiverException
-                Console.WriteLine("Message: {0} Error code: {1}", ex.Message, ex.ErrorCode)
-                Console.ReadLine()
+                MessageBox.Show(ex.Message, "Error002", MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
             End Try
             Directory.Delete(Application.StartupPath + "\" + "Export" + "\" + tmpFolder + "\" + FileName_PP, True)
         End If
-        ' This also runs after an ArchiverException has been caught. The timestamp folder then
-        ' holds only the zip files.
+        ' Reached only when both zips were written. The timestamp folder then holds only the zip
+        ' files.
         Directory.Delete(Application.StartupPath + "\" + "Export" + "\" + tmpFolder + "\" + FileName_OP, True)
 
         Dim Proc As Process
@@ -320,7 +323,7 @@ Partial Public Class frmExport
     ''' <summary>
     ''' Looks up duplicate PCUCODE and PID pairs in M_PERSON and passes each one to updateDup3.
     ''' </summary>
-    Private Sub DupAction()
+    Private Function DupAction() As Boolean
         Try
 
             Dim ds As DataSet
@@ -338,11 +341,13 @@ Partial Public Class frmExport
                     filter = "PCUCODE = '" + ds.Tables(0).Rows(tmpI)("PCUCODE").ToString + "' AND PID = '" + _
                             ds.Tables(0).Rows(tmpI)("PID").ToString + "'"
                     rowId = ds.Tables(0).Rows(tmpI)("ROWID").ToString
-                    ClsBusinessEntity.Lc_BusinessEntity.updateDup3("M_PERSON", filter, rowId)
+                    If Not ClsBusinessEntity.Lc_BusinessEntity.updateDup3("M_PERSON", filter, rowId) Then Exit Function
                 Next
             End If
+            DupAction = True
         Catch Exp As Exception
+            MessageBox.Show(Exp.Message, "Error002", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
-    End Sub
+    End Function
 
 End Class

@@ -20,8 +20,8 @@ Partial Public Class frmExport
         ' Starts as a detached item so lvi is never Nothing when the shading test runs, even
         ' before any branch has matched.
         Dim lvi As New ListViewItem
-        ' The wait cursor stays on while rows are added and is set back to the default after the
-        ' loop completes.
+        ' The wait cursor stays on while rows are added and is set back to the default when the
+        ' fill ends, after an error too.
         Cursor.Current = Cursors.WaitCursor
         Try
             ' Clearing first makes the new rows start at index 0, which the alternating shading
@@ -417,13 +417,14 @@ Partial Public Class frmExport
                 End If
             Next
 
-            lstOp2.EndUpdate()
         Catch ex As Exception
             ' The error text is shown under the caption "Error002" and the method leaves without
             ' filling the remaining rows.
             MessageBox.Show(ex.Message, "Error002", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
+        Finally
+            lstOp2.EndUpdate()
+            Cursor.Current = Cursors.Default
         End Try
-        Cursor.Current = Cursors.Default
     End Sub
 End Class

@@ -15,7 +15,7 @@ Partial Public Class frmExport
     ''' Writes exported M_PERSON rows to Path: one header line, then one pipe-delimited line per
     ''' row.
     ''' </summary>
-    Private Sub Exp_Person(ByVal Path As String)
+    Private Function Exp_Person(ByVal Path As String) As Boolean
 
         Dim Str As String = ""
 
@@ -101,10 +101,11 @@ Partial Public Class frmExport
                 Str = ""
                 sw.WriteLine()
             Next
+            Exp_Person = True
         Catch ex As Exception
-            ' A failure is only written to the console, and the caller gets no exception. The file
+            ' A failure is shown and False is returned, so the caller stops the export. The file
             ' keeps the header plus any rows written before the failure.
-            Console.Write("ERROR: " & ex.Message)
+            MessageBox.Show(ex.Message, "Error002", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             sw.Close()
             sw.Dispose()
@@ -113,9 +114,9 @@ Partial Public Class frmExport
             dt.Dispose()
         End Try
 
-    End Sub
+    End Function
     '-------------- service----------------------------------------------
-    Private Sub Exp_Service(ByVal Path As String)
+    Private Function Exp_Service(ByVal Path As String) As Boolean
 
         ' Same layout as Exp_Person: a header from these columns, then every M_SERVICE row with
         ' STATUS '2'.
@@ -172,17 +173,18 @@ Partial Public Class frmExport
                 Str = ""
                 sw.WriteLine()
             Next
+            Exp_Service = True
         Catch ex As Exception
-            Console.Write("ERROR: " & ex.Message)
+            MessageBox.Show(ex.Message, "Error002", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             sw.Close()
             sw.Dispose()
             dt.Dispose()
         End Try
 
-    End Sub
+    End Function
     '----------------------diag-----------------------
-    Private Sub Exp_Diag(ByVal Path As String)
+    Private Function Exp_Diag(ByVal Path As String) As Boolean
 
         ' Exports M_DIAG rows with STATUS '2'. Only the diagnosis row's own STATUS is checked.
         Dim Str As String = ""
@@ -224,17 +226,18 @@ Partial Public Class frmExport
                 Str = ""
                 sw.WriteLine()
             Next
+            Exp_Diag = True
         Catch ex As Exception
-            Console.Write("ERROR: " & ex.Message)
+            MessageBox.Show(ex.Message, "Error002", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             sw.Close()
             sw.Dispose()
             dt.Dispose()
         End Try
 
-    End Sub
+    End Function
     '--------------------proced-----------------------------------------------------
-    Private Sub Exp_Proced(ByVal Path As String)
+    Private Function Exp_Proced(ByVal Path As String) As Boolean
 
         ' Exports M_PROCED rows with STATUS '2', header first.
         Dim Str As String = ""
@@ -276,17 +279,18 @@ Partial Public Class frmExport
                 Str = ""
                 sw.WriteLine()
             Next
+            Exp_Proced = True
         Catch ex As Exception
-            Console.Write("ERROR: " & ex.Message)
+            MessageBox.Show(ex.Message, "Error002", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             sw.Close()
             sw.Dispose()
             dt.Dispose()
         End Try
 
-    End Sub
+    End Function
     '---------------------drug-----------------------
-    Private Sub Exp_Drug(ByVal Path As String)
+    Private Function Exp_Drug(ByVal Path As String) As Boolean
 
         ' Exports M_DRUG rows with STATUS '2', header first.
         Dim Str As String = ""
@@ -334,17 +338,18 @@ Partial Public Class frmExport
                 Str = ""
                 sw.WriteLine()
             Next
+            Exp_Drug = True
         Catch ex As Exception
-            Console.Write("ERROR: " & ex.Message)
+            MessageBox.Show(ex.Message, "Error002", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             sw.Close()
             sw.Dispose()
             dt.Dispose()
         End Try
 
-    End Sub
+    End Function
     '------------epi------------------------
-    Private Sub Exp_Epi(ByVal Path As String)
+    Private Function Exp_Epi(ByVal Path As String) As Boolean
 
         ' Exports M_EPI rows with STATUS '2', header first.
         Dim Str As String = ""
@@ -386,17 +391,18 @@ Partial Public Class frmExport
                 Str = ""
                 sw.WriteLine()
             Next
+            Exp_Epi = True
         Catch ex As Exception
-            Console.Write("ERROR: " & ex.Message)
+            MessageBox.Show(ex.Message, "Error002", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             sw.Close()
             sw.Dispose()
             dt.Dispose()
         End Try
 
-    End Sub
+    End Function
     '--------------------anc-----------------------------------------------------
-    Private Sub Exp_Anc(ByVal Path As String)
+    Private Function Exp_Anc(ByVal Path As String) As Boolean
 
         ' Exports M_ANC rows with STATUS '2', header first.
         Dim Str As String = ""
@@ -442,17 +448,18 @@ Partial Public Class frmExport
                 Str = ""
                 sw.WriteLine()
             Next
+            Exp_Anc = True
         Catch ex As Exception
-            Console.Write("ERROR: " & ex.Message)
+            MessageBox.Show(ex.Message, "Error002", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             sw.Close()
             sw.Dispose()
             dt.Dispose()
         End Try
 
-    End Sub
+    End Function
     '---------------------fp------------------------------------------------
-    Private Sub Exp_Fp(ByVal Path As String)
+    Private Function Exp_Fp(ByVal Path As String) As Boolean
 
         ' Exports M_FP rows with STATUS '2', header first.
         Dim Str As String = ""
@@ -496,17 +503,18 @@ Partial Public Class frmExport
                 Str = ""
                 sw.WriteLine()
             Next
+            Exp_Fp = True
         Catch ex As Exception
-            Console.Write("ERROR: " & ex.Message)
+            MessageBox.Show(ex.Message, "Error002", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             sw.Close()
             sw.Dispose()
             dt.Dispose()
         End Try
 
-    End Sub
+    End Function
     '-----------------------mch--------------------------------------------
-    Private Sub Exp_Mch(ByVal Path As String)
+    Private Function Exp_Mch(ByVal Path As String) As Boolean
 
         ' Exports M_MCH rows with STATUS '2'. Unlike the visit files, these rows carry PID and
         ' GRAVIDA but no SEQ or DATE_SERV.
@@ -570,14 +578,15 @@ Partial Public Class frmExport
                 Str = ""
                 sw.WriteLine()
             Next
+            Exp_Mch = True
         Catch ex As Exception
-            Console.Write("ERROR: " & ex.Message)
+            MessageBox.Show(ex.Message, "Error002", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             sw.Close()
             sw.Dispose()
             dt.Dispose()
         End Try
 
-    End Sub
+    End Function
 
 End Class

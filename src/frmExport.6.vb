@@ -9,7 +9,7 @@ Partial Public Class frmExport
     '=============ระบบการดูแลหลังคลอด (PUERPERAL)=========
     '=========================================
 
-    Private Sub Exp_Pp(ByVal Path As String)
+    Private Function Exp_Pp(ByVal Path As String) As Boolean
         ' False overwrites an existing file, and text is written in the system's default ANSI code
         ' page.
         Dim s As New StreamWriter(Path, False, System.Text.Encoding.Default)
@@ -63,21 +63,22 @@ Partial Public Class frmExport
                     s.WriteLine()
                 Next
             End With
+            Exp_Pp = True
 
 
         Catch ex As Exception
-            ' A failure is only written to the console, so the caller is not told and the file may
+            ' A failure is shown and False is returned, so the caller stops the export. The file may
             ' hold just the header or part of the rows.
-            Console.Write("ERROR: " & ex.Message)
+            MessageBox.Show(ex.Message, "Error002", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             ' Runs on success and failure alike, so the file is flushed and released either way.
             s.Close()
             s.Dispose()
             dt.Dispose()
         End Try
-    End Sub
+    End Function
 
-    Private Sub Exp_Person_pp(ByVal Path As String)
+    Private Function Exp_Person_pp(ByVal Path As String) As Boolean
         Dim s As New StreamWriter(Path, False, System.Text.Encoding.Default)
         Dim ds As New DataSet
         Dim dt As New DataTable
@@ -144,15 +145,16 @@ Partial Public Class frmExport
                     s.WriteLine()
                 Next
             End With
+            Exp_Person_pp = True
 
 
         Catch ex As Exception
-            Console.Write("ERROR: " & ex.Message)
+            MessageBox.Show(ex.Message, "Error002", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             s.Close()
             s.Dispose()
             dt.Dispose()
         End Try
-    End Sub
+    End Function
 
 End Class

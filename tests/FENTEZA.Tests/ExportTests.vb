@@ -61,11 +61,53 @@ Public Class ExportTests
             Assert.Equal("EPI=0 ANC=0 FP=0 MCH=0 PP=0", Counts(f.lsvPP))
         Finally
             f.Close()
-            For Each d As String In If(Directory.Exists(exportDir), Directory.GetDirectories(exportDir).Except(before), New String() {})
-                Directory.Delete(d, True)
-            Next
-            If before.Length = 0 AndAlso Directory.Exists(exportDir) Then Directory.Delete(exportDir, True)
+            DeleteNewFolders(before)
         End Try
+    End Sub
+
+    Private Sub DeleteNewFolders(ByVal before As String())
+        For Each d As String In If(Directory.Exists(exportDir), Directory.GetDirectories(exportDir).Except(before), New String() {})
+            Directory.Delete(d, True)
+        Next
+        If before.Length = 0 AndAlso Directory.Exists(exportDir) Then Directory.Delete(exportDir, True)
+    End Sub
+
+    ' A query that fails in the duplicate pass (ROWID) or in writing PERSON.txt (VHID) is shown,
+    ' and the export stops: nothing is zipped or marked sent.
+    <Theory>
+    <InlineData("ROWID")>
+    <InlineData("VHID")>
+    Public Sub ExportStopsAndTellsWhenAQueryFails(ByVal column As String)
+        Exec("INSERT INTO m_person (ROWID, PCUCODE, CID, PID, NAME, LNAME, SEX, BIRTH, FILENAME, STATUS) VALUES (1, '04321', '1100100000001', '7', 'A', 'B', '1', '19800101', 'F1', '2')")
+        Exec("INSERT INTO m_service (ROWID, PCUCODE, PID, SEQ, DATE_SERV, CLINIC, FILENAME, STATUS) VALUES (1, '04321', '7', '100', '20110115', '00100', 'F1', '2')")
+        Dim before As String() = If(Directory.Exists(exportDir), Directory.GetDirectories(exportDir), New String() {})
+        mdConfig.tmpHcode_Send = "04321"
+        Dim f As New frmExport
+        Exec("ALTER TABLE m_person RENAME COLUMN " & column & " TO " & column & "_X")
+        Try
+            Answering(Sub() f.Show())
+            Dim titles As New List(Of String)
+            Answering(Sub() f.cmdExportOP.PerformClick(), titles:=titles)
+            Assert.Equal({"Error002"}, titles)
+            Assert.Empty(Directory.GetFiles(Directory.GetDirectories(exportDir).Except(before).Single(), "*.zip"))
+            Assert.Equal("2 2", Scalar("SELECT CONCAT_WS(' ', (SELECT STATUS FROM m_person), (SELECT STATUS FROM m_service))"))
+        Finally
+            Exec("ALTER TABLE m_person RENAME COLUMN " & column & "_X TO " & column)
+            f.Close()
+            DeleteNewFolders(before)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub BrowsingARowWithAnEmptyFieldResetsTheCursor()
+        ' MSTATUS is left NULL: the fill stops on it with a message.
+        Exec("INSERT INTO m_person (ROWID, PCUCODE, CID, PID, NAME, LNAME, SEX, BIRTH, FILENAME, STATUS) VALUES (1, '04321', '1100100000001', '7', 'A', 'B', '1', '19800101', 'F1', '2')")
+        Dim f As New frmExport
+        Answering(Sub() f.Show())
+        f.lstOp1.Items(0).Selected = True
+        Assert.Single(Answering(Sub() Raise(f.lstOp1, "OnClick")))
+        Assert.Same(Cursors.Default, Cursor.Current)
+        f.Close()
     End Sub
 
     <Fact>
