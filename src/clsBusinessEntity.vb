@@ -236,7 +236,7 @@ Public Class clsBusinessEntity
         End Try
     End Function
 
-    Private Function CommExecuteTrans(ByVal SqlStr As String) As Boolean
+    Private Function CommExecuteTrans(ByVal SqlStr As String, Optional ByVal params() As MySqlParameter = Nothing) As Boolean
 
         CommExecuteTrans = False
 
@@ -255,6 +255,7 @@ Public Class clsBusinessEntity
                 .CommandText = SqlStr
                 .CommandType = CommandType.Text
                 .Connection = clsDataAccess.G_ConnMDB_MySql
+                If params IsNot Nothing Then .Parameters.AddRange(params)
                 .ExecuteNonQuery()
             End With
             'Command SQL
@@ -591,7 +592,7 @@ Public Class clsBusinessEntity
             MsgBox(ex.Message)
         End Try
     End Function
-    Public Function updateDup2(ByVal strTable As String, ByVal strField As String, ByVal strField2 As String, ByVal strErrCode As String, ByVal strFile As String) As Boolean
+    Public Function updateDup2(ByVal strTable As String, ByVal strField As String, ByVal strField2 As String, ByVal strErrCode As String, ByVal strFile As String, Optional ByVal params() As MySqlParameter = Nothing) As Boolean
         updateDup2 = False
         Try
             Lc_sb = New Text.StringBuilder
@@ -601,7 +602,7 @@ Public Class clsBusinessEntity
 
             Lc_SQL = Lc_sb.ToString()
 
-            If Not CommExecuteTrans(Lc_SQL) Then Exit Function
+            If Not CommExecuteTrans(Lc_SQL, params) Then Exit Function
 
             updateDup2 = True
         Catch ex As Exception
@@ -626,7 +627,7 @@ Public Class clsBusinessEntity
         End Try
     End Function
 
-    Public Function updateDup_2(ByVal strTable As String, ByVal strField As String, ByVal strField2 As String, ByVal strErrCode As String, ByVal strFile As String) As Boolean
+    Public Function updateDup_2(ByVal strTable As String, ByVal strField As String, ByVal strField2 As String, ByVal strErrCode As String, ByVal strFile As String, Optional ByVal params() As MySqlParameter = Nothing) As Boolean
         updateDup_2 = False
         Try
             Lc_sb = New Text.StringBuilder
@@ -636,7 +637,7 @@ Public Class clsBusinessEntity
 
             Lc_SQL = Lc_sb.ToString()
 
-            If Not CommExecuteTrans(Lc_SQL) Then Exit Function
+            If Not CommExecuteTrans(Lc_SQL, params) Then Exit Function
 
             updateDup_2 = True
         Catch ex As Exception

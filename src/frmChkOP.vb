@@ -305,36 +305,38 @@ Public Class frmChkOP
                 For i = 0 To ds.Tables(0).Rows.Count - 1
                     If strFile = "DIAG" Then
 
-                        strPrimaryKey = "PCUCODE = '" + ds.Tables(0).Rows(i).Item("PCUCODE").ToString + "' AND PID = '" + ds.Tables(0).Rows(i).Item("PID").ToString + _
-                        "' AND SEQ = '" + ds.Tables(0).Rows(i).Item("SEQ").ToString + "' AND DATE_SERV = '" + ds.Tables(0).Rows(i).Item("DATE_SERV").ToString + _
-                        "' AND DIAGCODE = '" + ds.Tables(0).Rows(i).Item("DIAGCODE").ToString + "' AND CLINIC = '" + ds.Tables(0).Rows(i).Item("CLINIC").ToString + "'"
+                        strPrimaryKey = "PCUCODE = @PCUCODE AND PID = @PID" + _
+                        " AND SEQ = @SEQ AND DATE_SERV = @DATE_SERV" + _
+                        " AND DIAGCODE = @DIAGCODE AND CLINIC = @CLINIC"
                         strRowID = ds.Tables(0).Rows(i).Item("ROWID").ToString
 
-                        Lc_BusinessEntity.updateDup2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend)
+                        Lc_BusinessEntity.updateDup2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend, DupParams(ds.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "SERVICE" Then
-                        strPrimaryKey = "PCUCODE = '" + ds.Tables(0).Rows(i).Item("PCUCODE").ToString + "' AND PID = '" + ds.Tables(0).Rows(i).Item("PID").ToString + _
-                        "' AND SEQ = '" + ds.Tables(0).Rows(i).Item("SEQ").ToString + "' AND DATE_SERV = '" + ds.Tables(0).Rows(i).Item("DATE_SERV").ToString + _
-                         "' AND CLINIC = '" + ds.Tables(0).Rows(i).Item("CLINIC").ToString + "'"
+                        strPrimaryKey = "PCUCODE = @PCUCODE AND PID = @PID" + _
+                        " AND SEQ = @SEQ AND DATE_SERV = @DATE_SERV" + _
+                        " AND CLINIC = @CLINIC"
                         strRowID = ds.Tables(0).Rows(i).Item("ROWID").ToString
-                        Lc_BusinessEntity.updateDup2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend)
+                        Lc_BusinessEntity.updateDup2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend, DupParams(ds.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "PROCED" Then
-                        strPrimaryKey = "PCUCODE = '" + ds.Tables(0).Rows(i).Item("PCUCODE").ToString + "' AND PID = '" + ds.Tables(0).Rows(i).Item("PID").ToString + _
-                        "' AND SEQ = '" + ds.Tables(0).Rows(i).Item("SEQ").ToString + "' AND DATE_SERV = '" + ds.Tables(0).Rows(i).Item("DATE_SERV").ToString + "' AND PROCED = '" + ds.Tables(0).Rows(i).Item("PROCED").ToString + "' AND CLINIC = '" + ds.Tables(0).Rows(i).Item("CLINIC").ToString + "'"
+                        strPrimaryKey = "PCUCODE = @PCUCODE AND PID = @PID" + _
+                        " AND SEQ = @SEQ AND DATE_SERV = @DATE_SERV" + _
+                        " AND PROCED = @PROCED AND CLINIC = @CLINIC"
                         strRowID = ds.Tables(0).Rows(i).Item("ROWID").ToString
-                        Lc_BusinessEntity.updateDup2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend)
+                        Lc_BusinessEntity.updateDup2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend, DupParams(ds.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "DRUG" Then
-                        strPrimaryKey = "PCUCODE = '" + ds.Tables(0).Rows(i).Item("PCUCODE").ToString + "' AND PID = '" + ds.Tables(0).Rows(i).Item("PID").ToString + _
-                        "' AND SEQ = '" + ds.Tables(0).Rows(i).Item("SEQ").ToString + "' AND DATE_SERV = '" + ds.Tables(0).Rows(i).Item("DATE_SERV").ToString + _
-                        "' AND DIDSTD = '" + ds.Tables(0).Rows(i).Item("DIDSTD").ToString + "' AND CLINIC = '" + ds.Tables(0).Rows(i).Item("CLINIC").ToString + "'"
+                        strPrimaryKey = "PCUCODE = @PCUCODE AND PID = @PID" + _
+                        " AND SEQ = @SEQ AND DATE_SERV = @DATE_SERV" + _
+                        " AND DIDSTD = @DIDSTD AND CLINIC = @CLINIC"
                         strRowID = ds.Tables(0).Rows(i).Item("ROWID").ToString
-                        Lc_BusinessEntity.updateDup2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend)
+                        Lc_BusinessEntity.updateDup2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend, DupParams(ds.Tables(0).Rows(i), strField))
                     End If
                 Next
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "Error002", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -352,38 +354,44 @@ Public Class frmChkOP
                 For i = 0 To ds.Tables(0).Rows.Count - 1
                     If strFile = "DIAG" Then
 
-                        strPrimaryKey = "PCUCODE = '" + ds.Tables(0).Rows(i).Item("PCUCODE").ToString + "' AND PID = '" + ds.Tables(0).Rows(i).Item("PID").ToString + _
-                        "' AND SEQ = '" + ds.Tables(0).Rows(i).Item("SEQ").ToString + "' AND DATE_SERV = '" + ds.Tables(0).Rows(i).Item("DATE_SERV").ToString + _
-                        "' AND DIAGCODE = '" + ds.Tables(0).Rows(i).Item("DIAGCODE").ToString + "' AND CLINIC = '" + ds.Tables(0).Rows(i).Item("CLINIC").ToString + "'"
+                        strPrimaryKey = "PCUCODE = @PCUCODE AND PID = @PID" + _
+                        " AND SEQ = @SEQ AND DATE_SERV = @DATE_SERV" + _
+                        " AND DIAGCODE = @DIAGCODE AND CLINIC = @CLINIC"
                         strRowID = ds.Tables(0).Rows(i).Item("ROWID").ToString
-                        Lc_BusinessEntity.updateDup_2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend)
+                        Lc_BusinessEntity.updateDup_2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend, DupParams(ds.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "SERVICE" Then
-                        strPrimaryKey = "PCUCODE = '" + ds.Tables(0).Rows(i).Item("PCUCODE").ToString + "' AND PID = '" + ds.Tables(0).Rows(i).Item("PID").ToString + _
-                        "' AND SEQ = '" + ds.Tables(0).Rows(i).Item("SEQ").ToString + "' AND DATE_SERV = '" + ds.Tables(0).Rows(i).Item("DATE_SERV").ToString + _
-                         "' AND CLINIC = '" + ds.Tables(0).Rows(i).Item("CLINIC").ToString + "'"
+                        strPrimaryKey = "PCUCODE = @PCUCODE AND PID = @PID" + _
+                        " AND SEQ = @SEQ AND DATE_SERV = @DATE_SERV" + _
+                        " AND CLINIC = @CLINIC"
                         strRowID = ds.Tables(0).Rows(i).Item("ROWID").ToString
-                        Lc_BusinessEntity.updateDup_2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend)
+                        Lc_BusinessEntity.updateDup_2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend, DupParams(ds.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "PROCED" Then
-                        strPrimaryKey = "PCUCODE = '" + ds.Tables(0).Rows(i).Item("PCUCODE").ToString + "' AND PID = '" + ds.Tables(0).Rows(i).Item("PID").ToString + _
-                        "' AND SEQ = '" + ds.Tables(0).Rows(i).Item("SEQ").ToString + "' AND DATE_SERV = '" + ds.Tables(0).Rows(i).Item("DATE_SERV").ToString + "' AND PROCED = '" + ds.Tables(0).Rows(i).Item("PROCED").ToString + "' AND CLINIC = '" + ds.Tables(0).Rows(i).Item("CLINIC").ToString + "'"
+                        strPrimaryKey = "PCUCODE = @PCUCODE AND PID = @PID" + _
+                        " AND SEQ = @SEQ AND DATE_SERV = @DATE_SERV" + _
+                        " AND PROCED = @PROCED AND CLINIC = @CLINIC"
                         strRowID = ds.Tables(0).Rows(i).Item("ROWID").ToString
-                        Lc_BusinessEntity.updateDup_2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend)
+                        Lc_BusinessEntity.updateDup_2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend, DupParams(ds.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "DRUG" Then
-                        strPrimaryKey = "PCUCODE = '" + ds.Tables(0).Rows(i).Item("PCUCODE").ToString + "' AND PID = '" + ds.Tables(0).Rows(i).Item("PID").ToString + _
-                        "' AND SEQ = '" + ds.Tables(0).Rows(i).Item("SEQ").ToString + "' AND DATE_SERV = '" + ds.Tables(0).Rows(i).Item("DATE_SERV").ToString + _
-                        "' AND DIDSTD = '" + ds.Tables(0).Rows(i).Item("DIDSTD").ToString + "' AND CLINIC = '" + ds.Tables(0).Rows(i).Item("CLINIC").ToString + "'"
+                        strPrimaryKey = "PCUCODE = @PCUCODE AND PID = @PID" + _
+                        " AND SEQ = @SEQ AND DATE_SERV = @DATE_SERV" + _
+                        " AND DIDSTD = @DIDSTD AND CLINIC = @CLINIC"
                         strRowID = ds.Tables(0).Rows(i).Item("ROWID").ToString
-                        Lc_BusinessEntity.updateDup_2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend)
+                        Lc_BusinessEntity.updateDup_2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend, DupParams(ds.Tables(0).Rows(i), strField))
                     End If
 
                 Next
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "Error002", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
+
+    Private Function DupParams(ByVal dr As DataRow, ByVal strField As String) As MySql.Data.MySqlClient.MySqlParameter()
+        Return Array.ConvertAll(strField.Split(","), Function(f) New MySql.Data.MySqlClient.MySqlParameter("@" & f, dr.Item(f).ToString))
+    End Function
 
     Private Sub DupActionPerson(ByVal strTable As String, ByVal strField As String, ByVal strErrorCode As String)
         Dim ds As DataSet
@@ -401,6 +409,7 @@ Public Class frmChkOP
                 Next
             End If
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "Error002", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -743,12 +752,13 @@ Public Class frmChkOP
                     End If
                 End If
             Next
-            Me.ListView2.EndUpdate()
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error002", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
+        Finally
+            Me.ListView2.EndUpdate()
+            Cursor.Current = Cursors.Default
         End Try
-        Cursor.Current = Cursors.Default
     End Sub
 #End Region
 
@@ -797,12 +807,13 @@ Public Class frmChkOP
                 End If
 
             Next
-            Me.ListView3.EndUpdate()
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error002", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
+        Finally
+            Me.ListView3.EndUpdate()
+            Cursor.Current = Cursors.Default
         End Try
-        Cursor.Current = Cursors.Default
     End Sub
 #End Region
 
@@ -829,12 +840,13 @@ Public Class frmChkOP
                     li.BackColor = Color.MintCream
                 End If
             Next
-            Me.ListView4.EndUpdate()
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error002", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
+        Finally
+            Me.ListView4.EndUpdate()
+            Cursor.Current = Cursors.Default
         End Try
-        Cursor.Current = Cursors.Default
     End Sub
 #End Region
 

@@ -542,6 +542,7 @@ Public Class frmChkPP
             End If
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "Error002", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
 
         End Try
@@ -641,6 +642,7 @@ Public Class frmChkPP
             End If
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "Error002", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
 
         End Try
@@ -681,6 +683,7 @@ Public Class frmChkPP
             End If
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "Error002", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
 
         End Try
@@ -1129,8 +1132,9 @@ Public Class frmChkPP
             Me.ListView2.EndUpdate()
             MessageBox.Show(ex.Message, "Error002", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
+        Finally
+            Cursor.Current = Cursors.Default
         End Try
-        Cursor.Current = Cursors.Default
 
     End Sub
 
@@ -1234,8 +1238,9 @@ Public Class frmChkPP
             Me.ListView3.EndUpdate()
             MessageBox.Show(ex.Message, "Error002", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
+        Finally
+            Cursor.Current = Cursors.Default
         End Try
-        Cursor.Current = Cursors.Default
 
     End Sub
 

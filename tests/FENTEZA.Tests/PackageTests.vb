@@ -104,6 +104,37 @@ Public Class PackageTests
         Assert.Equal({"1", "P1 2", "P2 1"}, Rows("SELECT STATUS FROM m_files_upload").Concat(Rows("SELECT PID, STATUS FROM m_pp ORDER BY PID")))
     End Sub
 
+    <Fact>
+    Public Sub CheckOPMarksDuplicatesWithinAndAcrossBatches()
+        Exec("INSERT INTO l_clinic (CLINIC_CODE) VALUES ('101')")
+        Exec("INSERT INTO l_icd10 (CODE, CHK_ICD, AGEDUSE) VALUES ('J00', 'N', 'N')")
+        ' An earlier, checked batch already holds the service S'2.
+        Exec("INSERT INTO m_files_upload (ROWID, FILENAME, TYPE, STATUS) VALUES (41, 'FOP-old', '2', '1')")
+        Exec("INSERT INTO m_service (ROWID, PCUCODE, PID, SEQ, DATE_SERV, CLINIC, FILENAME, STATUS) VALUES (0, '04321', 'P1', 'S''2', '20110115', '10100', '41', '2')")
+        Dim f As New frmImportOP
+        Assert.Equal({Done}, Import(f, f.cmdBrowse, f.cmdImport, Package("FOP", "PERSON", Person("P1", "1", "2"),
+                     "SERVICE", Service("P1", "S'1", "20110115") & vbLf & Service("P1", "S'1", "20110115") & vbLf & Service("P1", "S'2", "20110115"),
+                     "DIAG", Diag("P1", "S'1", "20110115") & vbLf & Diag("P1", "S'2", "20110115"))))
+        f.Close()
+        ' The second S'1 repeats the first in this batch, S'2 repeats the earlier batch's: each later row alone is marked.
+        Assert.Equal({"PERSON 1 0 100.00", "SERVICE 3 2 33.33", "DIAG 2 0 100.00", "P1 OP9299", "P1 OP9299", "P1 ", "1"}, CheckFirstBatch("OP", "SERVICE"))
+        Assert.Equal({"0 S'2 2", "1 S'1 2", "2 S'1 1", "3 S'2 1"}, Rows("SELECT ROWID, SEQ, STATUS FROM m_service ORDER BY ROWID"))
+    End Sub
+
+    <Fact>
+    Public Sub CheckPPMarksDuplicatesWithinAndAcrossBatches()
+        ' An earlier, checked batch already holds P3's record.
+        Exec("INSERT INTO m_files_upload (ROWID, FILENAME, TYPE, STATUS) VALUES (1, 'FPP-old', '3', '1')")
+        Exec("INSERT INTO m_pp (ROWID, PCUCODE, PID, GRAVIDA, FILENAME, STATUS) VALUES (5, '04321', 'P3', '1', '1', '2')")
+        Dim f As New frmImportPP
+        Assert.Equal({Done}, Import(f, f.cmdBrowse, f.cmdImport, Package("FPP", "PERSON", Person("P1", "1", "2") & vbLf & Person("P3", "3", "2"),
+                     "PP", PP("P1", "20110205") & vbLf & PP("P1", "20110205") & vbLf & PP("P3", "20110205"))))
+        f.Close()
+        ' Rows 6 and 7 repeat P1 in this batch, row 8 repeats the earlier batch's row 5: each later row alone is marked.
+        Assert.Equal({"PERSON 2 0 100.00", "PP 3 2 33.33"}, CheckFirstBatch("PP", "PP").Take(2))
+        Assert.Equal({"5 2", "6 2", "7 1", "8 1"}, Rows("SELECT ROWID, STATUS FROM m_pp ORDER BY ROWID"))
+    End Sub
+
     ' --- data: one line a record, in the column order of the M_ table ---
 
     Private Function Person(ByVal pid As String, ByVal n As String, ByVal sex As String) As String
