@@ -134,7 +134,7 @@ Public Class frmL_Diag
         sbr1.Visible = True
 
         ofd.InitialDirectory() = "c:\"
-        ofd.Filter = "zip files (*.zip)|*.*|zip files (*.zip)|*.zip"
+        ofd.Filter = "zip files (*.zip)|*.zip|All files (*.*)|*.*"
         ofd.FilterIndex = 1
         ofd.RestoreDirectory = True
 
@@ -150,6 +150,7 @@ Public Class frmL_Diag
 
         Cursor.Current = Cursors.WaitCursor
 
+        Try
         If Directory.Exists(Application.StartupPath & "\Import") = False Then
             Directory.CreateDirectory(Application.StartupPath & "\Import")
             ClsUnZip.unzip.ExtractArchive(sbr1.Text, Application.StartupPath & "\Import")
@@ -159,16 +160,13 @@ Public Class frmL_Diag
             ClsUnZip.unzip.ExtractArchive(sbr1.Text, Application.StartupPath & "\Import")
         End If
 
-        Try
             chkFileList = Directory.GetFiles(Application.StartupPath & "\Import", "*.txt")
             fileListUC = DirectCast(chkFileList.Clone(), String())
             For i As Integer = 0 To fileListUC.Length - 1
                 fileListUC(i) = Path.GetFileNameWithoutExtension(chkFileList(i)).ToUpper
             Next
             If Array.IndexOf(fileListUC, "ICD10_OP") = -1 Then
-                tmpSubDir = Application.StartupPath & "\Import" ' a zip with no subfolder leaves the walk's tmpSubDir unset
-                GetFilesRecursive(Application.StartupPath & "\Import") 'เข้าวนลูปตัดเอาเฉพาะ txt
-                chkFileList = Directory.GetFiles(tmpSubDir, "*.txt")
+                chkFileList = GetFilesRecursive(Application.StartupPath & "\Import").ToArray() 'เข้าวนลูปตัดเอาเฉพาะ txt
                 fileListUC = DirectCast(chkFileList.Clone(), String())
                 For j As Integer = 0 To fileListUC.Length - 1
                     fileListUC(j) = Path.GetFileNameWithoutExtension(chkFileList(j)).ToUpper
@@ -242,13 +240,13 @@ Public Class frmL_Diag
 
             DTtxt1 = ClsBusiness.Lc_Business.ImportDataTable_M_18("L_ICD10").Tables(0)
 
-            Dim tmpRows() As String = fileText1.Split(vbLf)
+            Dim tmpRows() As String = fileText1.Replace(vbCr, "").Split(vbLf)
 
             Me.ToolStripProgressBar1.Maximum = tmpRows.Length
 
             For i As Integer = 0 To tmpRows.Length - 1
 
-                If tmpRows(i).IndexOf("|") = -1 Then
+                If tmpRows(i).Split("|").Length < 12 Then
                 Else
                     columnArray = tmpRows(i).Split("|")
                     CODE = columnArray(0)
@@ -301,7 +299,7 @@ Public Class frmL_Diag
 
             Try
                 ' Add all immediate file paths
-                result.AddRange(Directory.GetFiles(dir, "*.*"))
+                result.AddRange(Directory.GetFiles(dir, "*.txt"))
 
                 ' Loop through all subdirectories and add them to the stack.
                 Dim directoryName As String

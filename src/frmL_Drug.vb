@@ -128,7 +128,7 @@ Public Class frmL_Drug
         sbr1.Visible = True
         'Set filter options and filter index.
         fileDialog.InitialDirectory = "c:\"
-        fileDialog.Filter = "zip files (*.zip)|*.*|zip files (*.zip)|*.zip"
+        fileDialog.Filter = "zip files (*.zip)|*.zip|All files (*.*)|*.*"
         fileDialog.FilterIndex = 1
         fileDialog.RestoreDirectory = True
 
@@ -142,6 +142,7 @@ Public Class frmL_Drug
             Exit Sub
         End If
         Cursor.Current = Cursors.WaitCursor
+        Try
         If Not Directory.Exists(Application.StartupPath & "\Import") Then
             Directory.CreateDirectory(Application.StartupPath & "\Import")
 
@@ -155,7 +156,6 @@ Public Class frmL_Drug
 
         End If
 
-        Try
 
             chkFileList = Directory.GetFiles(Application.StartupPath & "\Import", "*.txt")
 
@@ -168,9 +168,7 @@ Public Class frmL_Drug
 
 
             If Array.IndexOf(fileListUC, "DRUGS") = -1 Then
-                tmpSubDir = Application.StartupPath & "\Import" ' a zip with no subfolder leaves the walk's tmpSubDir unset
-                GetFilesRecursive(Application.StartupPath & "\Import")
-                chkFileList = Directory.GetFiles(tmpSubDir, "*.txt")
+                chkFileList = GetFilesRecursive(Application.StartupPath & "\Import").ToArray()
 
                 fileListUC = chkFileList.Clone()
 
@@ -254,12 +252,12 @@ Public Class frmL_Drug
             sbr1.Text = "นำเข้าข้อมูลยา"
             StatusStrip1.Refresh()
             DTtxt1 = ClsBusiness.Lc_Business.ImportDataTable_M_18("L_DRUGS").Tables(0)
-            Dim lines() As String = fileText1.Split(vbLf)
+            Dim lines() As String = fileText1.Replace(vbCr, "").Split(vbLf)
 
             ToolStripProgressBar1.Maximum = lines.Length
 
             For i As Integer = 0 To lines.Length - 1
-                If lines(i).IndexOf("|") = -1 Then
+                If lines(i).Split("|").Length < 7 Then
                 Else
                     Dim values() As String = lines(i).Split("|")
                     STD_CODE = values(0)
@@ -305,7 +303,7 @@ Public Class frmL_Drug
             Dim dir As String = stack.Pop
             Try
 
-                result.AddRange(Directory.GetFiles(dir, "*.*"))
+                result.AddRange(Directory.GetFiles(dir, "*.txt"))
 
                 For Each strPath As String In Directory.GetDirectories(dir)
                     stack.Push(strPath)

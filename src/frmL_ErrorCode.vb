@@ -81,7 +81,7 @@ Public Class frmL_ErrorCode
         sbr1.Visible = True
 
         ofd.InitialDirectory = "c:\"
-        ofd.Filter = "zip files (*.zip)|*.*|zip files (*.zip)|*.zip"
+        ofd.Filter = "zip files (*.zip)|*.zip|All files (*.*)|*.*"
         ofd.FilterIndex = 1
         ofd.RestoreDirectory = True
 
@@ -97,6 +97,7 @@ Public Class frmL_ErrorCode
         End If
 
         Cursor.Current = Cursors.WaitCursor
+        Try
         If System.IO.Directory.Exists(Application.StartupPath & "\Import") = False Then
             System.IO.Directory.CreateDirectory(Application.StartupPath & "\Import")
             ClsUnZip.unzip.ExtractArchive(sbr1.Text, Application.StartupPath & "\Import")
@@ -108,7 +109,6 @@ Public Class frmL_ErrorCode
             ClsUnZip.unzip.ExtractArchive(sbr1.Text, Application.StartupPath & "\Import")
         End If
 
-        Try
             chkFileList = Directory.GetFiles(Application.StartupPath & "\Import", "*.txt")
             fileListUC = CType(Me.chkFileList.Clone, String())
             For i As Integer = 0 To Me.fileListUC.Length - 1
@@ -117,12 +117,8 @@ Public Class frmL_ErrorCode
                 Me.fileListUC(i) = IO.Path.GetFileNameWithoutExtension(Me.chkFileList(i)).ToUpper
             Next
             If Array.IndexOf(Me.fileListUC, "ERRORCODE") = -1 Then
-                ' This call is made for tmpSubDir, which ends as the last subdirectory pushed
-                ' during the walk. Only that one folder is searched next, so ErrorCode.txt must
-                ' sit there when it is not at the top level.
-                tmpSubDir = Application.StartupPath & "\Import" ' a zip with no subfolder leaves the walk's tmpSubDir unset
-                GetFilesRecursive(Application.StartupPath & "\Import")
-                chkFileList = Directory.GetFiles(tmpSubDir, "*.txt")
+                ' The walk lists the .txt files of Import and of every folder beneath it.
+                chkFileList = GetFilesRecursive(Application.StartupPath & "\Import").ToArray()
                 fileListUC = CType(Me.chkFileList.Clone, String())
                 For j As Integer = 0 To Me.fileListUC.Length - 1
                     Me.fileListUC(j) = IO.Path.GetFileNameWithoutExtension(Me.chkFileList(j)).ToUpper
@@ -188,18 +184,16 @@ Public Class frmL_ErrorCode
             StatusStrip1.Refresh()
 
             DTtxt1 = ClsBusiness.Lc_Business.ImportDataTable_M_18("L_ERROR_CODE").Tables(0)
-            Dim items As String() = fileText1.Split(ControlChars.Lf)
+            Dim items As String() = fileText1.Replace(ControlChars.Cr, "").Split(ControlChars.Lf)
             ToolStripProgressBar1.Maximum = items.Length
             For j As Integer = 0 To (items.Length) - 1
-                ' Lines without a pipe are skipped, which drops blank lines and the empty piece
-                ' after a final line feed.
-                If items(j).IndexOf("|") = -1 Then
+                ' Lines with fewer than three fields are skipped, which drops blank lines, short
+                ' lines and the empty piece after a final line feed.
+                If items(j).Split("|").Length < 3 Then
                     Continue For
                 Else
                     Dim w As String()
                     Dim id, explain, remark As String
-                    ' Each line needs at least three fields. A line with one or two pipes throws
-                    ' here, and the outer catch reports and rethrows it.
                     w = items(j).Split("|")
                     id = w(0)
                     explain = w(1)
@@ -242,7 +236,7 @@ Public Class frmL_ErrorCode
             Dim dir As String = stack.Pop
 
             Try
-                result.AddRange(Directory.GetFiles(dir, "*.*"))
+                result.AddRange(Directory.GetFiles(dir, "*.txt"))
                 Dim directoryName As String
                 For Each directoryName In Directory.GetDirectories(dir)
                     stack.Push(directoryName)

@@ -74,7 +74,7 @@ Public Class frmL_Hospital
         Dim openFile As New OpenFileDialog()
         sbr1.Visible = True
         openFile.InitialDirectory = "c:\"
-        openFile.Filter = "zip files (*.zip)|*.*|zip files (*.zip)|*.zip"
+        openFile.Filter = "zip files (*.zip)|*.zip|All files (*.*)|*.*"
         openFile.FilterIndex = 1
         openFile.RestoreDirectory = True
         Dim intI As Integer
@@ -87,6 +87,7 @@ Public Class frmL_Hospital
             Exit Sub
         End If
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
+        Try
         If Not (Directory.Exists(Application.StartupPath & "\Import")) Then
             Directory.CreateDirectory(Application.StartupPath & "\Import")
             ClsUnZip.unzip.ExtractArchive(sbr1.Text, Application.StartupPath & "\Import")
@@ -95,7 +96,6 @@ Public Class frmL_Hospital
             Directory.CreateDirectory(Application.StartupPath & "\Import")
             ClsUnZip.unzip.ExtractArchive(sbr1.Text, Application.StartupPath & "\Import")
         End If
-        Try
             '--กำหนดตัวแปรอาร์เรย์ fileList ให้รับค่าไฟล์ในไดเร็คทอรี่ Application.StartupPath & "\Import" เฉพาะไฟล์ .txt
             chkFileList = Directory.GetFiles(Application.StartupPath & "\Import", "*.txt")
             fileListUC = chkFileList.Clone()
@@ -106,9 +106,7 @@ Public Class frmL_Hospital
             '--กรณีไม่พบไฟล์ต้องการ ให้หาใน $SubDir
             If Array.IndexOf(fileListUC, "HOSPITALS") = -1 Then
                 '--หาข้อมูลในโฟลเดอร์ย่อย
-                tmpSubDir = Application.StartupPath & "\Import" ' a zip with no subfolder leaves the walk's tmpSubDir unset
-                GetFilesRecursive(Application.StartupPath & "\Import")
-                chkFileList = Directory.GetFiles(tmpSubDir, "*.txt")
+                chkFileList = GetFilesRecursive(Application.StartupPath & "\Import").ToArray()
                 fileListUC = chkFileList.Clone()
                 '--แปลงตัวอักษรเล็กให้เป็นใหญ่
                 For intI = 0 To fileListUC.Length - 1
@@ -164,14 +162,14 @@ Public Class frmL_Hospital
             sbr1.Text = "นำเข้าข้อมูลหน่วยบริการ"
             StatusStrip1.Refresh()
             DTtxt1 = ClsBusiness.Lc_Business.ImportDataTable_M_18("L_HOSPITALS").Tables(0)
-            Dim lines() As String = fileText1.Split(vbLf)
+            Dim lines() As String = fileText1.Replace(vbCr, "").Split(vbLf)
             ToolStripProgressBar1.Maximum = lines.Length
             Dim intI As Integer
             Dim fields() As String
             Dim field1, field2, field3, field4, field5, field6 As String
 
             For intI = 0 To lines.Length - 1
-                If lines(intI).IndexOf("|") = -1 Then
+                If lines(intI).Split("|").Length < 6 Then
                     Continue For
                 End If
                 fields = lines(intI).Split("|")
@@ -212,7 +210,7 @@ Public Class frmL_Hospital
             Dim dir As String = stack.Pop
             Try
                 'Add all immediate file paths
-                result.AddRange(Directory.GetFiles(dir, "*.*"))
+                result.AddRange(Directory.GetFiles(dir, "*.txt"))
                 'Loop through all subdirectories and add them to the stack
                 Dim directoryName As String
                 For Each directoryName In Directory.GetDirectories(dir)

@@ -67,7 +67,7 @@ Public Class frmL_Proced
         Dim openFile As New OpenFileDialog()
         sbr1.Visible = True
         openFile.InitialDirectory = "c:\"
-        openFile.Filter = "zip files (*.zip)|*.*|zip files (*.zip)|*.zip"
+        openFile.Filter = "zip files (*.zip)|*.zip|All files (*.*)|*.*"
         openFile.FilterIndex = 1
         openFile.RestoreDirectory = True
         If openFile.ShowDialog() = Windows.Forms.DialogResult.OK Then
@@ -79,6 +79,7 @@ Public Class frmL_Proced
             Exit Sub
         End If
         Cursor.Current = Cursors.WaitCursor
+        Try
         If Not IO.Directory.Exists(Application.StartupPath & "\Import") Then
             IO.Directory.CreateDirectory(Application.StartupPath & "\Import")
             ClsUnZip.unzip.ExtractArchive(sbr1.Text, Application.StartupPath & "\Import")
@@ -88,7 +89,6 @@ Public Class frmL_Proced
             ClsUnZip.unzip.ExtractArchive(sbr1.Text, Application.StartupPath & "\Import")
         End If
 
-        Try
             chkFileList = Directory.GetFiles(Application.StartupPath & "\Import", "*.txt")
             fileListUC = chkFileList.Clone
 
@@ -98,9 +98,7 @@ Public Class frmL_Proced
 
 
             If Array.IndexOf(fileListUC, "ICD9_OP") = -1 Then
-                tmpSubDir = Application.StartupPath & "\Import" ' a zip with no subfolder leaves the walk's tmpSubDir unset
-                GetFilesRecursive(Application.StartupPath & "\Import")
-                chkFileList = Directory.GetFiles(tmpSubDir, "*.txt")
+                chkFileList = GetFilesRecursive(Application.StartupPath & "\Import").ToArray()
                 fileListUC = chkFileList.Clone
 
                 For i As Integer = 0 To fileListUC.Length - 1
@@ -160,10 +158,10 @@ Public Class frmL_Proced
             StatusStrip1.Refresh()
             'แก้เอง เนื่องจากจำนวนฟิลด์ไม่เท่าที่use
             DTtxt1 = Lc_Business.ImportDataTable_M_18("L_ICD9").Tables(0)
-            strLines = fileText1.Split(ControlChars.Lf)
+            strLines = fileText1.Replace(ControlChars.Cr, "").Split(ControlChars.Lf)
             ToolStripProgressBar1.Maximum = strLines.Length
             For i As Integer = 0 To strLines.Length - 1
-                If strLines(i).IndexOf("|") = -1 Then
+                If strLines(i).Split("|"c).Length < 6 Then
                 Else
                     strDelimit = strLines(i).Split("|"c)
 
@@ -198,7 +196,7 @@ Public Class frmL_Proced
         Do While (stack.Count > 0)
             Dim dir As String = stack.Pop
             Try
-                result.AddRange(Directory.GetFiles(dir, "*.*"))
+                result.AddRange(Directory.GetFiles(dir, "*.txt"))
 
                 For Each strDir As String In Directory.GetDirectories(dir)
                     stack.Push(strDir)

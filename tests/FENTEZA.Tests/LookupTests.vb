@@ -10,8 +10,9 @@ Public Class LookupTests
         Return String.Join(" ", lv.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
     End Function
 
-    ' Each form imports its file from a zip (dropping the header line where it deletes one),
-    ' lists the table and searches it.
+    ' Each form imports its file from a zip (dropping the header line where it deletes one, passing
+    ' over a truncated last line, storing no carriage return), lists the table and searches it, and
+    ' imports it again from a folder that holds a folder of its own.
     <Theory>
     <InlineData("frmL_Hospital", "l_hospitals", "HOSPITALS.txt", "PCUCODE|NAME|PROVINCE_ID|AMPUR_ID|TAMBON_ID|HOSP_TYPE" & vbCrLf & "04321|A|10|01|01|8" & vbCrLf & "04322|B|10|01|02|8" & vbCrLf, "B", "04322")>
     <InlineData("frmL_Diag", "l_icd10", "ICD10_OP.txt", "CODE|DESC_R|WHO|10TM|10TMD|SEX|AGEMIN|AGEMAX|AGEDMIN|NOTE|SCORE_0|SCORE_1" & vbCrLf & "J00|Cold|Y|Y|N|0|0|200|0||1|1" & vbCrLf & "A09|Diarrhoea|Y|Y|N|0|0|200|0||1|1" & vbCrLf, "cold", "J00")>
@@ -22,7 +23,7 @@ Public Class LookupTests
         Dim tmp As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
         Directory.CreateDirectory(tmp)
         Dim zipFile As String = Path.Combine(tmp, "lookup.zip")
-        WriteZip(zipFile, entry, lines)
+        WriteZip(zipFile, entry, lines & "X|Y")
         Dim existed As Boolean = Directory.Exists(importDir)
         Dim f As Form = CType(Activator.CreateInstance(GetType(frmMain).Assembly.GetType("FENTEZA." & form)), Form)
         Dim ctl = Function(name As String) f.Controls.Find(name, True).Single()
@@ -30,14 +31,18 @@ Public Class LookupTests
             Answering(Sub() f.Show())
             Assert.Equal({"นำเข้าข้อมูลเสร็จเรียบร้อย จำนวน 2 รายการ"}, Answering(Sub() CType(ctl("cmdInput"), Button).PerformClick(), DialogResult.OK, PickFile(zipFile)))
             Assert.Equal("2", Scalar("SELECT COUNT(*) FROM " & table))
+            Assert.DoesNotContain(vbCr, String.Join("|", Query("SELECT * FROM " & table).Rows.Cast(Of DataRow)().SelectMany(Function(r) r.ItemArray)))
             Assert.Equal(2, CType(ctl("ListView1"), ListView).Items.Count)
             Assert.Equal("จำนวนข้อมูล 2 รายการ", ctl("lblAmount").Text)
             ctl("txtSearch").Text = search
             Assert.Empty(Answering(Sub() CType(ctl("cmdSearch"), Button).PerformClick()))
             Assert.Equal(found, Texts(CType(ctl("ListView1"), ListView)))
+            WriteZip(zipFile, "A/" & entry, lines, "A/B/readme.txt", "")
+            Assert.Equal({"นำเข้าข้อมูลเสร็จเรียบร้อย จำนวน 2 รายการ"}, Answering(Sub() CType(ctl("cmdInput"), Button).PerformClick(), DialogResult.OK, PickFile(zipFile)))
         Finally
             f.Close()
             Directory.Delete(tmp, True)
+            If existed AndAlso Directory.Exists(Path.Combine(importDir, "A")) Then Directory.Delete(Path.Combine(importDir, "A"), True)
             If existed Then File.Delete(Path.Combine(importDir, entry)) Else Directory.Delete(importDir, True)
         End Try
     End Sub
@@ -56,6 +61,39 @@ Public Class LookupTests
         Assert.Empty(Answering(Sub() CType(f.Controls.Find("cmdInput", True).Single(), Button).PerformClick(), DialogResult.OK, Sub(d) d.Controls.OfType(Of Button)().Single(Function(b) b.Text = "Cancel").PerformClick()))
         Assert.Equal("1", Scalar("SELECT COUNT(*) FROM " & table))
         f.Close()
+    End Sub
+
+    ' The dialog lists zip files at first; a picked file that is no zip is reported and leaves the
+    ' table as it was.
+    <Theory>
+    <InlineData("frmL_Hospital", "l_hospitals")>
+    <InlineData("frmL_Diag", "l_icd10")>
+    <InlineData("frmL_Proced", "l_icd9")>
+    <InlineData("frmL_Drug", "l_drugs")>
+    <InlineData("frmL_ErrorCode", "l_error_code")>
+    Public Sub PickedTextFileIsReported(ByVal form As String, ByVal table As String)
+        Dim tmp As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Directory.CreateDirectory(tmp)
+        File.WriteAllText(Path.Combine(tmp, "a.txt"), "E01|No PID|Fill PID")
+        WriteZip(Path.Combine(tmp, "b.zip"), "a.txt", "")
+        Exec("INSERT INTO " & table & " (FILENAME) VALUES ('')")
+        Dim existed As Boolean = Directory.Exists(importDir)
+        Dim listed As String = Nothing
+        Dim f As Form = CType(Activator.CreateInstance(GetType(frmMain).Assembly.GetType("FENTEZA." & form)), Form)
+        Answering(Sub() f.Show())
+        Dim shown = Answering(Sub() CType(f.Controls.Find("cmdInput", True).Single(), Button).PerformClick(), DialogResult.OK,
+                              Sub(d)
+                                  PickFile(tmp)(d)
+                                  Application.DoEvents()
+                                  listed = Texts(d.Controls.OfType(Of ListView)().Single())
+                                  PickFile(Path.Combine(tmp, "a.txt"))(d)
+                              End Sub)
+        f.Close()
+        Directory.Delete(tmp, True)
+        If Not existed Then Directory.Delete(importDir, True)
+        Assert.Equal("b.zip", listed)
+        Assert.Single(shown)
+        Assert.Equal("1", Scalar("SELECT COUNT(*) FROM " & table))
     End Sub
 
     <Fact>
