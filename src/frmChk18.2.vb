@@ -343,8 +343,11 @@ Partial Public Class frmChk18
         ToolStripProgressBar1.Value = 100
 
         ' PP and MCH duplicates are keyed by GRAVIDA rather than by a service date.
+        ' They run after update_CODE_ID, so they take a bracket of their own.
+        clsBusinessEntity.Lc_BusinessEntity.update_CODE_ID2("M_PP", tmpFilenameSend)
         DupAction("M_PP", "PCUCODE,PID,GRAVIDA", ",PP9299", "PP")
         DupAction2("M_PP", "PCUCODE,PID,GRAVIDA", ",PP9299", "PP")
+        clsBusinessEntity.Lc_BusinessEntity.update_CODE_ID("M_PP", tmpFilenameSend)
 
         ds = Lc_Business.countM_UPLOAD2("M_PP", tmpFilenameSend)
         tmpAmount = CInt(ds.Tables(0).Rows(0).Item("AMOUNT")).ToString("#,##0")
@@ -387,8 +390,10 @@ Partial Public Class frmChk18
         ToolStripProgressBar1.Value = 93
         clsBusinessEntity.Lc_BusinessEntity.update_CODE_ID("M_MCH", tmpFilenameSend)
         ToolStripProgressBar1.Value = 100
+        clsBusinessEntity.Lc_BusinessEntity.update_CODE_ID2("M_MCH", tmpFilenameSend)
         DupAction("M_MCH", "PCUCODE,PID,GRAVIDA", ",MC9299", "MCH")
         DupAction2("M_MCH", "PCUCODE,PID,GRAVIDA", ",MC9299", "MCH")
+        clsBusinessEntity.Lc_BusinessEntity.update_CODE_ID("M_MCH", tmpFilenameSend)
         ds = Lc_Business.countM_UPLOAD2("M_MCH", tmpFilenameSend)
         tmpAmount = CInt(ds.Tables(0).Rows(0).Item("AMOUNT")).ToString("#,##0")
         clsBusinessEntity.Lc_BusinessEntity.updateCheck("MCH", CStr(tmpAmount), "1", tmpFilenameSend)

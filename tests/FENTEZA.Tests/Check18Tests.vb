@@ -17,7 +17,7 @@ Public Class Check18Tests
         Exec("INSERT INTO l_error_code (CODE_ID, `EXPLAIN`, REMARK) VALUES ('OP9205', 'DATE_SERV out of range', 'fix the date')")
         Dim id As String = ImportBatch({Person("1111111111111", "1"), Person("2222222222222", "2")},
                                        {Service("1", "1", "20110315"), Service("1", "2", "20100915")},
-                                       {Diag("1", "1", "20110315"), Diag("1", "2", "20100915")}, {})
+                                       {Diag("1", "1", "20110315"), Diag("1", "2", "20100915")}, {}, {})
         Dim f As frmChk18 = Checked(id)
 
         Dim row = Function(name As String) f.ListView1.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = name).SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(s) s.Text).ToArray()
@@ -48,17 +48,19 @@ Public Class Check18Tests
     <Fact>
     Public Sub DuplicatesFlagOnlyTheRightRecords()
         ' Two groups of persons share a CID; person 5 has two PP groups, each a repeated
-        ' PCUCODE+PID+GRAVIDA, the second starting at a ROWID above its GRAVIDA.
-        Dim id As String = ImportBatch({Person("1111111111111", "1"), Person("1111111111111", "2"), Person("3333333333333", "3"), Person("3333333333333", "4"), Person("5555555555555", "5")},
-                                       {}, {}, {Pp("5", "2"), Pp("5", "2"), Pp("5", "1"), Pp("5", "1")})
+        ' PCUCODE+PID+GRAVIDA, the second starting at a ROWID above its GRAVIDA; person 6, a
+        ' woman, has one repeated MCH record.
+        Dim id As String = ImportBatch({Person("1111111111111", "1"), Person("1111111111111", "2"), Person("3333333333333", "3"), Person("3333333333333", "4"), Person("5555555555555", "5"), Person("6666666666666", "6")},
+                                       {}, {}, {Pp("5", "2"), Pp("5", "2"), Pp("5", "1"), Pp("5", "1")}, {Mch("6", "1"), Mch("6", "1")})
+        Exec("UPDATE m_person SET SEX = '2' WHERE PID = '6'")
         Checked(id).Close()
 
         ' Every person holding a duplicated CID is flagged (first group too); they are used by no
         ' file either.
-        Assert.Equal({"1:PE9202,PE9200", "1:PE9202,PE9200", "1:PE9202,PE9200", "1:PE9202,PE9200", "2:"}, Rows("M_PERSON"))
-        ' Only the later record of each PP group is flagged. The PP duplicates run after
-        ' update_CODE_ID, so their code keeps its leading comma.
-        Assert.Equal({"2:", "1:,PP9299", "2:", "1:,PP9299"}, Rows("M_PP"))
+        Assert.Equal({"1:PE9202,PE9200", "1:PE9202,PE9200", "1:PE9202,PE9200", "1:PE9202,PE9200", "2:", "2:"}, Rows("M_PERSON"))
+        ' Only the later record of each PP or MCH group is flagged, under its code alone.
+        Assert.Equal({"2:", "1:PP9299", "2:", "1:PP9299"}, Rows("M_PP"))
+        Assert.Equal({"2:", "1:MC9299"}, Rows("M_MCH"))
     End Sub
 
     Private Shared Function Rows(ByVal table As String) As String()
@@ -81,12 +83,16 @@ Public Class Check18Tests
         Return String.Join("|", {"04321", pid, "", gravida, "20110301", "1", "04321", "1", "1", "3000", "", "", "20110305", "", "", "1", "20110310"})
     End Function
 
+    Private Shared Function Mch(ByVal pid As String, ByVal gravida As String) As String
+        Return String.Join("|", {"04321", pid, gravida, "20100601", "20110308", "1", "1", "1", "20100701", "1", "1", "0", "0", "0", "0", "20110301", "1", "1", "04321", "1", "1", "1", "0", "20110305", "", "", "1", "20110310"})
+    End Function
+
     ''' <summary>
     ''' Writes the ten files into a zip and imports it with frmImport18zip; returns the batch id.
     ''' </summary>
-    Private Shared Function ImportBatch(ByVal person() As String, ByVal service() As String, ByVal diag() As String, ByVal pp() As String) As String
+    Private Shared Function ImportBatch(ByVal person() As String, ByVal service() As String, ByVal diag() As String, ByVal pp() As String, ByVal mch() As String) As String
         Dim zip As String = Path.Combine(Path.GetTempPath(), "hc18-" & Guid.NewGuid().ToString("N") & ".zip")
-        Dim files As New Dictionary(Of String, String()) From {{"PERSON", person}, {"SERVICE", service}, {"DIAG", diag}, {"PP", pp}}
+        Dim files As New Dictionary(Of String, String()) From {{"PERSON", person}, {"SERVICE", service}, {"DIAG", diag}, {"PP", pp}, {"MCH", mch}}
         WriteZip(zip, {"PERSON", "SERVICE", "DIAG", "PROCED", "DRUG", "EPI", "ANC", "FP", "PP", "MCH"}.SelectMany(Function(name) {name & ".txt", If(files.ContainsKey(name), String.Join(vbLf, files(name)), "")}).ToArray())
         Dim f As New frmImport18zip
         Dim shown = Answering(Sub()
