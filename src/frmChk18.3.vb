@@ -30,7 +30,7 @@ Partial Public Class frmChk18
             End If
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "Error002", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -148,7 +148,7 @@ Partial Public Class frmChk18
             End If
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "Error002", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -267,7 +267,7 @@ Partial Public Class frmChk18
             End If
 
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, "Error002", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub

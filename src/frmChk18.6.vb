@@ -28,6 +28,7 @@ Partial Public Class frmChk18
                 DisplayData3(ds)
             Next
         Catch ex As Exception
+            MessageBox.Show(ex.Message, "Error002", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
     End Sub

@@ -63,6 +63,23 @@ Public Class Check18Tests
         Assert.Equal({"2:", "1:MC9299"}, Rows("M_MCH"))
     End Sub
 
+    <Theory>
+    <InlineData("M_PERSON", "CID", 1)>
+    <InlineData("M_PP", "GRAVIDA", 2)>
+    Public Sub FailedDuplicateCheckIsShown(ByVal table As String, ByVal column As String, ByVal passes As Integer)
+        ' A duplicate check whose query fails (here on a renamed key column) tells the user, once
+        ' for each of its passes.
+        Dim id As String = ImportBatch({Person("1111111111111", "1")}, {}, {}, {Pp("1", "1")}, {})
+        Exec("ALTER TABLE " & table & " RENAME COLUMN " & column & " TO OLD_" & column)
+        Try
+            Dim shown As New List(Of String)
+            Checked(id, shown).Close()
+            Assert.Equal(passes, shown.Count)
+        Finally
+            Exec("ALTER TABLE " & table & " RENAME COLUMN OLD_" & column & " TO " & column)
+        End Try
+    End Sub
+
     Private Shared Function Rows(ByVal table As String) As String()
         Return Query("SELECT STATUS, CODE_ID FROM " & table & " ORDER BY ROWID").Rows.Cast(Of DataRow)().Select(Function(r) r(0).ToString() & ":" & r(1).ToString()).ToArray()
     End Function
@@ -108,20 +125,22 @@ Public Class Check18Tests
     End Function
 
     ''' <summary>
-    ''' Sets the batch as frmChk does when it is clicked, opens frmChk18 and presses its check button.
+    ''' Sets the batch as frmChk does when it is clicked, opens frmChk18 and presses its check button;
+    ''' the texts of the message boxes go to shown if given, else there must be none.
     ''' </summary>
-    Private Shared Function Checked(ByVal id As String) As frmChk18
+    Private Shared Function Checked(ByVal id As String, Optional ByVal shown As List(Of String) = Nothing) As frmChk18
         Dim b As DataRow = Query("SELECT UPLOAD_ID, STATUS, FILENAME_SEND, MIN(DATE_SEND) FROM m_upload WHERE UPLOAD_ID = @p0 GROUP BY UPLOAD_ID", id).Rows(0)
         mdConfig.tmpFilenameSend = b(0).ToString()
         mdConfig.tmpFileStatus = b(1).ToString()
         mdConfig.tmpFilename_send = b(2).ToString()
         mdConfig.tmpDate_send = b(3).ToString()
         Dim f As New frmChk18
-        Assert.Empty(Answering(Sub()
-                                   f.Show()
-                                   Assert.True(f.cmdCheck.Enabled)
-                                   f.cmdCheck.PerformClick()
-                               End Sub))
+        Dim texts = Answering(Sub()
+                                  f.Show()
+                                  Assert.True(f.cmdCheck.Enabled)
+                                  f.cmdCheck.PerformClick()
+                              End Sub)
+        If shown Is Nothing Then Assert.Empty(texts) Else shown.AddRange(texts)
         Return f
     End Function
 End Class
