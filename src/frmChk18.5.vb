@@ -450,15 +450,15 @@ Partial Public Class frmChk18
                     If lstItem.Index Mod 2 = 0 Then lstItem.BackColor = Color.MintCream
                 End If
             Next i
-            ListView2.EndUpdate()
         Catch ex As Exception
             ' On any error the message is shown under the caption "Error002", and rows already
             ' added stay in the list.
             MessageBox.Show(ex.Message, "Error002", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
+        Finally
+            ListView2.EndUpdate()
+            Cursor.Current = Cursors.Default
         End Try
-
-        Cursor.Current = Cursors.Default
 
     End Sub
 

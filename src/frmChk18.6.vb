@@ -57,12 +57,13 @@ Partial Public Class frmChk18
                     lstviewitem.BackColor = Color.MintCream
                 End If
             Next
-            Me.ListView3.EndUpdate()
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error002", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return
+        Finally
+            Me.ListView3.EndUpdate()
+            Cursor.Current = Cursors.Default
         End Try
-        Cursor.Current = Cursors.Default
     End Sub
     Private Sub ListView2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListView2.Click
         Dim iCount As Integer
@@ -107,12 +108,13 @@ Partial Public Class frmChk18
                     lstviewitem.BackColor = Color.MintCream
                 End If
             Next
-            Me.ListView4.EndUpdate()
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Error002", MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return
+        Finally
+            Me.ListView4.EndUpdate()
+            Cursor.Current = Cursors.Default
         End Try
-        Cursor.Current = Cursors.Default
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click

@@ -46,6 +46,35 @@ Public Class Check18Tests
     End Sub
 
     <Fact>
+    Public Sub ListsStayLiveAfterAFailedFill()
+        ' A NULL where a list expects text stops its fill with an error box; the row added so far
+        ' is still laid out, as a row across the list's columns, and the wait cursor is gone.
+        Dim laidOut = Function(lv As ListView) lv.Items(0).Bounds.Height > 0 AndAlso lv.Items(0).Bounds.Width = lv.Columns.Cast(Of ColumnHeader)().Sum(Function(c) c.Width)
+        Exec("INSERT INTO l_error_code (CODE_ID, `EXPLAIN`, REMARK) VALUES ('PE9200', 'person not used', NULL)")
+        Dim id As String = ImportBatch({Person("1111111111111", "1")}, {}, {}, {}, {})
+        Dim f As frmChk18 = Checked(id)
+        Exec("UPDATE m_person SET SEX = NULL")
+        f.ListView1.Items.Cast(Of ListViewItem)().Single(Function(i) i.Text = "PERSON").Selected = True
+        Assert.NotEmpty(Answering(Sub() Raise(f.ListView1, "OnClick")))
+        Assert.True(laidOut(f.ListView2))
+        Assert.Equal(Cursors.Default, Cursor.Current)
+        Assert.NotEmpty(Answering(Sub()
+                                      f.ListView2.Items(0).Selected = True
+                                      Raise(f.ListView2, "OnClick")
+                                  End Sub))
+        Assert.True(laidOut(f.ListView3))
+        Assert.Equal(Cursors.Default, Cursor.Current)
+        f.Close()
+
+        Exec("UPDATE m_upload SET FILENAME = NULL WHERE TYPE = 'A' AND FILENAME = 'REFER'")
+        f = New frmChk18
+        Assert.NotEmpty(Answering(Sub() f.Show()))
+        Assert.True(laidOut(f.ListView4))
+        Assert.Equal(Cursors.Default, Cursor.Current)
+        f.Close()
+    End Sub
+
+    <Fact>
     Public Sub DuplicatesFlagOnlyTheRightRecords()
         ' Two groups of persons share a CID; person 5 has two PP groups, each a repeated
         ' PCUCODE+PID+GRAVIDA, the second starting at a ROWID above its GRAVIDA; person 6, a
