@@ -83,8 +83,8 @@ Public Class frmImport18
             ArrDirs = CSI.GetDirectories(True) 'Just get the directories
             ArrFiles = CSI.GetFiles()
         End If
-        ' This blocks until the previous icon thread has finished with lv1's items, before they
-        ' are cleared. Event1 starts signalled, so the first selection doesn't wait.
+        ' This blocks until the previous icon thread has handed its loop to the UI thread, before
+        ' lv1's items are cleared. Event1 starts signalled, so the first selection doesn't wait.
         Event1.WaitOne()
 
         ' Folders come first, then files, each group sorted.
@@ -149,7 +149,7 @@ Public Class frmImport18
                             End If
                         End If
 
-                        ' The CShItem kept in Tag is read by the icon thread, by drag and by
+                        ' The CShItem kept in Tag is read by the icon loop, by drag and by
                         ' double-click.
                         .Tag = SFI
                     End With
@@ -179,6 +179,13 @@ Public Class frmImport18
         ThumbNailThread.Start()
     End Sub
     Private Sub DoLoadLv()
+        If lv1.InvokeRequired Then
+            ' lv1's items belong to the UI thread, so the loop below runs there. BeginInvoke
+            ' doesn't wait for it, as the UI thread may be waiting on Event1 in AfterNodeSelect.
+            lv1.BeginInvoke(New MethodInvoker(AddressOf DoLoadLv))
+            Event1.Set()
+            Exit Sub
+        End If
         Dim lvi As ListViewItem
         For Each lvi In lv1.Items
             With lvi

@@ -94,6 +94,29 @@ Public Class Import18Tests
         Directory.Delete(dir, True)
     End Sub
 
+    ''' <summary>
+    ''' The list's icons are set on the thread that owns it (the check .NET makes under a debugger
+    ''' is on), and a second folder then lists with its icons.
+    ''' </summary>
+    <Fact>
+    Public Sub TextFolderListsEachFolderWithItsIcons()
+        Dim dirs As String() = {MakeFolder(), MakeFolder()}
+        Dim f As New frmImport18
+        Control.CheckForIllegalCrossThreadCalls = True
+        Try
+            f.Show()
+            SelectFolder(f.ExpTree1, dirs(0))
+            SelectFolder(f.ExpTree1, dirs(1))
+            Application.DoEvents()
+        Finally
+            Control.CheckForIllegalCrossThreadCalls = False
+        End Try
+        Assert.Equal(dirs(1), f.sbr1.Text)
+        Assert.Equal(Enumerable.Repeat(1, 10), f.lv1.Items.Cast(Of ListViewItem)().Select(Function(i) i.ImageIndex))
+        f.Close()
+        Array.ForEach(dirs, Sub(d) Directory.Delete(d, True))
+    End Sub
+
     <Theory>
     <InlineData("")>
     <InlineData("F18/")>
