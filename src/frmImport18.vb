@@ -351,6 +351,12 @@ Public Class frmImport18
             Button1.Enabled = True
         Catch ex As Exception
             MessageBox.Show("เกิดข้อผิดพลาดในการนำเข้าข้อมูล" & vbCrLf & ex.Message)
+            ' The failed batch's rows are removed, so none stay and it can be imported again.
+            For Each strTable As String In New String() {"M_PERSON", "M_SERVICE", "M_DIAG", "M_PROCED", "M_DRUG", "M_EPI", "M_ANC", "M_FP", "M_PP", "M_MCH"}
+                clsBusinessEntity.Lc_BusinessEntity.Delete_Table(strTable, tmpRowID)
+            Next
+            clsBusinessEntity.Lc_BusinessEntity.Delete_M_UPLOAD("M_UPLOAD", tmpRowID)
+            clsBusinessEntity.Lc_BusinessEntity.Delete_Table_FileUpload("M_FILES_UPLOAD", tmpRowID)
         Finally
             Me.Cursor = Cursors.Hand
         End Try
@@ -422,8 +428,7 @@ Public Class frmImport18
             End If
 
             ' The batch header row is written once, before any file's rows. If a later file fails,
-            ' this row and the files already passed to AdapterUpdate and recorded in M_UPLOAD stay
-            ' as they are.
+            ' Import removes this row and the rows already saved under the batch.
             clsBusinessEntity.Lc_BusinessEntity.InstTables_M_FILE_UPLOAD(tmpRowID, tmpFilename, "1", "18 แฟ้ม", Date.Now)
 
             'Start file Person
@@ -446,14 +451,14 @@ Public Class frmImport18
             ' Maximum counts every line, skipped ones included, while PerformStep runs only for
             ' loaded rows, so the bar can stop short of full.
             Me.ToolStripProgressBar1.Maximum = strArrLine.Length
-            ' Lines are split on LF only, so in CRLF files each line keeps a trailing carriage
-            ' return in its last field. Lines with no "|" at all are skipped, including the empty
+            ' Lines are split on LF, and a CRLF line's carriage return is removed before the
+            ' line is split into fields. Lines with no "|" at all are skipped, including the empty
             ' piece after a final newline. A line with fewer than 33 fields makes the index throw
             ' and ends the whole import. Fields past the 33rd are ignored.
             For I = 0 To strArrLine.Length - 1
                 If strArrLine(I).IndexOf("|") = -1 Then
                 Else
-                    Dim strArrValue() As String = strArrLine(I).Split("|")
+                    Dim strArrValue() As String = strArrLine(I).Replace(vbCr, "").Split("|")
                     Dim strRowID As String = (I + tmpDataRowID).ToString
                     Dim str01 As String = strArrValue(0)
                     Dim str02 As String = strArrValue(1)
@@ -564,7 +569,7 @@ Public Class frmImport18
             For I = 0 To strArrLine1.Length - 1
                 If strArrLine1(I).IndexOf("|") = -1 Then
                 Else
-                    Dim strArrValue() As String = strArrLine1(I).Split("|")
+                    Dim strArrValue() As String = strArrLine1(I).Replace(vbCr, "").Split("|")
                     Dim strSetRowID As String = (I + tmpDataRowID).ToString
                     Dim str01 As String = strArrValue(0)
                     Dim str02 As String = strArrValue(1)
@@ -590,7 +595,7 @@ Public Class frmImport18
                     Dim str21 As String = strArrValue(19)
                     Dim strCLINIC As String
                     If Not str19.ToString.Trim = "" Then
-                        strCLINIC = strArrValue(17).ToString.Substring(0, 3)
+                        strCLINIC = Mid(strArrValue(17).ToString, 1, 3)
                     Else
                         strCLINIC = ""
                     End If
@@ -625,7 +630,7 @@ Public Class frmImport18
             clsBusinessEntity.Lc_BusinessEntity.checkNotNull("M_SERVICE", ",SE1120", "PRICE", tmpRowID)
             clsBusinessEntity.Lc_BusinessEntity.checkMoney("M_SERVICE", ",SE1121", "PAY", tmpRowID)
             clsBusinessEntity.Lc_BusinessEntity.checkMoneyDot("M_SERVICE", ",SE1121", "PAY", tmpRowID)
-            clsBusinessEntity.Lc_BusinessEntity.checkNotNull("M_SERVICE", ",SE1101", "PAY", tmpRowID)
+            clsBusinessEntity.Lc_BusinessEntity.checkNotNull("M_SERVICE", ",SE1121", "PAY", tmpRowID)
             ' Each referral direction is checked on a pair of columns, with a length of 5.
             clsBusinessEntity.Lc_BusinessEntity.checkREFER1("M_SERVICE", ",SE1126", "REFERIN", "REFINHOS", "5", tmpRowID)
             clsBusinessEntity.Lc_BusinessEntity.checkREFER1("M_SERVICE", ",SE1128", "REFEROUT", "REFOUHOS", "5", tmpRowID)
@@ -666,9 +671,8 @@ Public Class frmImport18
                     Dim str05 As String = strArrValue(4)
                     Dim str06 As String = strArrValue(5)
                     Dim str07 As String = strArrValue(6)
-                    ' Only DIAG, PROCED and DRUG strip the carriage return, and only from the last
-                    ' field they read. If a line has more fields than that, the CR stays in a
-                    ' field that is not read.
+                    ' DIAG, PROCED and DRUG strip the carriage return from the last field they
+                    ' read; the other files strip it from the line before it is split.
                     Dim str08 As String = strArrValue(7).ToString.Replace(vbCr, "")
 
                     tmpError = str01 & "," & str02 & "," & str03 & "," & str04 & "," & str05 & "..."
@@ -854,7 +858,7 @@ Public Class frmImport18
             For I = 0 To strArrLine6.Length - 1
                 If strArrLine6(I).IndexOf("|") = -1 Then
                 Else
-                    Dim strArrValue() As String = strArrLine6(I).Split("|")
+                    Dim strArrValue() As String = strArrLine6(I).Replace(vbCr, "").Split("|")
                     Dim strRowID As String = (I + tmpDataRowID).ToString
                     Dim str01 As String = strArrValue(0)
                     Dim str02 As String = strArrValue(1)
@@ -866,8 +870,7 @@ Public Class frmImport18
 
                     tmpError = str01 & "," & str02 & "," & str03 & "," & str04 & "," & str05 & "..."
                     Dim tmpSPROVIDER As String = tmpRowID
-                    ' 7 fields plus the row id and batch id make 9 values. The last field keeps
-                    ' any carriage return.
+                    ' 7 fields plus the row id and batch id make 9 values.
                     DTtxt6.LoadDataRow(New Object() {strRowID, str01, str02, str03, str04, str05, str06, str07, tmpSPROVIDER}, LoadOption.Upsert)
                     Me.ToolStripProgressBar1.PerformStep()
                 End If
@@ -914,7 +917,7 @@ Public Class frmImport18
             For I = 0 To strArrLine7.Length - 1
                 If strArrLine7(I).IndexOf("|") = -1 Then
                 Else
-                    Dim strArrValue() As String = strArrLine7(I).Split("|")
+                    Dim strArrValue() As String = strArrLine7(I).Replace(vbCr, "").Split("|")
                     Dim strRowID As String = (I + tmpDataRowID).ToString
                     Dim str01 As String = strArrValue(0)
                     Dim str02 As String = strArrValue(1)
@@ -977,7 +980,7 @@ Public Class frmImport18
             For I = 0 To strArrLine8.Length - 1
                 If strArrLine8(I).IndexOf("|") = -1 Then
                 Else
-                    Dim strArrValue() As String = strArrLine8(I).Split("|")
+                    Dim strArrValue() As String = strArrLine8(I).Replace(vbCr, "").Split("|")
                     Dim strRowID As String = (I + tmpDataRowID).ToString
                     Dim str01 As String = strArrValue(0)
                     Dim str02 As String = strArrValue(1)
@@ -1037,7 +1040,7 @@ Public Class frmImport18
             For I = 0 To strArrLine9.Length - 1
                 If strArrLine9(I).IndexOf("|") = -1 Then
                 Else
-                    Dim strArrValue() As String = strArrLine9(I).Split("|")
+                    Dim strArrValue() As String = strArrLine9(I).Replace(vbCr, "").Split("|")
                     Dim strRowID As String = (I + tmpDataRowID).ToString
                     Dim str01 As String = strArrValue(0)
                     Dim str02 As String = strArrValue(1)
@@ -1119,7 +1122,7 @@ Public Class frmImport18
             For I = 0 To strArrLine10.Length - 1
                 If strArrLine10(I).IndexOf("|") = -1 Then
                 Else
-                    Dim strArrValue() As String = strArrLine10(I).Split("|")
+                    Dim strArrValue() As String = strArrLine10(I).Replace(vbCr, "").Split("|")
                     Dim strRowID As String = (I + tmpDataRowID).ToString
                     Dim str01 As String = strArrValue(0)
                     Dim str02 As String = strArrValue(1)
@@ -1218,7 +1221,7 @@ Public Class frmImport18
             clsBusinessEntity.Lc_BusinessEntity.InstTables_M_UPLOAD("DRUG", "0", "A", "18 แฟ้ม", tmpRowID, tmpFilename, Date.Now)
             clsBusinessEntity.Lc_BusinessEntity.InstTables_M_UPLOAD("REFER", "0", "A", "18 แฟ้ม", tmpRowID, tmpFilename, Date.Now)
         Catch fe As FileNotFoundException
-
+            Throw
         Catch ex As Exception
             ' The message is shown in brackets, then rethrown, so Import shows its own error as
             ' well and leaves Button1 disabled.

@@ -234,9 +234,8 @@ Public Class frmImport18zip
     Private Sub Import()
         Try
             Me.Cursor = Cursors.WaitCursor
-            ' ImportText catches FileNotFoundException without rethrowing it. A run that stops
-            ' that way still reaches the success message and enables Button3. Any other exception
-            ' is rethrown and lands in the Catch below, so Button3 stays disabled.
+            ' ImportText rethrows any exception, a FileNotFoundException included, so a failed run
+            ' lands in the Catch below and Button3 stays disabled.
             ImportText()
             Me.Cursor = Cursors.Hand
             MessageBox.Show("นำเข้าข้อมูลเสร็จเรียบร้อย")
@@ -253,6 +252,12 @@ Public Class frmImport18zip
 
         Catch ex As Exception
             MessageBox.Show("เกิดข้อผิดพลาดในการนำเข้าข้อมูล" & vbCrLf & ex.Message)
+            ' The failed batch's rows are removed, so none stay and it can be imported again.
+            For Each strTable As String In New String() {"M_PERSON", "M_SERVICE", "M_DIAG", "M_PROCED", "M_DRUG", "M_EPI", "M_ANC", "M_FP", "M_PP", "M_MCH"}
+                clsBusinessEntity.Lc_BusinessEntity.Delete_Table(strTable, tmpROWID)
+            Next
+            clsBusinessEntity.Lc_BusinessEntity.Delete_M_UPLOAD("M_UPLOAD", tmpROWID)
+            clsBusinessEntity.Lc_BusinessEntity.Delete_Table_FileUpload("M_FILES_UPLOAD", tmpROWID)
         Finally
             Me.Cursor = Cursors.Hand
 
@@ -327,8 +332,8 @@ Public Class frmImport18zip
             Else
                 tmpROWID = "1"
             End If
-            ' The batch record is written before any data. A later section that throws leaves this
-            ' record and the sections already saved under the batch id.
+            ' The batch record is written before any data. If a later section throws, Import
+            ' removes this record and the sections already saved under the batch id.
             clsBusinessEntity.Lc_BusinessEntity.InstTables_M_FILE_UPLOAD(tmpROWID, tmpFilename, "1", "18 แฟ้ม", Date.Now)
 
             '---------------------------File PERSON-------------------------------
@@ -343,9 +348,9 @@ Public Class frmImport18zip
             End If
 
             DTtxt1 = clsBusiness.Lc_Business.ImportDataTable_M_18("M_PERSON").Tables(0)
-            ' Lines are split on LF only, so in a CRLF file each line keeps its CR at the end of
+            ' Lines are split on LF, so in a CRLF file each line keeps its CR at the end of
             ' whatever field closes the line. DIAG, PROCED and DRUG strip vbCr from their last
-            ' field read; the other sections pass fields on as split.
+            ' field read; the other sections strip it from the line before splitting it.
             Dim strArr1() As String = fileText1.Split(Chr(10))
             ' Maximum counts every line, skipped ones included. PerformStep runs only for loaded
             ' lines.
@@ -357,7 +362,7 @@ Public Class frmImport18zip
                 ' fields, strArr2(0) to strArr2(32). Fields beyond those read are ignored.
                 If strArr1(i).IndexOf("|") = -1 Then
                 Else
-                    Dim strArr2() As String = strArr1(i).Split("|")
+                    Dim strArr2() As String = strArr1(i).Replace(vbCr, "").Split("|")
 
                     ' Row key: line index plus the base worked out above.
                     Dim P1_1 As String = (i + tmpDataRowID).ToString
@@ -457,7 +462,7 @@ Public Class frmImport18zip
             For i As Integer = 0 To strArr4.Length - 1
                 If strArr4(i).IndexOf("|") = -1 Then
                 Else
-                    Dim strArr5() As String = strArr4(i).Split("|")
+                    Dim strArr5() As String = strArr4(i).Replace(vbCr, "").Split("|")
                     Dim S2_1 As String = (i + tmpDataRowID).ToString
                     Dim S2_2 As String = strArr5(0)
                     Dim S2_3 As String = strArr5(1)
@@ -481,7 +486,7 @@ Public Class frmImport18zip
                     Dim S2_21 As String = strArr5(19)
                     'MODIFY 10.01to11
                     If S2_19.ToString.Trim <> "" Then
-                        tmpDataClinic = strArr5(17).ToString.Substring(0, 3)
+                        tmpDataClinic = Mid(strArr5(17).ToString, 1, 3)
                     Else
                         tmpDataClinic = ""
                     End If
@@ -513,7 +518,7 @@ Public Class frmImport18zip
             clsBusinessEntity.Lc_BusinessEntity.checkNotNull("M_SERVICE", ",SE1120", "PRICE", tmpROWID)  'Check
             clsBusinessEntity.Lc_BusinessEntity.checkMoney("M_SERVICE", ",SE1121", "PAY", tmpROWID)   'Check
             clsBusinessEntity.Lc_BusinessEntity.checkMoneyDot("M_SERVICE", ",SE1121", "PAY", tmpROWID)  'Check
-            clsBusinessEntity.Lc_BusinessEntity.checkNotNull("M_SERVICE", ",SE1101", "PAY", tmpROWID)  'Check
+            clsBusinessEntity.Lc_BusinessEntity.checkNotNull("M_SERVICE", ",SE1121", "PAY", tmpROWID)  'Check
             ' Pairs a refer flag column with its hospital column and a length of 5.
             clsBusinessEntity.Lc_BusinessEntity.checkREFER1("M_SERVICE", ",SE1126", "REFERIN", "REFINHOS", "5", tmpROWID)  'Check
             clsBusinessEntity.Lc_BusinessEntity.checkREFER1("M_SERVICE", ",SE1128", "REFEROUT", "REFOUHOS", "5", tmpROWID)  'Check
@@ -720,7 +725,7 @@ Public Class frmImport18zip
             For i As Integer = 0 To strArr12.Length - 1
                 If strArr12(i).IndexOf("|") = -1 Then
                 Else
-                    Dim strArr13() As String = strArr12(i).Split("|")
+                    Dim strArr13() As String = strArr12(i).Replace(vbCr, "").Split("|")
                     Dim E5_1 As String = (i + tmpDataRowID).ToString
                     Dim E5_2 As String = strArr13(0)
                     Dim E5_3 As String = strArr13(1)
@@ -776,7 +781,7 @@ Public Class frmImport18zip
             For i As Integer = 0 To strArr14.Length - 1
                 If strArr14(i).IndexOf("|") = -1 Then
                 Else
-                    Dim strArr15() As String = strArr14(i).Split("|")
+                    Dim strArr15() As String = strArr14(i).Replace(vbCr, "").Split("|")
                     Dim E6_1 As String = (i + tmpDataRowID).ToString
                     Dim E6_2 As String = strArr15(0)
                     Dim E6_3 As String = strArr15(1)
@@ -836,7 +841,7 @@ Public Class frmImport18zip
             For i As Integer = 0 To strArr16.Length - 1
                 If strArr16(i).IndexOf("|") = -1 Then
                 Else
-                    Dim strArr17() As String = strArr16(i).Split("|")
+                    Dim strArr17() As String = strArr16(i).Replace(vbCr, "").Split("|")
                     Dim E7_1 As String = (i + tmpDataRowID).ToString
                     Dim E7_2 As String = strArr17(0)
                     Dim E7_3 As String = strArr17(1)
@@ -892,7 +897,7 @@ Public Class frmImport18zip
             For i As Integer = 0 To strArr18.Length - 1
                 If strArr18(i).IndexOf("|") = -1 Then
                 Else
-                    Dim strArr19() As String = strArr18(i).Split("|")
+                    Dim strArr19() As String = strArr18(i).Replace(vbCr, "").Split("|")
                     Dim E8_1 As String = (i + tmpDataRowID).ToString
                     Dim E8_2 As String = strArr19(0)
                     Dim E8_3 As String = strArr19(1)
@@ -962,7 +967,7 @@ Public Class frmImport18zip
             For i As Integer = 0 To strArr20.Length - 1
                 If strArr20(i).IndexOf("|") = -1 Then
                 Else
-                    Dim strArr21() As String = strArr20(i).Split("|")
+                    Dim strArr21() As String = strArr20(i).Replace(vbCr, "").Split("|")
                     Dim M1_1 As String = (i + tmpDataRowID).ToString
                     Dim M1_2 As String = strArr21(0)
                     Dim M1_3 As String = strArr21(1)
@@ -1043,6 +1048,7 @@ Public Class frmImport18zip
 
 
         Catch ex As System.IO.FileNotFoundException
+            Throw
         Catch ex As Exception
             MessageBox.Show("(" & ex.Message & ")")
             ' The message is shown here, then the exception is rethrown. Import catches it again

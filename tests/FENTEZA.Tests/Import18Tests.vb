@@ -24,17 +24,17 @@ Public Class Import18Tests
         ResetDatabase()
     End Sub
 
-    ''' <summary>A field's value in the data line: its own name in lower case, but a real unit and clinic code.</summary>
+    ''' <summary>A field's value in the data line: its own name in lower case, but a real unit and clinic code and no PAY.</summary>
     Private Shared Function Value(ByVal field As String) As String
-        Return If(field = "PCUCODE", "04321", If(field = "CLINIC", "01100", field.ToLower()))
+        Return If(field = "PCUCODE", "04321", If(field = "CLINIC", "01100", If(field = "PAY", "", field.ToLower())))
     End Function
 
-    ''' <summary>Writes the ten files, each a header line and one data line, into a new folder.</summary>
-    Private Shared Function MakeFolder() As String
+    ''' <summary>Writes the ten files, each a header line and one data line ended by nl, into a new folder.</summary>
+    Private Shared Function MakeFolder(Optional ByVal nl As String = vbLf) As String
         Dim dir As String = Path.Combine(Path.GetTempPath(), "hB18-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(dir)
         For Each kv In Layouts
-            File.WriteAllText(Path.Combine(dir, kv.Key & ".txt"), kv.Value & vbLf & String.Join("|", kv.Value.Split("|"c).Select(AddressOf Value)) & vbLf)
+            File.WriteAllText(Path.Combine(dir, kv.Key & ".txt"), kv.Value & nl & String.Join("|", kv.Value.Split("|"c).Select(AddressOf Value)) & nl)
         Next
         Return dir
     End Function
@@ -52,7 +52,7 @@ Public Class Import18Tests
 
     ''' <summary>
     ''' Batch 1 holds each file's data line (the header line dropped) with every field in its own
-    ''' column, SERVICE's SUBCLINIC and import-time codes, and one m_upload row of count 1 a file,
+    ''' column, SERVICE's SUBCLINIC and import-time codes (the empty PAY under PAY's SE1121), and one m_upload row of count 1 a file,
     ''' as the form's list shows.
     ''' </summary>
     Private Shared Sub AssertBatch(ByVal lsvResult As ListView)
@@ -72,7 +72,8 @@ Public Class Import18Tests
 
     <Fact>
     Public Sub TextFolderImportsTheTenFilesAfterAskingForAMissingPerson()
-        Dim dir As String = MakeFolder()
+        ' CRLF lines, as the unit's programs write them.
+        Dim dir As String = MakeFolder(vbCrLf)
         Dim person As String = Path.Combine(dir, "PERSON.txt")
         File.Move(person, person & ".bak")
         Dim f As New frmImport18
@@ -118,10 +119,10 @@ Public Class Import18Tests
     End Sub
 
     <Theory>
-    <InlineData("")>
-    <InlineData("F18/")>
-    Public Sub ZipImportsTheTenFilesAndOpensTheCheck(ByVal folderInZip As String)
-        Dim dir As String = MakeFolder()
+    <InlineData("", vbLf)>
+    <InlineData("F18/", vbCrLf)>
+    Public Sub ZipImportsTheTenFilesAndOpensTheCheck(ByVal folderInZip As String, ByVal nl As String)
+        Dim dir As String = MakeFolder(nl)
         Dim zip As String = dir & ".zip"
         Using z As ZipFile = ZipFile.Create(zip)
             z.BeginUpdate()
@@ -151,6 +152,59 @@ Public Class Import18Tests
         Directory.Delete(dir, True)
         File.Delete(zip)
         Directory.Delete(Path.Combine(Application.StartupPath, "Import"), True)
+    End Sub
+
+    ''' <summary>Imports the folder through frmImport18, or zipped through frmImport18zip; returns the messages shown.</summary>
+    Private Shared Function Import(ByVal dir As String, ByVal zipped As Boolean) As List(Of String)
+        If Not zipped Then
+            Dim f As New frmImport18
+            Return Answering(Sub()
+                                 f.Show()
+                                 SelectFolder(f.ExpTree1, dir)
+                                 f.cmdImport.PerformClick()
+                                 f.Close()
+                             End Sub)
+        End If
+        WriteZip(dir & ".zip", Layouts.Keys.SelectMany(Function(k) {k & ".txt", File.ReadAllText(Path.Combine(dir, k & ".txt"))}).ToArray())
+        Dim z As New frmImport18zip
+        Return Answering(Sub()
+                             z.Show()
+                             z.cmdBrowse.PerformClick()
+                             z.cmdImport.PerformClick()
+                             z.Close()
+                         End Sub, onDialog:=PickFile(dir & ".zip"))
+    End Function
+
+    ''' <summary>
+    ''' A file that fails part way (MCH's short last line) leaves no part of the batch, so the
+    ''' folder imports again once mended; SERVICE's two-character clinic code is its SUBCLINIC.
+    ''' </summary>
+    <Theory>
+    <InlineData(False)>
+    <InlineData(True)>
+    Public Sub FailedImportLeavesNothingAndTheRetryLoads(ByVal zipped As Boolean)
+        Dim dir As String = MakeFolder()
+        Dim service As String = Path.Combine(dir, "SERVICE.txt"), mch As String = Path.Combine(dir, "MCH.txt")
+        File.WriteAllText(service, File.ReadAllText(service).Replace("|01100|", "|11|"))
+        File.AppendAllText(mch, "04321|pid" & vbLf)
+        Assert.StartsWith("เกิดข้อผิดพลาดในการนำเข้าข้อมูล", Import(dir, zipped).Last())
+        Assert.All({"m_files_upload", "m_upload"}.Concat(Layouts.Keys.Select(Function(k) "M_" & k)), Sub(t) Assert.Equal(t & " 0", t & " " & Scalar("SELECT COUNT(*) FROM " & t)))
+
+        File.WriteAllText(mch, File.ReadAllText(mch).Replace("04321|pid" & vbLf, ""))
+        Assert.Equal({"นำเข้าข้อมูลเสร็จเรียบร้อย"}, Import(dir, zipped))
+        Assert.Equal("11", Scalar("SELECT SUBCLINIC FROM M_SERVICE"))
+        Directory.Delete(dir, True)
+    End Sub
+
+    ''' <summary>A listed file gone before it is read (a link left to a removed file) fails the import, which says so.</summary>
+    <Fact>
+    Public Sub TextFolderImportReportsAFileGoneBeforeItIsRead()
+        Dim dir As String = MakeFolder()
+        File.Delete(Path.Combine(dir, "MCH.txt"))
+        Process.Start("ln", "-s gone.txt " & Path.Combine(dir, "MCH.txt")).WaitForExit()
+        Assert.StartsWith("เกิดข้อผิดพลาดในการนำเข้าข้อมูล", Import(dir, False).Single())
+        Assert.Equal("0", Scalar("SELECT COUNT(*) FROM m_files_upload"))
+        Directory.Delete(dir, True)
     End Sub
 
     <Fact>
