@@ -236,6 +236,12 @@ Public Class frmImportOP
             Me.Button3.Enabled = True
         Catch ex As Exception
             MessageBox.Show("เกิดข้อผิดพลาดในการนำเข้าข้อมูล" & vbCrLf & ex.Message)
+            ' The failed batch's rows are removed, so none stay and it can be imported again.
+            For Each strTable As String In New String() {"M_PERSON", "M_SERVICE", "M_DIAG", "M_PROCED", "M_DRUG"}
+                clsBusinessEntity.Lc_BusinessEntity.Delete_Table(strTable, tmpROWid)
+            Next
+            clsBusinessEntity.Lc_BusinessEntity.Delete_M_UPLOAD("M_UPLOAD", tmpROWid)
+            clsBusinessEntity.Lc_BusinessEntity.Delete_Table_FileUpload("M_FILES_UPLOAD", tmpROWid)
         Finally
             Me.Cursor = Cursors.Hand
         End Try
@@ -288,8 +294,8 @@ Public Class frmImportOP
                 tmpDataRowID = 0
             End If
             DTtxt1 = ClsBusiness.Lc_Business.ImportDataTable_M_18("M_PERSON").Tables(0)
-            ' Lines are split on LF only, so in CRLF files the last field keeps a trailing CR.
-            ' DIAG, PROCED and DRUG strip it from their last field.
+            ' Lines are split on LF, so in CRLF files the last field keeps a trailing CR.
+            ' PERSON and SERVICE strip it from the line, DIAG, PROCED and DRUG from their last field.
             Dim strs1() As String = fileText1.Split(vbLf)
 
             Me.ToolStripProgressBar1.Maximum = strs1.Length
@@ -299,7 +305,7 @@ Public Class frmImportOP
                 ' IndexOutOfRangeException, which is reported below with tmpError.
                 If (strs1(i).IndexOf("|")) <> -1 Then
 
-                    Dim strsFields1() As String = strs1(i).Split("|")
+                    Dim strsFields1() As String = strs1(i).Replace(vbCr, "").Split("|")
 
                     Dim tmpos As String = CStr(i + tmpDataRowID).ToString
                     Dim tmpPCUCODE As String = strsFields1(0)
@@ -408,7 +414,7 @@ Public Class frmImportOP
             For i = 0 To strs2.Length - 1
 
                 If (strs2(i).IndexOf("|")) <> -1 Then
-                    Dim strsFields2() As String = strs2(i).Split("|")
+                    Dim strsFields2() As String = strs2(i).Replace(vbCr, "").Split("|")
 
                     Dim tmpos As String = CStr(i + tmpDataRowID).ToString
                     Dim tmpPCUCODE As String = strsFields2(0)
@@ -432,10 +438,9 @@ Public Class frmImportOP
                     Dim tmpPAY As String = strsFields2(18)
                     Dim tmpSERVICE_TYPE As String = strsFields2(19)
                     If tmpPRICE.ToString.Trim <> "" Then
-                        ' ClinicShort takes the first three characters of field 17 and is empty
-                        ' when that field is blank. A non-blank value shorter than three
-                        ' characters throws ArgumentOutOfRangeException, which is reported below.
-                        tmpDataClinic = strsFields2(17).ToString.Substring(0, 3)
+                        ' ClinicShort takes the first three characters of field 17 (all of a
+                        ' shorter value) and is empty when that field is blank.
+                        tmpDataClinic = Mid(strsFields2(17).ToString, 1, 3)
                     Else
                         tmpDataClinic = ""
                     End If
@@ -474,7 +479,7 @@ Public Class frmImportOP
             clsBusinessEntity.Lc_BusinessEntity.checkMoneyDot("M_SERVICE", ",SE1120", "PRICE", tmpROWid)
             clsBusinessEntity.Lc_BusinessEntity.checkMoney("M_SERVICE", ",SE1121", "PAY", tmpROWid)
             clsBusinessEntity.Lc_BusinessEntity.checkMoneyDot("M_SERVICE", ",SE1121", "PAY", tmpROWid)
-            clsBusinessEntity.Lc_BusinessEntity.checkNotNull("M_SERVICE", ",SE1101", "PAY", tmpROWid)
+            clsBusinessEntity.Lc_BusinessEntity.checkNotNull("M_SERVICE", ",SE1121", "PAY", tmpROWid)
             clsBusinessEntity.Lc_BusinessEntity.checkREFER1("M_SERVICE", ",SE1126", "REFERIN", "REFINHOS", "5", tmpROWid)
             clsBusinessEntity.Lc_BusinessEntity.checkREFER1("M_SERVICE", ",SE1128", "REFEROUT", "REFOUHOS", "5", tmpROWid)
             clsBusinessEntity.Lc_BusinessEntity.checkNotInValue("M_SERVICE", ",SE1125", "REFERIN", "'0','1'", tmpROWid)
@@ -710,6 +715,7 @@ Public Class frmImportOP
             clsBusinessEntity.Lc_BusinessEntity.InstTables_M_UPLOAD("REFER", "0", "B", "OP Package", tmpROWid, tmpFilename, Date.Now)
 
         Catch ex As IO.FileNotFoundException
+            Throw
         Catch ex As Exception
             ' The message includes tmpError, the leading fields of the last line parsed. The
             ' exception is rethrown so that Import shows its own error and Button3 stays disabled.

@@ -217,6 +217,12 @@ Public Class frmImportPP
             Button3.Enabled = True
         Catch ex As Exception
             MessageBox.Show("เกิดข้อผิดพลาดในการนำเข้าข้อมูล" & vbNewLine + ex.Message)
+            ' The failed batch's rows are removed, so none stay and it can be imported again.
+            For Each strTable As String In New String() {"M_PERSON", "M_EPI", "M_ANC", "M_FP", "M_MCH", "M_PP"}
+                clsBusinessEntity.Lc_BusinessEntity.Delete_Table(strTable, tmpROWid)
+            Next
+            clsBusinessEntity.Lc_BusinessEntity.Delete_M_UPLOAD("M_UPLOAD", tmpROWid)
+            clsBusinessEntity.Lc_BusinessEntity.Delete_Table_FileUpload("M_FILES_UPLOAD", tmpROWid)
         Finally
             Me.Cursor = Cursors.Hand
         End Try
@@ -245,8 +251,8 @@ Public Class frmImportPP
                 tmpROWid = "1"
             End If
 
-            ' The upload header is written before any file is loaded, so it exists even if a later
-            ' file fails.
+            ' The upload header is written before any file is loaded. If a later file fails,
+            ' Import removes it with the rows already saved under it.
             clsBusinessEntity.Lc_BusinessEntity.InstTables_M_FILE_UPLOAD(tmpROWid, tmpFilename, _
             "3", "PP Package", Date.Now)
 
@@ -264,8 +270,8 @@ Public Class frmImportPP
 
             DTtxt1 = ClsBusiness.Lc_Business.ImportDataTable_M_18("M_PERSON").Tables(0)
 
-            ' Splitting on line feed alone means CRLF files leave a carriage return at the end of
-            ' each line's last field.
+            ' Splitting on line feed leaves a CRLF line's carriage return at its end, so each
+            ' file strips it from the line before splitting it into fields.
             Dim data1() As String = fileText1.Split(ControlChars.Lf)
             ' The bar maximum is the raw line count, but PerformStep runs only for data lines, so
             ' the bar may stop short of full.
@@ -278,7 +284,7 @@ Public Class frmImportPP
                     ' A line with fewer fields than the indexes read below throws
                     ' IndexOutOfRangeException. That exception ends the whole import through the
                     ' outer Catch.
-                    Dim fields As String() = data1(i).Split("|")
+                    Dim fields As String() = data1(i).Replace(vbCr, "").Split("|")
                     ' Row numbers start at tmpDataRowID and advance with the line index i,
                     ' including lines that were skipped. Example: if AMOUNT returns 100, the first
                     ' line gets 101 and the fourth line gets 104. A skipped second line leaves 102
@@ -394,7 +400,7 @@ Public Class frmImportPP
                 For i As Integer = 0 To Data6.Length - 1
                     If Data6(i).IndexOf("|") = -1 Then
                     Else
-                        Dim fields As String() = Data6(i).Split("|")
+                        Dim fields As String() = Data6(i).Replace(vbCr, "").Split("|")
                         Dim EPIROWNO As String = CStr(i + tmpDataRowID).ToString
                         Dim PCUCODE As String = fields(0)
                         Dim PID As String = fields(1)
@@ -462,7 +468,7 @@ Public Class frmImportPP
                 For i As Integer = 0 To Data7.Length - 1
                     If Data7(i).IndexOf("|") = -1 Then
                     Else
-                        Dim fields As String() = Data7(i).Split("|")
+                        Dim fields As String() = Data7(i).Replace(vbCr, "").Split("|")
                         Dim ANCROWNO As String = CStr(i + tmpDataRowID).ToString
                         Dim PCUCODE As String = fields(0)
                         Dim PID As String = fields(1)
@@ -533,7 +539,7 @@ Public Class frmImportPP
                 For i As Integer = 0 To Data8.Length - 1
                     If Data8(i).IndexOf("|") = -1 Then
                     Else
-                        Dim fields As String() = Data8(i).Split("|")
+                        Dim fields As String() = Data8(i).Replace(vbCr, "").Split("|")
                         Dim FPROWNO As String = CStr(i + tmpDataRowID).ToString
                         Dim PCUCODE As String = fields(0)
                         Dim PID As String = fields(1)
@@ -603,7 +609,7 @@ Public Class frmImportPP
                 For i As Integer = 0 To Data10.Length - 1
                     If Data10(i).IndexOf("|") = -1 Then
                     Else
-                        Dim fields As String() = Data10(i).Split("|")
+                        Dim fields As String() = Data10(i).Replace(vbCr, "").Split("|")
                         Dim MCHROWNO As String = CStr(i + tmpDataRowID).ToString
                         Dim PCUCODE As String = fields(0)
                         Dim PID As String = fields(1)
@@ -715,7 +721,7 @@ Public Class frmImportPP
                 For i As Integer = 0 To Data9.Length - 1
                     If Data9(i).IndexOf("|") = -1 Then
                     Else
-                        Dim fields As String() = Data9(i).Split("|")
+                        Dim fields As String() = Data9(i).Replace(vbCr, "").Split("|")
                         Dim PPROWNO As String = CStr(i + tmpDataRowID).ToString
                         Dim PCUCODE As String = fields(0)
                         Dim PID As String = fields(1)
@@ -784,7 +790,7 @@ Public Class frmImportPP
                 lsvResult.Refresh()
             End If
         Catch ex As IO.FileNotFoundException
-
+            Throw
         Catch ex As Exception
             ' The error is shown here and then rethrown. Import catches it and shows its own
             ' message as well.

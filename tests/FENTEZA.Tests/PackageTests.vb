@@ -33,14 +33,28 @@ Public Class PackageTests
         f.Close()
     End Sub
 
+    ''' <summary>
+    ''' A SERVICE row with a two-character clinic code and no PAY loads, flagged with the clinic's
+    ''' and PAY's codes; CRLF lines (as the unit's programs write them) leave no CR in a last field.
+    ''' </summary>
+    <Fact>
+    Public Sub ImportOPLoadsCrlfLinesAShortClinicAndAnEmptyPay()
+        Dim f As New frmImportOP
+        Assert.Equal({Done}, Import(f, f.cmdBrowse, f.cmdImport, Package("FOP", "PERSON", Person("P1", "1", "2") & vbCr,
+                     "SERVICE", Service("P1", "S1", "20110115").Replace("|04321|0.00|", "|04321||").Replace("|10100|", "|11|") & vbCr, "DIAG", Diag("P1", "S1", "20110115") & vbCr)))
+        Assert.Equal({"20110115 11 SE1106,SE1121 0.00"}, Rows("SELECT p.D_UPDATE, s.SUBCLINIC, s.CODE_ID, s.COST FROM m_person p, m_service s"))
+        f.Close()
+    End Sub
+
     <Fact>
     Public Sub ImportPPLoadsTheFilesUnderANewBatch()
-        Dim zip As String = Package("FPP", "PERSON", Person("P1", "1", "2"),
-                                    "EPI", "04321|P1|S1|20110115|010|04321|20110115",
-                                    "ANC", "04321|P1|S1|20110115|04321|1|1|20|3|20110115",
-                                    "FP", "04321|P1|S1|20110115|1|D1|1|04321|20110115",
-                                    "MCH", "04321|P1|1|20100501|20110205|1|1|1|20100601|35|1|1|0|0|0|20110201|1|1|04321|1|1|1|0|20110205|||1|20110215",
-                                    "PP", PP("P1", "20110205"))
+        ' CRLF lines, as the unit's programs write them.
+        Dim zip As String = Package("FPP", "PERSON", Person("P1", "1", "2") & vbCr,
+                                    "EPI", "04321|P1|S1|20110115|010|04321|20110115" & vbCr,
+                                    "ANC", "04321|P1|S1|20110115|04321|1|1|20|3|20110115" & vbCr,
+                                    "FP", "04321|P1|S1|20110115|1|D1|1|04321|20110115" & vbCr,
+                                    "MCH", "04321|P1|1|20100501|20110205|1|1|1|20100601|35|1|1|0|0|0|20110201|1|1|04321|1|1|1|0|20110205|||1|20110215" & vbCr,
+                                    "PP", PP("P1", "20110205") & vbCr)
         Dim f As New frmImportPP
         Assert.Equal({Done}, Import(f, f.cmdBrowse, f.cmdImport, zip))
         Assert.Equal(Path.GetFileName(zip) & " 3", Scalar("SELECT CONCAT(FILENAME, ' ', TYPE) FROM m_files_upload WHERE ROWID = 1"))
@@ -49,9 +63,23 @@ Public Class PackageTests
                      Rows("SELECT 'PERSON', STATUS, CODE_ID FROM m_person WHERE FILENAME = '1' UNION ALL SELECT 'EPI', STATUS, VCCTYPE FROM m_epi WHERE FILENAME = '1' " &
                           "UNION ALL SELECT 'ANC', STATUS, CODE_ID FROM m_anc WHERE FILENAME = '1' UNION ALL SELECT 'FP', STATUS, FPPLACE FROM m_fp WHERE FILENAME = '1' " &
                           "UNION ALL SELECT 'MCH', STATUS, PPCARE1 FROM m_mch WHERE FILENAME = '1' UNION ALL SELECT 'PP', STATUS, BWEIGHT FROM m_pp WHERE FILENAME = '1'"))
+        Assert.Equal({"20110115", "20110215"}, Rows("SELECT DISTINCT D_UPDATE FROM (SELECT D_UPDATE FROM m_person UNION ALL SELECT D_UPDATE FROM m_epi UNION ALL SELECT D_UPDATE FROM m_anc " &
+                                                    "UNION ALL SELECT D_UPDATE FROM m_fp UNION ALL SELECT D_UPDATE FROM m_mch UNION ALL SELECT D_UPDATE FROM m_pp) t ORDER BY 1"))
         Assert.Equal({"ANC 1", "EPI 1", "FP 1", "MCH 1", "PERSON 1", "PP 1"}, Listed(f.lsvResult).OrderBy(Function(s) s))
         Assert.True(f.Button3.Enabled)
         f.Close()
+    End Sub
+
+    ''' <summary>A file that fails part way (a short line after PERSON is saved) leaves no part of its batch.</summary>
+    <Fact>
+    Public Sub ImportLeavesNothingOfAFailedPackage()
+        Dim op As New frmImportOP, pp As New frmImportPP
+        Assert.StartsWith("เกิดข้อผิดพลาดในการนำเข้าข้อมูล", Import(op, op.cmdBrowse, op.cmdImport, Package("FOP", "PERSON", Person("P1", "1", "2"),
+                          "SERVICE", Service("P1", "S1", "20110115"), "DIAG", "04321|P1")).Last())
+        Assert.StartsWith("เกิดข้อผิดพลาดในการนำเข้าข้อมูล", Import(pp, pp.cmdBrowse, pp.cmdImport, Package("FPP", "PERSON", Person("P1", "1", "2"), "EPI", "04321|P1")).Last())
+        Assert.Equal({"0 0 0 0"}, Rows("SELECT (SELECT COUNT(*) FROM m_files_upload), (SELECT COUNT(*) FROM m_upload), (SELECT COUNT(*) FROM m_person), (SELECT COUNT(*) FROM m_service)"))
+        op.Close()
+        pp.Close()
     End Sub
 
     <Fact>
