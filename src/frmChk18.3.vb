@@ -58,88 +58,88 @@ Partial Public Class frmChk18
 
                     If strFile = "SERVICE" Then
 
-                        strWhere = "PCUCODE = '" & dtsCheckDup.Tables(0).Rows(i).Item("PCUCODE").ToString & _
-                                          "' AND PID = '" & dtsCheckDup.Tables(0).Rows(i).Item("PID").ToString & _
-                                          "' AND SEQ = '" & dtsCheckDup.Tables(0).Rows(i).Item("SEQ").ToString & _
-                                          "' AND DATE_SERV = '" & dtsCheckDup.Tables(0).Rows(i).Item("DATE_SERV").ToString & _
-                                          "' AND CLINIC = '" & dtsCheckDup.Tables(0).Rows(i).Item("CLINIC").ToString & "'"
+                        strWhere = "PCUCODE = @PCUCODE" & _
+                                          " AND PID = @PID" & _
+                                          " AND SEQ = @SEQ" & _
+                                          " AND DATE_SERV = @DATE_SERV" & _
+                                          " AND CLINIC = @CLINIC"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend)
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "DIAG" Then
 
-                        strWhere = "PCUCODE = '" & dtsCheckDup.Tables(0).Rows(i).Item("PCUCODE").ToString & _
-                                                      "' AND PID = '" & dtsCheckDup.Tables(0).Rows(i).Item("PID").ToString & _
-                                                      "' AND SEQ = '" & dtsCheckDup.Tables(0).Rows(i).Item("SEQ").ToString & _
-                                                      "' AND DATE_SERV = '" & dtsCheckDup.Tables(0).Rows(i).Item("DATE_SERV").ToString & _
-                                                      "' AND DIAGCODE = '" & dtsCheckDup.Tables(0).Rows(i).Item("DIAGCODE").ToString & _
-                                                      "' AND CLINIC = '" & dtsCheckDup.Tables(0).Rows(i).Item("CLINIC").ToString & "'"
+                        strWhere = "PCUCODE = @PCUCODE" & _
+                                                      " AND PID = @PID" & _
+                                                      " AND SEQ = @SEQ" & _
+                                                      " AND DATE_SERV = @DATE_SERV" & _
+                                                      " AND DIAGCODE = @DIAGCODE" & _
+                                                      " AND CLINIC = @CLINIC"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend)
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "PROCED" Then
 
-                        strWhere = "PCUCODE = '" & dtsCheckDup.Tables(0).Rows(i).Item("PCUCODE").ToString & _
-                                                          "' AND PID = '" & dtsCheckDup.Tables(0).Rows(i).Item("PID").ToString & _
-                                                          "' AND SEQ = '" & dtsCheckDup.Tables(0).Rows(i).Item("SEQ").ToString & _
-                                                          "' AND DATE_SERV = '" & dtsCheckDup.Tables(0).Rows(i).Item("DATE_SERV").ToString & _
-                                                          "' AND PROCED = '" & dtsCheckDup.Tables(0).Rows(i).Item("PROCED").ToString & _
-                                                          "' AND CLINIC = '" & dtsCheckDup.Tables(0).Rows(i).Item("CLINIC").ToString & "'"
+                        strWhere = "PCUCODE = @PCUCODE" & _
+                                                          " AND PID = @PID" & _
+                                                          " AND SEQ = @SEQ" & _
+                                                          " AND DATE_SERV = @DATE_SERV" & _
+                                                          " AND PROCED = @PROCED" & _
+                                                          " AND CLINIC = @CLINIC"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend)
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "DRUG" Then
 
-                        strWhere = "PCUCODE = '" & dtsCheckDup.Tables(0).Rows(i).Item("PCUCODE").ToString & _
-                                                          "' AND PID = '" & dtsCheckDup.Tables(0).Rows(i).Item("PID").ToString & _
-                                                          "' AND SEQ = '" & dtsCheckDup.Tables(0).Rows(i).Item("SEQ").ToString & _
-                                                          "' AND DATE_SERV = '" & dtsCheckDup.Tables(0).Rows(i).Item("DATE_SERV").ToString & _
-                                                          "' AND DIDSTD = '" & dtsCheckDup.Tables(0).Rows(i).Item("DIDSTD").ToString & _
-                                                          "' AND CLINIC = '" & dtsCheckDup.Tables(0).Rows(i).Item("CLINIC").ToString & "'"
+                        strWhere = "PCUCODE = @PCUCODE" & _
+                                                          " AND PID = @PID" & _
+                                                          " AND SEQ = @SEQ" & _
+                                                          " AND DATE_SERV = @DATE_SERV" & _
+                                                          " AND DIDSTD = @DIDSTD" & _
+                                                          " AND CLINIC = @CLINIC"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend)
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "EPI" Then
 
-                        strWhere = "PCUCODE = '" & dtsCheckDup.Tables(0).Rows(i).Item("PCUCODE").ToString & _
-                                                      "' AND PID = '" & dtsCheckDup.Tables(0).Rows(i).Item("PID").ToString & _
-                                                      "' AND DATE_SERV = '" & dtsCheckDup.Tables(0).Rows(i).Item("DATE_SERV").ToString & _
-                                                      "' AND VCCTYPE = '" & dtsCheckDup.Tables(0).Rows(i).Item("VCCTYPE").ToString & "'"
+                        strWhere = "PCUCODE = @PCUCODE" & _
+                                                      " AND PID = @PID" & _
+                                                      " AND DATE_SERV = @DATE_SERV" & _
+                                                      " AND VCCTYPE = @VCCTYPE"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend)
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "ANC" Then
 
-                        strWhere = "PCUCODE = '" & dtsCheckDup.Tables(0).Rows(i).Item("PCUCODE").ToString & _
-                                                      "' AND PID = '" & dtsCheckDup.Tables(0).Rows(i).Item("PID").ToString & _
-                                                      "' AND DATE_SERV = '" & dtsCheckDup.Tables(0).Rows(i).Item("DATE_SERV").ToString & "'"
+                        strWhere = "PCUCODE = @PCUCODE" & _
+                                                      " AND PID = @PID" & _
+                                                      " AND DATE_SERV = @DATE_SERV"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend)
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "FP" Then
 
-                        strWhere = "PCUCODE = '" & dtsCheckDup.Tables(0).Rows(i).Item("PCUCODE").ToString & _
-                                                      "' AND PID = '" & dtsCheckDup.Tables(0).Rows(i).Item("PID").ToString & _
-                                                      "' AND DATE_SERV = '" & dtsCheckDup.Tables(0).Rows(i).Item("DATE_SERV").ToString & _
-                                                      "' AND FPTYPE = '" & dtsCheckDup.Tables(0).Rows(i).Item("FPTYPE").ToString & "'"
+                        strWhere = "PCUCODE = @PCUCODE" & _
+                                                      " AND PID = @PID" & _
+                                                      " AND DATE_SERV = @DATE_SERV" & _
+                                                      " AND FPTYPE = @FPTYPE"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend)
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "PP" Then
 
-                        strWhere = "PCUCODE = '" & dtsCheckDup.Tables(0).Rows(i).Item("PCUCODE").ToString & _
-                                                      "' AND PID = '" & dtsCheckDup.Tables(0).Rows(i).Item("PID").ToString & _
-                                                      "' AND GRAVIDA = '" & dtsCheckDup.Tables(0).Rows(i).Item("GRAVIDA").ToString & "'"
+                        strWhere = "PCUCODE = @PCUCODE" & _
+                                                      " AND PID = @PID" & _
+                                                      " AND GRAVIDA = @GRAVIDA"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend)
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "MCH" Then
 
-                        strWhere = "PCUCODE = '" & dtsCheckDup.Tables(0).Rows(i).Item("PCUCODE").ToString & _
-                                                      "' AND PID = '" & dtsCheckDup.Tables(0).Rows(i).Item("PID").ToString & _
-                                                      "' AND GRAVIDA = '" & dtsCheckDup.Tables(0).Rows(i).Item("GRAVIDA").ToString & "'"
+                        strWhere = "PCUCODE = @PCUCODE" & _
+                                                      " AND PID = @PID" & _
+                                                      " AND GRAVIDA = @GRAVIDA"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend)
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
 
                     End If
@@ -177,88 +177,88 @@ Partial Public Class frmChk18
 
                     If strFile = "SERVICE" Then
 
-                        strWhere = "PCUCODE = '" & dtsCheckDup.Tables(0).Rows(i).Item("PCUCODE").ToString & _
-                                          "' AND PID = '" & dtsCheckDup.Tables(0).Rows(i).Item("PID").ToString & _
-                                          "' AND SEQ = '" & dtsCheckDup.Tables(0).Rows(i).Item("SEQ").ToString & _
-                                          "' AND DATE_SERV = '" & dtsCheckDup.Tables(0).Rows(i).Item("DATE_SERV").ToString & _
-                                          "' AND CLINIC = '" & dtsCheckDup.Tables(0).Rows(i).Item("CLINIC").ToString & "'"
+                        strWhere = "PCUCODE = @PCUCODE" & _
+                                          " AND PID = @PID" & _
+                                          " AND SEQ = @SEQ" & _
+                                          " AND DATE_SERV = @DATE_SERV" & _
+                                          " AND CLINIC = @CLINIC"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend)
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "DIAG" Then
 
-                        strWhere = "PCUCODE = '" & dtsCheckDup.Tables(0).Rows(i).Item("PCUCODE").ToString & _
-                                                      "' AND PID = '" & dtsCheckDup.Tables(0).Rows(i).Item("PID").ToString & _
-                                                      "' AND SEQ = '" & dtsCheckDup.Tables(0).Rows(i).Item("SEQ").ToString & _
-                                                      "' AND DATE_SERV = '" & dtsCheckDup.Tables(0).Rows(i).Item("DATE_SERV").ToString & _
-                                                      "' AND DIAGCODE = '" & dtsCheckDup.Tables(0).Rows(i).Item("DIAGCODE").ToString & _
-                                                      "' AND CLINIC = '" & dtsCheckDup.Tables(0).Rows(i).Item("CLINIC").ToString & "'"
+                        strWhere = "PCUCODE = @PCUCODE" & _
+                                                      " AND PID = @PID" & _
+                                                      " AND SEQ = @SEQ" & _
+                                                      " AND DATE_SERV = @DATE_SERV" & _
+                                                      " AND DIAGCODE = @DIAGCODE" & _
+                                                      " AND CLINIC = @CLINIC"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend)
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "PROCED" Then
 
-                        strWhere = "PCUCODE = '" & dtsCheckDup.Tables(0).Rows(i).Item("PCUCODE").ToString & _
-                                                          "' AND PID = '" & dtsCheckDup.Tables(0).Rows(i).Item("PID").ToString & _
-                                                          "' AND SEQ = '" & dtsCheckDup.Tables(0).Rows(i).Item("SEQ").ToString & _
-                                                          "' AND DATE_SERV = '" & dtsCheckDup.Tables(0).Rows(i).Item("DATE_SERV").ToString & _
-                                                          "' AND PROCED = '" & dtsCheckDup.Tables(0).Rows(i).Item("PROCED").ToString & _
-                                                          "' AND CLINIC = '" & dtsCheckDup.Tables(0).Rows(i).Item("CLINIC").ToString & "'"
+                        strWhere = "PCUCODE = @PCUCODE" & _
+                                                          " AND PID = @PID" & _
+                                                          " AND SEQ = @SEQ" & _
+                                                          " AND DATE_SERV = @DATE_SERV" & _
+                                                          " AND PROCED = @PROCED" & _
+                                                          " AND CLINIC = @CLINIC"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend)
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "DRUG" Then
 
-                        strWhere = "PCUCODE = '" & dtsCheckDup.Tables(0).Rows(i).Item("PCUCODE").ToString & _
-                                                          "' AND PID = '" & dtsCheckDup.Tables(0).Rows(i).Item("PID").ToString & _
-                                                          "' AND SEQ = '" & dtsCheckDup.Tables(0).Rows(i).Item("SEQ").ToString & _
-                                                          "' AND DATE_SERV = '" & dtsCheckDup.Tables(0).Rows(i).Item("DATE_SERV").ToString & _
-                                                          "' AND DIDSTD = '" & dtsCheckDup.Tables(0).Rows(i).Item("DIDSTD").ToString & _
-                                                          "' AND CLINIC = '" & dtsCheckDup.Tables(0).Rows(i).Item("CLINIC").ToString & "'"
+                        strWhere = "PCUCODE = @PCUCODE" & _
+                                                          " AND PID = @PID" & _
+                                                          " AND SEQ = @SEQ" & _
+                                                          " AND DATE_SERV = @DATE_SERV" & _
+                                                          " AND DIDSTD = @DIDSTD" & _
+                                                          " AND CLINIC = @CLINIC"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend)
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "EPI" Then
 
-                        strWhere = "PCUCODE = '" & dtsCheckDup.Tables(0).Rows(i).Item("PCUCODE").ToString & _
-                                                      "' AND PID = '" & dtsCheckDup.Tables(0).Rows(i).Item("PID").ToString & _
-                                                      "' AND DATE_SERV = '" & dtsCheckDup.Tables(0).Rows(i).Item("DATE_SERV").ToString & _
-                                                      "' AND VCCTYPE = '" & dtsCheckDup.Tables(0).Rows(i).Item("VCCTYPE").ToString & "'"
+                        strWhere = "PCUCODE = @PCUCODE" & _
+                                                      " AND PID = @PID" & _
+                                                      " AND DATE_SERV = @DATE_SERV" & _
+                                                      " AND VCCTYPE = @VCCTYPE"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend)
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "ANC" Then
 
-                        strWhere = "PCUCODE = '" & dtsCheckDup.Tables(0).Rows(i).Item("PCUCODE").ToString & _
-                                                      "' AND PID = '" & dtsCheckDup.Tables(0).Rows(i).Item("PID").ToString & _
-                                                      "' AND DATE_SERV = '" & dtsCheckDup.Tables(0).Rows(i).Item("DATE_SERV").ToString & "'"
+                        strWhere = "PCUCODE = @PCUCODE" & _
+                                                      " AND PID = @PID" & _
+                                                      " AND DATE_SERV = @DATE_SERV"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend)
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "FP" Then
 
-                        strWhere = "PCUCODE = '" & dtsCheckDup.Tables(0).Rows(i).Item("PCUCODE").ToString & _
-                                                      "' AND PID = '" & dtsCheckDup.Tables(0).Rows(i).Item("PID").ToString & _
-                                                      "' AND DATE_SERV = '" & dtsCheckDup.Tables(0).Rows(i).Item("DATE_SERV").ToString & _
-                                                      "' AND FPTYPE = '" & dtsCheckDup.Tables(0).Rows(i).Item("FPTYPE").ToString & "'"
+                        strWhere = "PCUCODE = @PCUCODE" & _
+                                                      " AND PID = @PID" & _
+                                                      " AND DATE_SERV = @DATE_SERV" & _
+                                                      " AND FPTYPE = @FPTYPE"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend)
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "PP" Then
 
-                        strWhere = "PCUCODE = '" & dtsCheckDup.Tables(0).Rows(i).Item("PCUCODE").ToString & _
-                                                      "' AND PID = '" & dtsCheckDup.Tables(0).Rows(i).Item("PID").ToString & _
-                                                      "' AND GRAVIDA = '" & dtsCheckDup.Tables(0).Rows(i).Item("GRAVIDA").ToString & "'"
+                        strWhere = "PCUCODE = @PCUCODE" & _
+                                                      " AND PID = @PID" & _
+                                                      " AND GRAVIDA = @GRAVIDA"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend)
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "MCH" Then
 
-                        strWhere = "PCUCODE = '" & dtsCheckDup.Tables(0).Rows(i).Item("PCUCODE").ToString & _
-                                                      "' AND PID = '" & dtsCheckDup.Tables(0).Rows(i).Item("PID").ToString & _
-                                                      "' AND GRAVIDA = '" & dtsCheckDup.Tables(0).Rows(i).Item("GRAVIDA").ToString & "'"
+                        strWhere = "PCUCODE = @PCUCODE" & _
+                                                      " AND PID = @PID" & _
+                                                      " AND GRAVIDA = @GRAVIDA"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend)
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
 
                     End If
@@ -271,6 +271,10 @@ Partial Public Class frmChk18
         End Try
 
     End Sub
+
+    Private Function DupParams(ByVal dr As DataRow, ByVal strField As String) As MySql.Data.MySqlClient.MySqlParameter()
+        Return Array.ConvertAll(strField.Split(","), Function(f) New MySql.Data.MySqlClient.MySqlParameter("@" & f, dr.Item(f).ToString))
+    End Function
 
 #End Region
 End Class

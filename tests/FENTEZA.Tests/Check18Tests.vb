@@ -78,16 +78,18 @@ Public Class Check18Tests
     Public Sub DuplicatesFlagOnlyTheRightRecords()
         ' Two groups of persons share a CID; person 5 has two PP groups, each a repeated
         ' PCUCODE+PID+GRAVIDA, the second starting at a ROWID above its GRAVIDA; person 6, a
-        ' woman, has one repeated MCH record.
+        ' woman, has one repeated MCH record; person 5 also has a repeated visit whose SEQ holds
+        ' a quote.
         Dim id As String = ImportBatch({Person("1111111111111", "1"), Person("1111111111111", "2"), Person("3333333333333", "3"), Person("3333333333333", "4"), Person("5555555555555", "5"), Person("6666666666666", "6")},
-                                       {}, {}, {Pp("5", "2"), Pp("5", "2"), Pp("5", "1"), Pp("5", "1")}, {Mch("6", "1"), Mch("6", "1")})
+                                       {Service("5", "S'1", "20110315"), Service("5", "S'1", "20110315")}, {Diag("5", "S'1", "20110315")}, {Pp("5", "2"), Pp("5", "2"), Pp("5", "1"), Pp("5", "1")}, {Mch("6", "1"), Mch("6", "1")})
         Exec("UPDATE m_person SET SEX = '2' WHERE PID = '6'")
         Checked(id).Close()
 
         ' Every person holding a duplicated CID is flagged (first group too); they are used by no
         ' file either.
         Assert.Equal({"1:PE9202,PE9200", "1:PE9202,PE9200", "1:PE9202,PE9200", "1:PE9202,PE9200", "2:", "2:"}, Rows("M_PERSON"))
-        ' Only the later record of each PP or MCH group is flagged, under its code alone.
+        ' Only the later record of each service, PP or MCH group is flagged, under its code alone.
+        Assert.Equal({"2:", "1:OP9299"}, Rows("M_SERVICE"))
         Assert.Equal({"2:", "1:PP9299", "2:", "1:PP9299"}, Rows("M_PP"))
         Assert.Equal({"2:", "1:MC9299"}, Rows("M_MCH"))
     End Sub
