@@ -338,10 +338,10 @@ Partial Public Class frmExport
             If ds.Tables(0).Rows.Count > 0 Then
                 ' Every row is passed, with a filter on its own PCUCODE and PID plus its ROWID.
                 For tmpI = 0 To ds.Tables(0).Rows.Count - 1
-                    filter = "PCUCODE = '" + ds.Tables(0).Rows(tmpI)("PCUCODE").ToString + "' AND PID = '" + _
-                            ds.Tables(0).Rows(tmpI)("PID").ToString + "'"
+                    filter = "PCUCODE = @PCUCODE AND PID = @PID"
                     rowId = ds.Tables(0).Rows(tmpI)("ROWID").ToString
-                    If Not ClsBusinessEntity.Lc_BusinessEntity.updateDup3("M_PERSON", filter, rowId) Then Exit Function
+                    If Not ClsBusinessEntity.Lc_BusinessEntity.updateDup3("M_PERSON", filter, rowId, {New MySql.Data.MySqlClient.MySqlParameter("@PCUCODE", ds.Tables(0).Rows(tmpI)("PCUCODE").ToString), _
+                            New MySql.Data.MySqlClient.MySqlParameter("@PID", ds.Tables(0).Rows(tmpI)("PID").ToString)}) Then Exit Function
                 Next
             End If
             DupAction = True

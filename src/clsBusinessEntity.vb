@@ -609,7 +609,7 @@ Public Class clsBusinessEntity
             MsgBox(ex.Message)
         End Try
     End Function
-    Public Function updateDup3(ByVal strTable As String, ByVal strField As String, ByVal strField2 As String) As Boolean
+    Public Function updateDup3(ByVal strTable As String, ByVal strField As String, ByVal strField2 As String, Optional ByVal params() As MySqlParameter = Nothing) As Boolean
         updateDup3 = False
         Try
             Lc_sb = New Text.StringBuilder
@@ -619,7 +619,7 @@ Public Class clsBusinessEntity
 
             Lc_SQL = Lc_sb.ToString()
 
-            If Not CommExecuteTrans(Lc_SQL) Then Exit Function
+            If Not CommExecuteTrans(Lc_SQL, params) Then Exit Function
 
             updateDup3 = True
         Catch ex As Exception

@@ -27,6 +27,8 @@ Public Class ExportTests
     <Fact>
     Public Sub ExportZipsPassedRecordsMarksThemSentAndClearsCounts()
         Exec("INSERT INTO m_person (ROWID, PCUCODE, CID, PID, NAME, LNAME, SEX, BIRTH, FILENAME, STATUS) VALUES (1, '04321', '1100100000001', '7', 'A', 'B', '1', '19800101', 'F1', '2')")
+        ' A repeated person with a quote in PID, used by no file, goes through the duplicate pass.
+        Exec("INSERT INTO m_person (ROWID, PCUCODE, CID, PID, NAME, LNAME, SEX, BIRTH, FILENAME, STATUS) VALUES (2, '04321', '1100100000002', '8''', 'C', 'D', '1', '19800101', 'F1', '2'), (3, '04321', '1100100000002', '8''', 'C', 'D', '1', '19800101', 'F1', '2')")
         Exec("INSERT INTO m_service (ROWID, PCUCODE, PID, SEQ, DATE_SERV, CLINIC, FILENAME, STATUS) VALUES (1, '04321', '7', '100', '20110115', '00100', 'F1', '2')")
         Exec("INSERT INTO m_diag (ROWID, PCUCODE, PID, SEQ, DATE_SERV, DIAGTYPE, DIAGCODE, CLINIC, FILENAME, STATUS) VALUES (1, '04321', '7', '100', '20110115', '1', 'J00', '00100', 'F1', '2'), (2, '04321', '7', '100', '20110115', '4', 'X99', '00100', 'F1', '1')")
         Exec("INSERT INTO m_pp (ROWID, PCUCODE, PID, MPID, GRAVIDA, BDATE, FILENAME, STATUS) VALUES (1, '04321', '7', '5', '1', '20110101', 'F2', '2')")
@@ -36,7 +38,7 @@ Public Class ExportTests
         Dim f As New frmExport
         Try
             Answering(Sub() f.Show())
-            Assert.Equal("PERSON=1 SERVICE=1 DIAG=1 PROCED=0 DRUG=0", Counts(f.lstOp1))
+            Assert.Equal("PERSON=2 SERVICE=1 DIAG=1 PROCED=0 DRUG=0", Counts(f.lstOp1))
             Assert.Equal("EPI=0 ANC=0 FP=0 MCH=0 PP=1", Counts(f.lsvPP))
 
             Assert.Empty(Answering(Sub() f.cmdExportOP.PerformClick()))
@@ -56,7 +58,7 @@ Public Class ExportTests
             Assert.Equal("04321|7|5|1|20110101" & New String("|"c, 12), pp(pppre & "PP.txt")(1))
             Assert.Equal(op(pre & "PERSON.txt"), pp(pppre & "PERSON.txt"))
 
-            Assert.Equal("3 3 3,1 3", Scalar("SELECT CONCAT_WS(' ', (SELECT STATUS FROM m_person), (SELECT STATUS FROM m_service), (SELECT GROUP_CONCAT(STATUS ORDER BY ROWID) FROM m_diag), (SELECT STATUS FROM m_pp))"))
+            Assert.Equal("3,3,3 3 3,1 3", Scalar("SELECT CONCAT_WS(' ', (SELECT GROUP_CONCAT(STATUS ORDER BY ROWID) FROM m_person), (SELECT STATUS FROM m_service), (SELECT GROUP_CONCAT(STATUS ORDER BY ROWID) FROM m_diag), (SELECT STATUS FROM m_pp))"))
             Assert.Equal("PERSON=0 SERVICE=0 DIAG=0 PROCED=0 DRUG=0", Counts(f.lstOp1))
             Assert.Equal("EPI=0 ANC=0 FP=0 MCH=0 PP=0", Counts(f.lsvPP))
         Finally
