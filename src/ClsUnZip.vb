@@ -10,47 +10,52 @@ Public Class ClsUnZip
 
         Dim iOfCount As Integer = 1
         Dim s As ZipInputStream = New ZipInputStream(New FileStream(zipFilename, FileMode.Open, FileAccess.Read))
-        Dim theEntry As ZipEntry = s.GetNextEntry()
-        Dim stream As FileStream
-        Directory.CreateDirectory(ExtractDir)
-        ' The trailing separator keeps a sibling such as C:\out2 from counting as inside C:\out.
-        Dim baseDir As String = Path.GetFullPath(ExtractDir)
-        If Not baseDir.EndsWith(Path.DirectorySeparatorChar.ToString()) Then baseDir &= Path.DirectorySeparatorChar
+        Dim theEntry As ZipEntry = Nothing
+        Dim stream As FileStream = Nothing
+        ' Both streams are closed on every path, an error in reading or writing included.
+        Try
+            theEntry = s.GetNextEntry()
+            Directory.CreateDirectory(ExtractDir)
+            ' The trailing separator keeps a sibling such as C:\out2 from counting as inside C:\out.
+            Dim baseDir As String = Path.GetFullPath(ExtractDir)
+            If Not baseDir.EndsWith(Path.DirectorySeparatorChar.ToString()) Then baseDir &= Path.DirectorySeparatorChar
 
-        While theEntry IsNot Nothing
-            If Not IsWithinDirectory(baseDir, Path.GetFullPath(ExtractDir & "\" + theEntry.Name)) Then
-                ' Entries that resolve outside ExtractDir are not written.
-            ElseIf theEntry.IsDirectory Then
-                Directory.CreateDirectory(ExtractDir & "\" + theEntry.Name)
-            Else
+            While theEntry IsNot Nothing
+                If Not IsWithinDirectory(baseDir, Path.GetFullPath(ExtractDir & "\" + theEntry.Name)) Then
+                    ' Entries that resolve outside ExtractDir are not written.
+                ElseIf theEntry.IsDirectory Then
+                    Directory.CreateDirectory(ExtractDir & "\" + theEntry.Name)
+                Else
 
-                If Not Directory.Exists(ExtractDir & "\" + Path.GetDirectoryName(theEntry.Name)) Then
-                    Directory.CreateDirectory(ExtractDir & "\" + Path.GetDirectoryName(theEntry.Name))
-                End If
-                ' OpenOrCreate writes over an existing file from its start without truncating it.
-                stream = New FileStream(ExtractDir & "\" + theEntry.Name, FileMode.OpenOrCreate, FileAccess.Write)
-                ' data(4096) holds 4097 bytes; each read fills at most 4096.
-                Dim data(4096) As Byte
-                Dim decryptedBytesInEntry As Integer
+                    If Not Directory.Exists(ExtractDir & "\" + Path.GetDirectoryName(theEntry.Name)) Then
+                        Directory.CreateDirectory(ExtractDir & "\" + Path.GetDirectoryName(theEntry.Name))
+                    End If
+                    ' Create empties an existing file, so none of its old bytes are left after the new data.
+                    stream = New FileStream(ExtractDir & "\" + theEntry.Name, FileMode.Create, FileAccess.Write)
+                    ' data(4096) holds 4097 bytes; each read fills at most 4096.
+                    Dim data(4096) As Byte
+                    Dim decryptedBytesInEntry As Integer
 
 
-                decryptedBytesInEntry = s.Read(data, 0, 4096)
-                While decryptedBytesInEntry > 0
-                    stream.Write(data, 0, decryptedBytesInEntry)
                     decryptedBytesInEntry = s.Read(data, 0, 4096)
-                End While
+                    While decryptedBytesInEntry > 0
+                        stream.Write(data, 0, decryptedBytesInEntry)
+                        decryptedBytesInEntry = s.Read(data, 0, 4096)
+                    End While
 
-                stream.Close()
-            End If
-            ' An error reading the next entry ends the loop and keeps the files already written.
-            Try
-                theEntry = s.GetNextEntry()
-            Catch ex As Exception
-                theEntry = Nothing
-            End Try
-        End While
-        If Not s Is Nothing Then s.Close()
-        If Not stream Is Nothing Then stream.Close()
+                    stream.Close()
+                End If
+                ' An error reading the next entry goes to the caller, so a damaged archive is not taken as whole.
+                Try
+                    theEntry = s.GetNextEntry()
+                Catch ex As Exception
+                    Throw
+                End Try
+            End While
+        Finally
+            If Not s Is Nothing Then s.Close()
+            If Not stream Is Nothing Then stream.Close()
+        End Try
 
     End Sub
 

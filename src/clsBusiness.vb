@@ -35,11 +35,15 @@ Public Class ClsBusiness
             If oleerr.ErrorCode = &H80040E37 Then
                 Throw oleerr
             End If
+            ds = Nothing
+            Lc_Errmsg = oleerr.Message
 
         Catch sqlErr As MySqlException
             If sqlErr.ErrorCode = &H80004005 Then '-2147467259
                 Throw sqlErr
             End If
+            ds = Nothing
+            Lc_Errmsg = sqlErr.Message
 
         Catch err As Exception
             ds = Nothing

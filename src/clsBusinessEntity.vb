@@ -264,11 +264,12 @@ Public Class clsBusinessEntity
 
         Catch ex As Exception
             'Rollback 
-            Lc_myTr_MySql.Rollback()
+            If Lc_myTr_MySql IsNot Nothing Then Lc_myTr_MySql.Rollback()
             MsgBox(ex.Message & vbNewLine & SqlStr)
         Finally
             If Lc_myComm_MySql IsNot Nothing Then Lc_myComm_MySql.Dispose()
             Lc_myComm_MySql = Nothing
+            Lc_myTr_MySql = Nothing
         End Try
 
 
@@ -810,14 +811,14 @@ Public Class clsBusinessEntity
             MsgBox(ex.Message)
         End Try
     End Function
-    Public Function checkAgeMCH(ByVal strTable As String, ByVal strTable2 As String, ByVal strAge1 As String, ByVal strAge2 As String, ByVal strField As String, ByVal strErrCode As String) As Boolean
+    Public Function checkAgeMCH(ByVal strTable As String, ByVal strTable2 As String, ByVal strAge1 As String, ByVal strAge2 As String, ByVal strField As String, ByVal strErrCode As String, ByVal strFile As String) As Boolean
         checkAgeMCH = False
         Try
             Lc_sb = New Text.StringBuilder
             Lc_sb.Remove(0, Lc_sb.Length)
 
             Lc_sb.Append("UPDATE " & strTable & " A , " & strTable2 & " B SET A.STATUS = '1', A.CODE_ID = CONCAT(REPLACE(IFNULL(A.CODE_ID,''),'" & strErrCode & "',''),'" & strErrCode & "')")
-            Lc_sb.Append(" WHERE (A.PID = B.PID) AND (LENGTH(TRIM(IFNULL(PPCARE1,''))) <> 0 ) ")
+            Lc_sb.Append(" WHERE A.FILENAME = '" & SqlText(strFile) & "' AND (A.PID = B.PID AND A.FILENAME = B.FILENAME) AND (LENGTH(TRIM(IFNULL(PPCARE1,''))) <> 0 ) ")
             Lc_sb.Append(" AND ((DATE_FORMAT(A.PPCARE1,'%Y')-DATE_FORMAT(B.BIRTH,'%Y') - (DATE_FORMAT(A.PPCARE1,'00-%m-%d')<DATE_FORMAT(B.BIRTH,'00-%m-%d'))) < " & strAge1 & "")
             Lc_sb.Append(" OR (DATE_FORMAT(A.PPCARE1,'%Y')-DATE_FORMAT(B.BIRTH,'%Y') - (DATE_FORMAT(A.PPCARE1,'00-%m-%d')<DATE_FORMAT(B.BIRTH,'00-%m-%d'))) > " & strAge2 & ")")
 

@@ -10,8 +10,8 @@ Public Class clsDataAccess
     Public Shared Lc_DataAcc As New clsDataAccess
     Public Shared G_ConnMDB As OleDbConnection
     Public Shared G_DBPathName As String
-    Public Shared G_DBUserName As String = "root"
-    Public Shared G_DBPassword As String = "root"
+    Public Shared G_DBUserName As String
+    Public Shared G_DBPassword As String
 
     '+++++ MySQL +++++
     Public Shared G_ConnMDB_MySql As New MySqlConnection
@@ -211,7 +211,7 @@ Public Class clsDataAccess
     ''' it does when writing fails.
     ''' </summary>
     Public Function EditConfig() As Boolean
-        Dim PathFileConFig As String = Application.StartupPath & "\DBconfig.ini"
+        Dim PathFileConFig As String = Application.StartupPath & "\Datas\DBconfig.ini"
         Dim DBConfigWrite() As String = Nothing
 
         Try

@@ -365,7 +365,7 @@ Partial Public Class frmChk18
         ToolStripProgressBar1.Value = 21
         clsBusinessEntity.Lc_BusinessEntity.checkSEX("M_MCH", "M_PERSON", "'1'", ",MC9207", tmpFilenameSend)
         ToolStripProgressBar1.Value = 29
-        clsBusinessEntity.Lc_BusinessEntity.checkAgeMCH("M_MCH", "M_PERSON", "9", "60", "", ",MC9240")
+        clsBusinessEntity.Lc_BusinessEntity.checkAgeMCH("M_MCH", "M_PERSON", "9", "60", "", ",MC9240", tmpFilenameSend)
         ToolStripProgressBar1.Value = 36
         clsBusinessEntity.Lc_BusinessEntity.checkNotNull("M_MCH", ",MC9241", "PPCARE1", tmpFilenameSend)
         ToolStripProgressBar1.Value = 43

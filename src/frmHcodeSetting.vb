@@ -63,6 +63,7 @@ Public Class frmHcodeSetting
                 txtHcode.Text = ""
                 txtHcodeName.Text = ""
                 txtProvinceID.Text = ""
+                txtProvinceName.Text = ""
                 chk = False
             End If
 

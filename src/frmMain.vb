@@ -48,6 +48,7 @@ Public Class frmMain
             strOldDBUserName = ConfigurationsList(0).ChildNodes(3).InnerText.ToString()
             strOldDBPwd = ConfigurationsList(0).ChildNodes(4).InnerText.ToString()
             strOldDBPort = ConfigurationsList(0).ChildNodes(5).InnerText.ToString()
+            clsDataAccess.Lc_DataAcc.TypeDBValue = tmpTypeDBValue
 
         Catch ex As Exception
             MessageBox.Show(ex.Message.ToString())
@@ -65,7 +66,7 @@ Public Class frmMain
 
             ' Put back the values captured before loading, then let the user edit the database
             ' settings.
-            ClsVariableShare.WinApp_DBType = strOldTypeDBValue
+            clsDataAccess.Lc_DataAcc.TypeDBValue = strOldTypeDBValue
             clsDataAccess.G_DBIPServer = strOldDBIPServer
             clsDataAccess.G_DBPortServer = strOldDBPort2
             clsDataAccess.G_DBUserName = strOldDBUserName2

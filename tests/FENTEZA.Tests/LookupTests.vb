@@ -72,3 +72,29 @@ Public Class LookupTests
         Assert.Equal({"ไฟล์ไม่ครบ ขาดไฟล์ DRUGS"}, shown)
     End Sub
 End Class
+
+Partial Public Class LookupTests
+    ' Unzipping: the last of two same-named entries is what lands, and an archive cut short in
+    ' its second entry stops the import instead of passing as whole.
+    <Fact>
+    Public Sub UnzipWritesWholeEntriesOnly()
+        Dim zipFile As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".zip")
+        Const head As String = "STD_CODE|TRADENAME|DRUGNAME|STRENGTH|UNIT|DGDSFNM|COMP" & vbLf & "101|Para|Paracetamol|500 mg|tab|TABLET|GPO" & vbLf & "102|Amox|Amoxicillin|250 mg|cap|CAPSULE|GPO" & vbLf
+        WriteZip(zipFile, "DRUGS.txt", head & "103|Ibu|Ibuprofen|400 mg|tab|TABLET|GPO" & vbLf, "DRUGS.txt", head)
+        Dim existed As Boolean = Directory.Exists(importDir)
+        Dim f As New frmL_Drug
+        Answering(Sub() f.Show())
+        Assert.Equal({"นำเข้าข้อมูลเสร็จเรียบร้อย จำนวน 2 รายการ"}, Answering(Sub() f.cmdInput.PerformClick(), DialogResult.OK, PickFile(zipFile)))
+
+        WriteZip(zipFile, "DRUGS.txt", head, "README.txt", "drug list")
+        Dim b() As Byte = File.ReadAllBytes(zipFile)
+        Dim second As Integer = Enumerable.Range(1, b.Length - 4).First(Function(i) b(i) = &H50 AndAlso b(i + 1) = &H4B AndAlso b(i + 2) = 3 AndAlso b(i + 3) = 4)
+        File.WriteAllBytes(zipFile, b.Take(second + 10).ToArray())
+        Exec("TRUNCATE l_drugs")
+        Assert.ThrowsAny(Of Exception)(Sub() Answering(Sub() f.cmdInput.PerformClick(), DialogResult.OK, PickFile(zipFile)))
+        Assert.Equal("0", Scalar("SELECT COUNT(*) FROM l_drugs"))
+        f.Close()
+        File.Delete(zipFile)
+        If Not existed Then Directory.Delete(importDir, True)
+    End Sub
+End Class

@@ -30,11 +30,11 @@ Public Class DBSettingTests
         Assert.Empty(shown)
         Assert.True(saved)
 
-        clsDataAccess.G_DBIPServer = "" : clsDataAccess.G_DBPortServer = "" : clsDataAccess.G_DBUserName = "" : clsDataAccess.G_DBPassword = ""
+        clsDataAccess.G_DBIPServer = "" : clsDataAccess.G_DBPortServer = "" : clsDataAccess.G_DBUserName = "" : clsDataAccess.G_DBPassword = "" : clsDataAccess.Lc_DataAcc.TypeDBValue = ""
         Dim m As New frmMain
         shown = Answering(Sub() m.Show())
         Assert.Empty(shown)
-        Assert.Equal({"127.0.0.1", DbPort, "fenteza", "fenteza"}, {clsDataAccess.G_DBIPServer, clsDataAccess.G_DBPortServer, clsDataAccess.G_DBUserName, clsDataAccess.G_DBPassword})
+        Assert.Equal({"127.0.0.1", DbPort, "fenteza", "fenteza", "4"}, {clsDataAccess.G_DBIPServer, clsDataAccess.G_DBPortServer, clsDataAccess.G_DBUserName, clsDataAccess.G_DBPassword, clsDataAccess.Lc_DataAcc.TypeDBValue})
         Assert.Equal("เชื่อมต่อฐานข้อมูล MySQL ได้  ", m.ToolStripStatusLabel1.Text)
         Assert.Equal(" หน่วยบริการ : 04321  รพ.สต.ทดสอบ", m.ToolStripStatusLabel2.Text)
         m.Close()
@@ -89,8 +89,10 @@ Public Class HcodeSettingTests
     Public Sub WrongLengthOrUnknownCodeSaysSo()
         Assert.Equal({"ใส่รหัสหน่วยบริการ 5 หลัก "}, Search("0432"))
         Const notFound As String = "ไม่พบรหัสหน่วยบริการ กรุณาลองใหม่อีกครั้งหนึ่ง "
+        ' An unknown code after a found one leaves none of the found unit's boxes filled.
+        Search("04321")
         Assert.Equal({notFound}, Search("99999"))
-        Assert.Equal("", f.txtHcodeName.Text)
+        Assert.Equal({"", "", "", ""}, {f.txtHcode.Text, f.txtHcodeName.Text, f.txtProvinceID.Text, f.txtProvinceName.Text})
         ' A unit whose province is not in l_province is not found either, and every box empties.
         Assert.Equal({notFound}, Search("05555"))
         Assert.Equal({"", "", "", ""}, {f.txtHcode.Text, f.txtHcodeName.Text, f.txtProvinceID.Text, f.txtProvinceName.Text})
