@@ -174,15 +174,13 @@ Public Class Check18Tests
         If shown Is Nothing Then Assert.Empty(texts) Else shown.AddRange(texts)
         Return f
     End Function
-End Class
 
-Partial Public Class Check18Tests
     <Fact>
     Public Sub MchAgeCheckLeavesOtherBatchesAlone()
         ' An earlier batch's mother who is 3 at PPCARE1: checking batch 1 must not flag her (MC9240).
         Exec("INSERT INTO M_PERSON (ROWID, PCUCODE, PID, BIRTH, FILENAME, STATUS) VALUES (1, '04321', '7', '20080101', '9', '0')")
         Exec("INSERT INTO M_MCH (ROWID, PCUCODE, PID, PPCARE1, FILENAME, STATUS, CODE_ID) VALUES (1, '04321', '7', '20110301', '9', '0', '')")
-        Checked(ImportBatch({Person("1111111111111", "1")}, {}, {}, {})).Close()
+        Checked(ImportBatch({Person("1111111111111", "1")}, {}, {}, {}, {})).Close()
         Assert.Equal("0:", Scalar("SELECT CONCAT(STATUS, ':', CODE_ID) FROM M_MCH WHERE FILENAME = '9'"))
     End Sub
 End Class

@@ -109,11 +109,9 @@ Public Class LookupTests
         If existed Then File.Delete(Path.Combine(importDir, "OTHER.txt")) Else Directory.Delete(importDir, True)
         Assert.Equal({"ไฟล์ไม่ครบ ขาดไฟล์ DRUGS"}, shown)
     End Sub
-End Class
 
-Partial Public Class LookupTests
     ' Unzipping: the last of two same-named entries is what lands, and an archive cut short in
-    ' its second entry stops the import instead of passing as whole.
+    ' its second entry stops the import with a message instead of passing as whole.
     <Fact>
     Public Sub UnzipWritesWholeEntriesOnly()
         Dim zipFile As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() & ".zip")
@@ -129,7 +127,7 @@ Partial Public Class LookupTests
         Dim second As Integer = Enumerable.Range(1, b.Length - 4).First(Function(i) b(i) = &H50 AndAlso b(i + 1) = &H4B AndAlso b(i + 2) = 3 AndAlso b(i + 3) = 4)
         File.WriteAllBytes(zipFile, b.Take(second + 10).ToArray())
         Exec("TRUNCATE l_drugs")
-        Assert.ThrowsAny(Of Exception)(Sub() Answering(Sub() f.cmdInput.PerformClick(), DialogResult.OK, PickFile(zipFile)))
+        Assert.DoesNotContain("นำเข้าข้อมูลเสร็จเรียบร้อย", Answering(Sub() f.cmdInput.PerformClick(), DialogResult.OK, PickFile(zipFile)).Single())
         Assert.Equal("0", Scalar("SELECT COUNT(*) FROM l_drugs"))
         f.Close()
         File.Delete(zipFile)
