@@ -46,11 +46,7 @@ Public Class ClsUnZip
                     stream.Close()
                 End If
                 ' An error reading the next entry goes to the caller, so a damaged archive is not taken as whole.
-                Try
-                    theEntry = s.GetNextEntry()
-                Catch ex As Exception
-                    Throw
-                End Try
+                theEntry = s.GetNextEntry()
             End While
         Finally
             If Not s Is Nothing Then s.Close()

@@ -340,8 +340,7 @@ Partial Public Class frmExport
                 For tmpI = 0 To ds.Tables(0).Rows.Count - 1
                     filter = "PCUCODE = @PCUCODE AND PID = @PID"
                     rowId = ds.Tables(0).Rows(tmpI)("ROWID").ToString
-                    If Not ClsBusinessEntity.Lc_BusinessEntity.updateDup3("M_PERSON", filter, rowId, {New MySql.Data.MySqlClient.MySqlParameter("@PCUCODE", ds.Tables(0).Rows(tmpI)("PCUCODE").ToString), _
-                            New MySql.Data.MySqlClient.MySqlParameter("@PID", ds.Tables(0).Rows(tmpI)("PID").ToString)}) Then Exit Function
+                    If Not ClsBusinessEntity.Lc_BusinessEntity.updateDup3("M_PERSON", filter, rowId, ClsBusinessEntity.Lc_BusinessEntity.DupParams(ds.Tables(0).Rows(tmpI), "PCUCODE,PID")) Then Exit Function
                 Next
             End If
             DupAction = True

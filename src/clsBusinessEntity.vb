@@ -34,6 +34,18 @@ Public Class clsBusinessEntity
         End Try
     End Function
 
+    ''' <summary>
+    ''' Removes one imported batch: its rows in every table an import fills, by the batch's ROWID,
+    ''' with the upload records last.
+    ''' </summary>
+    Public Sub Delete_Batch(ByVal strFilename As String)
+        For Each strTable As String In New String() {"M_PERSON", "M_SERVICE", "M_DIAG", "M_PROCED", "M_DRUG", "M_EPI", "M_ANC", "M_FP", "M_MCH", "M_PP"}
+            Delete_Table(strTable, strFilename)
+        Next
+        Delete_M_UPLOAD("M_UPLOAD", strFilename)
+        Delete_Table_FileUpload("M_FILES_UPLOAD", strFilename)
+    End Sub
+
     Public Function Delete_M_UPLOAD(ByVal strTable As String, ByVal strFilename As String) As Boolean
         Delete_M_UPLOAD = False
         Try
@@ -592,6 +604,13 @@ Public Class clsBusinessEntity
         Catch ex As Exception
             MsgBox(ex.Message)
         End Try
+    End Function
+    ''' <summary>
+    ''' One parameter @FIELD for each comma-separated field, with the row's value, for a condition
+    ''' written as FIELD = @FIELD.
+    ''' </summary>
+    Public Function DupParams(ByVal dr As DataRow, ByVal strField As String) As MySqlParameter()
+        Return Array.ConvertAll(strField.Split(","), Function(f) New MySqlParameter("@" & f, dr.Item(f).ToString))
     End Function
     Public Function updateDup2(ByVal strTable As String, ByVal strField As String, ByVal strField2 As String, ByVal strErrCode As String, ByVal strFile As String, Optional ByVal params() As MySqlParameter = Nothing) As Boolean
         updateDup2 = False

@@ -64,7 +64,7 @@ Partial Public Class frmChk18
                                           " AND DATE_SERV = @DATE_SERV" & _
                                           " AND CLINIC = @CLINIC"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, clsBusinessEntity.Lc_BusinessEntity.DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "DIAG" Then
 
@@ -75,7 +75,7 @@ Partial Public Class frmChk18
                                                       " AND DIAGCODE = @DIAGCODE" & _
                                                       " AND CLINIC = @CLINIC"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, clsBusinessEntity.Lc_BusinessEntity.DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "PROCED" Then
 
@@ -86,7 +86,7 @@ Partial Public Class frmChk18
                                                           " AND PROCED = @PROCED" & _
                                                           " AND CLINIC = @CLINIC"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, clsBusinessEntity.Lc_BusinessEntity.DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "DRUG" Then
 
@@ -97,7 +97,7 @@ Partial Public Class frmChk18
                                                           " AND DIDSTD = @DIDSTD" & _
                                                           " AND CLINIC = @CLINIC"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, clsBusinessEntity.Lc_BusinessEntity.DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "EPI" Then
 
@@ -106,7 +106,7 @@ Partial Public Class frmChk18
                                                       " AND DATE_SERV = @DATE_SERV" & _
                                                       " AND VCCTYPE = @VCCTYPE"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, clsBusinessEntity.Lc_BusinessEntity.DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "ANC" Then
 
@@ -114,7 +114,7 @@ Partial Public Class frmChk18
                                                       " AND PID = @PID" & _
                                                       " AND DATE_SERV = @DATE_SERV"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, clsBusinessEntity.Lc_BusinessEntity.DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "FP" Then
 
@@ -123,7 +123,7 @@ Partial Public Class frmChk18
                                                       " AND DATE_SERV = @DATE_SERV" & _
                                                       " AND FPTYPE = @FPTYPE"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, clsBusinessEntity.Lc_BusinessEntity.DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "PP" Then
 
@@ -131,7 +131,7 @@ Partial Public Class frmChk18
                                                       " AND PID = @PID" & _
                                                       " AND GRAVIDA = @GRAVIDA"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, clsBusinessEntity.Lc_BusinessEntity.DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "MCH" Then
 
@@ -139,7 +139,7 @@ Partial Public Class frmChk18
                                                       " AND PID = @PID" & _
                                                       " AND GRAVIDA = @GRAVIDA"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, clsBusinessEntity.Lc_BusinessEntity.DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
 
                     End If
@@ -183,7 +183,7 @@ Partial Public Class frmChk18
                                           " AND DATE_SERV = @DATE_SERV" & _
                                           " AND CLINIC = @CLINIC"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, clsBusinessEntity.Lc_BusinessEntity.DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "DIAG" Then
 
@@ -194,7 +194,7 @@ Partial Public Class frmChk18
                                                       " AND DIAGCODE = @DIAGCODE" & _
                                                       " AND CLINIC = @CLINIC"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, clsBusinessEntity.Lc_BusinessEntity.DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "PROCED" Then
 
@@ -205,7 +205,7 @@ Partial Public Class frmChk18
                                                           " AND PROCED = @PROCED" & _
                                                           " AND CLINIC = @CLINIC"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, clsBusinessEntity.Lc_BusinessEntity.DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "DRUG" Then
 
@@ -216,7 +216,7 @@ Partial Public Class frmChk18
                                                           " AND DIDSTD = @DIDSTD" & _
                                                           " AND CLINIC = @CLINIC"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, clsBusinessEntity.Lc_BusinessEntity.DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "EPI" Then
 
@@ -225,7 +225,7 @@ Partial Public Class frmChk18
                                                       " AND DATE_SERV = @DATE_SERV" & _
                                                       " AND VCCTYPE = @VCCTYPE"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, clsBusinessEntity.Lc_BusinessEntity.DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "ANC" Then
 
@@ -233,7 +233,7 @@ Partial Public Class frmChk18
                                                       " AND PID = @PID" & _
                                                       " AND DATE_SERV = @DATE_SERV"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, clsBusinessEntity.Lc_BusinessEntity.DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "FP" Then
 
@@ -242,7 +242,7 @@ Partial Public Class frmChk18
                                                       " AND DATE_SERV = @DATE_SERV" & _
                                                       " AND FPTYPE = @FPTYPE"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, clsBusinessEntity.Lc_BusinessEntity.DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "PP" Then
 
@@ -250,7 +250,7 @@ Partial Public Class frmChk18
                                                       " AND PID = @PID" & _
                                                       " AND GRAVIDA = @GRAVIDA"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, clsBusinessEntity.Lc_BusinessEntity.DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "MCH" Then
 
@@ -258,7 +258,7 @@ Partial Public Class frmChk18
                                                       " AND PID = @PID" & _
                                                       " AND GRAVIDA = @GRAVIDA"
                         strRowID = dtsCheckDup.Tables(0).Rows(i).Item("ROWID").ToString
-                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
+                        clsBusinessEntity.Lc_BusinessEntity.updateDup_2(strTable, strWhere, strRowID, strErrorCode, tmpFilenameSend, clsBusinessEntity.Lc_BusinessEntity.DupParams(dtsCheckDup.Tables(0).Rows(i), strField))
 
 
                     End If
@@ -271,10 +271,6 @@ Partial Public Class frmChk18
         End Try
 
     End Sub
-
-    Private Function DupParams(ByVal dr As DataRow, ByVal strField As String) As MySql.Data.MySqlClient.MySqlParameter()
-        Return Array.ConvertAll(strField.Split(","), Function(f) New MySql.Data.MySqlClient.MySqlParameter("@" & f, dr.Item(f).ToString))
-    End Function
 
 #End Region
 End Class

@@ -310,28 +310,28 @@ Public Class frmChkOP
                         " AND DIAGCODE = @DIAGCODE AND CLINIC = @CLINIC"
                         strRowID = ds.Tables(0).Rows(i).Item("ROWID").ToString
 
-                        Lc_BusinessEntity.updateDup2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend, DupParams(ds.Tables(0).Rows(i), strField))
+                        Lc_BusinessEntity.updateDup2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend, Lc_BusinessEntity.DupParams(ds.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "SERVICE" Then
                         strPrimaryKey = "PCUCODE = @PCUCODE AND PID = @PID" + _
                         " AND SEQ = @SEQ AND DATE_SERV = @DATE_SERV" + _
                         " AND CLINIC = @CLINIC"
                         strRowID = ds.Tables(0).Rows(i).Item("ROWID").ToString
-                        Lc_BusinessEntity.updateDup2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend, DupParams(ds.Tables(0).Rows(i), strField))
+                        Lc_BusinessEntity.updateDup2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend, Lc_BusinessEntity.DupParams(ds.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "PROCED" Then
                         strPrimaryKey = "PCUCODE = @PCUCODE AND PID = @PID" + _
                         " AND SEQ = @SEQ AND DATE_SERV = @DATE_SERV" + _
                         " AND PROCED = @PROCED AND CLINIC = @CLINIC"
                         strRowID = ds.Tables(0).Rows(i).Item("ROWID").ToString
-                        Lc_BusinessEntity.updateDup2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend, DupParams(ds.Tables(0).Rows(i), strField))
+                        Lc_BusinessEntity.updateDup2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend, Lc_BusinessEntity.DupParams(ds.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "DRUG" Then
                         strPrimaryKey = "PCUCODE = @PCUCODE AND PID = @PID" + _
                         " AND SEQ = @SEQ AND DATE_SERV = @DATE_SERV" + _
                         " AND DIDSTD = @DIDSTD AND CLINIC = @CLINIC"
                         strRowID = ds.Tables(0).Rows(i).Item("ROWID").ToString
-                        Lc_BusinessEntity.updateDup2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend, DupParams(ds.Tables(0).Rows(i), strField))
+                        Lc_BusinessEntity.updateDup2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend, Lc_BusinessEntity.DupParams(ds.Tables(0).Rows(i), strField))
                     End If
                 Next
             End If
@@ -358,28 +358,28 @@ Public Class frmChkOP
                         " AND SEQ = @SEQ AND DATE_SERV = @DATE_SERV" + _
                         " AND DIAGCODE = @DIAGCODE AND CLINIC = @CLINIC"
                         strRowID = ds.Tables(0).Rows(i).Item("ROWID").ToString
-                        Lc_BusinessEntity.updateDup_2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend, DupParams(ds.Tables(0).Rows(i), strField))
+                        Lc_BusinessEntity.updateDup_2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend, Lc_BusinessEntity.DupParams(ds.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "SERVICE" Then
                         strPrimaryKey = "PCUCODE = @PCUCODE AND PID = @PID" + _
                         " AND SEQ = @SEQ AND DATE_SERV = @DATE_SERV" + _
                         " AND CLINIC = @CLINIC"
                         strRowID = ds.Tables(0).Rows(i).Item("ROWID").ToString
-                        Lc_BusinessEntity.updateDup_2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend, DupParams(ds.Tables(0).Rows(i), strField))
+                        Lc_BusinessEntity.updateDup_2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend, Lc_BusinessEntity.DupParams(ds.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "PROCED" Then
                         strPrimaryKey = "PCUCODE = @PCUCODE AND PID = @PID" + _
                         " AND SEQ = @SEQ AND DATE_SERV = @DATE_SERV" + _
                         " AND PROCED = @PROCED AND CLINIC = @CLINIC"
                         strRowID = ds.Tables(0).Rows(i).Item("ROWID").ToString
-                        Lc_BusinessEntity.updateDup_2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend, DupParams(ds.Tables(0).Rows(i), strField))
+                        Lc_BusinessEntity.updateDup_2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend, Lc_BusinessEntity.DupParams(ds.Tables(0).Rows(i), strField))
 
                     ElseIf strFile = "DRUG" Then
                         strPrimaryKey = "PCUCODE = @PCUCODE AND PID = @PID" + _
                         " AND SEQ = @SEQ AND DATE_SERV = @DATE_SERV" + _
                         " AND DIDSTD = @DIDSTD AND CLINIC = @CLINIC"
                         strRowID = ds.Tables(0).Rows(i).Item("ROWID").ToString
-                        Lc_BusinessEntity.updateDup_2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend, DupParams(ds.Tables(0).Rows(i), strField))
+                        Lc_BusinessEntity.updateDup_2(strTable, strPrimaryKey, strRowID, strErrorCode, tmpFilenameSend, Lc_BusinessEntity.DupParams(ds.Tables(0).Rows(i), strField))
                     End If
 
                 Next
@@ -388,10 +388,6 @@ Public Class frmChkOP
             MessageBox.Show(ex.Message, "Error002", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
-
-    Private Function DupParams(ByVal dr As DataRow, ByVal strField As String) As MySql.Data.MySqlClient.MySqlParameter()
-        Return Array.ConvertAll(strField.Split(","), Function(f) New MySql.Data.MySqlClient.MySqlParameter("@" & f, dr.Item(f).ToString))
-    End Function
 
     Private Sub DupActionPerson(ByVal strTable As String, ByVal strField As String, ByVal strErrorCode As String)
         Dim ds As DataSet

@@ -132,21 +132,8 @@ Public Class frmFileManage
                 Me.Cursor = Cursors.WaitCursor
 
                 ' Every table filled by an import is cleared by the same ROWID, with the upload
-                ' records last. A table added here also belongs in cmdDelAll_Click.
-                With Lc_BusinessEntity
-                    .Delete_Table("M_PERSON", tmpFilename)
-                    .Delete_Table("M_SERVICE", tmpFilename)
-                    .Delete_Table("M_DIAG", tmpFilename)
-                    .Delete_Table("M_PROCED", tmpFilename)
-                    .Delete_Table("M_DRUG", tmpFilename)
-                    .Delete_Table("M_EPI", tmpFilename)
-                    .Delete_Table("M_ANC", tmpFilename)
-                    .Delete_Table("M_FP", tmpFilename)
-                    .Delete_Table("M_MCH", tmpFilename)
-                    .Delete_Table("M_PP", tmpFilename)
-                    .Delete_M_UPLOAD("M_UPLOAD", tmpFilename)
-                    .Delete_Table_FileUpload("M_FILES_UPLOAD", tmpFilename)
-                End With
+                ' records last. A table added to Delete_Batch also belongs in cmdDelAll_Click.
+                Lc_BusinessEntity.Delete_Batch(tmpFilename)
 
                 MessageBox.Show("ลบข้อมูลจากไฟล์ " & tmpFilename2 & " เรียบร้อยแล้ว", "ผลการทำงาน", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 ' Reloads the list so the removed file drops out.

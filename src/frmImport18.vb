@@ -352,11 +352,7 @@ Public Class frmImport18
         Catch ex As Exception
             MessageBox.Show("เกิดข้อผิดพลาดในการนำเข้าข้อมูล" & vbCrLf & ex.Message)
             ' The failed batch's rows are removed, so none stay and it can be imported again.
-            For Each strTable As String In New String() {"M_PERSON", "M_SERVICE", "M_DIAG", "M_PROCED", "M_DRUG", "M_EPI", "M_ANC", "M_FP", "M_PP", "M_MCH"}
-                clsBusinessEntity.Lc_BusinessEntity.Delete_Table(strTable, tmpRowID)
-            Next
-            clsBusinessEntity.Lc_BusinessEntity.Delete_M_UPLOAD("M_UPLOAD", tmpRowID)
-            clsBusinessEntity.Lc_BusinessEntity.Delete_Table_FileUpload("M_FILES_UPLOAD", tmpRowID)
+            clsBusinessEntity.Lc_BusinessEntity.Delete_Batch(tmpRowID)
         Finally
             Me.Cursor = Cursors.Hand
         End Try

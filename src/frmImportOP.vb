@@ -237,11 +237,7 @@ Public Class frmImportOP
         Catch ex As Exception
             MessageBox.Show("เกิดข้อผิดพลาดในการนำเข้าข้อมูล" & vbCrLf & ex.Message)
             ' The failed batch's rows are removed, so none stay and it can be imported again.
-            For Each strTable As String In New String() {"M_PERSON", "M_SERVICE", "M_DIAG", "M_PROCED", "M_DRUG"}
-                clsBusinessEntity.Lc_BusinessEntity.Delete_Table(strTable, tmpROWid)
-            Next
-            clsBusinessEntity.Lc_BusinessEntity.Delete_M_UPLOAD("M_UPLOAD", tmpROWid)
-            clsBusinessEntity.Lc_BusinessEntity.Delete_Table_FileUpload("M_FILES_UPLOAD", tmpROWid)
+            clsBusinessEntity.Lc_BusinessEntity.Delete_Batch(tmpROWid)
         Finally
             Me.Cursor = Cursors.Hand
         End Try

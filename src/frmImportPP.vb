@@ -218,11 +218,7 @@ Public Class frmImportPP
         Catch ex As Exception
             MessageBox.Show("เกิดข้อผิดพลาดในการนำเข้าข้อมูล" & vbNewLine + ex.Message)
             ' The failed batch's rows are removed, so none stay and it can be imported again.
-            For Each strTable As String In New String() {"M_PERSON", "M_EPI", "M_ANC", "M_FP", "M_MCH", "M_PP"}
-                clsBusinessEntity.Lc_BusinessEntity.Delete_Table(strTable, tmpROWid)
-            Next
-            clsBusinessEntity.Lc_BusinessEntity.Delete_M_UPLOAD("M_UPLOAD", tmpROWid)
-            clsBusinessEntity.Lc_BusinessEntity.Delete_Table_FileUpload("M_FILES_UPLOAD", tmpROWid)
+            clsBusinessEntity.Lc_BusinessEntity.Delete_Batch(tmpROWid)
         Finally
             Me.Cursor = Cursors.Hand
         End Try

@@ -9,7 +9,6 @@ Public Class frmL_Diag
     Dim chkFileList(17) As String
     Dim fileListUC() As String
     Dim fileList() As String
-    Dim tmpSubDir As String = ""
 
     Dim tmpAmount As Integer
     Dim fileName As String
@@ -305,7 +304,6 @@ Public Class frmL_Diag
                 Dim directoryName As String
                 For Each directoryName In Directory.GetDirectories(dir)
                     stack.Push(directoryName)
-                    tmpSubDir = directoryName
                 Next
 
             Catch ex As Exception

@@ -5,7 +5,6 @@ Public Class frmL_Drug
     Dim chkFileList(17) As String
     Dim fileListUC() As String
     Dim fileList() As String
-    Dim tmpSubDir As String = ""
     Dim tmpAmount As Integer
     Dim fileName As String
     Dim fileText1 As String
@@ -307,7 +306,6 @@ Public Class frmL_Drug
 
                 For Each strPath As String In Directory.GetDirectories(dir)
                     stack.Push(strPath)
-                    tmpSubDir = strPath
 
 
                 Next

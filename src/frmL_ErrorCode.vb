@@ -7,7 +7,6 @@ Public Class frmL_ErrorCode
     Dim chkFileList(17) As String
     Dim fileListUC() As String
     Dim fileList() As String
-    Dim tmpSubDir As String = ""
     Dim tmpAmount As Integer
     Dim fileName, fileText1 As String
     Dim DTtxt1 As DataTable
@@ -240,7 +239,6 @@ Public Class frmL_ErrorCode
                 Dim directoryName As String
                 For Each directoryName In Directory.GetDirectories(dir)
                     stack.Push(directoryName)
-                    tmpSubDir = directoryName
                 Next
 
             Catch ex As Exception

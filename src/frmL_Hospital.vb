@@ -12,7 +12,6 @@ Public Class frmL_Hospital
     Dim chkFileList(17) As String
     Dim fileListUC() As String
     Dim fileList() As String
-    Dim tmpSubDir As String = ""
     Dim tmpAmount As Integer
     Dim fileName As String
     Dim fileText1 As String
@@ -215,7 +214,6 @@ Public Class frmL_Hospital
                 Dim directoryName As String
                 For Each directoryName In Directory.GetDirectories(dir)
                     stack.Push(directoryName)
-                    tmpSubDir = directoryName
                 Next
             Catch ex As Exception
             End Try

@@ -7,7 +7,6 @@ Public Class frmL_Proced
     Dim chkFileList(17) As String
     Dim fileListUC() As String
     Dim fileList() As String
-    Dim tmpSubDir As String = ""
     Dim tmpAmount As Integer
     Dim fileName, fileText1 As String
     Dim DTtxt1 As DataTable
@@ -200,7 +199,6 @@ Public Class frmL_Proced
 
                 For Each strDir As String In Directory.GetDirectories(dir)
                     stack.Push(strDir)
-                    tmpSubDir = strDir
                 Next
             Catch ex As Exception
             End Try
