@@ -1,4 +1,3 @@
-Imports MySql.Data.MySqlClient
 Imports System.IO
 
 Public Class frmL_ErrorCode

@@ -1,10 +1,4 @@
-#Region "Import"
-Imports ClsUnZip
-Imports clsDataAccess
 Imports System.IO
-Imports System.Text
-Imports System.Data.OleDb
-#End Region
 
 Public Class frmL_Hospital
 

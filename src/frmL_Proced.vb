@@ -1,7 +1,4 @@
 Imports System.IO
-Imports FENTEZA.clsDataAccess
-Imports FENTEZA.ClsBusiness
-Imports System.Text
 Public Class frmL_Proced
     Dim tmpFilename As String = ""
     Dim chkFileList(17) As String
