@@ -5,13 +5,10 @@ Public Class frmL_Diag
 
 #Region " Import  "
 
-    Dim tmpFilename As String = ""
-    Dim chkFileList(17) As String
+    Dim chkFileList() As String
     Dim fileListUC() As String
-    Dim fileList() As String
 
     Dim tmpAmount As Integer
-    Dim fileName As String
     Dim fileText1 As String
     Dim DTtxt1 As DataTable
 
@@ -40,7 +37,6 @@ Public Class frmL_Diag
 
     Private Sub DisplayData(ByVal ds As DataSet)
         Dim Dr As DataRow = Nothing
-        Dim imgTitle As String() = Nothing
         Dim item As ListViewItem
         Cursor.Current = Cursors.WaitCursor
         Try
@@ -128,8 +124,6 @@ Public Class frmL_Diag
     Private Sub cmdInput_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdInput.Click
 
         Dim ofd As New OpenFileDialog
-        Dim _Selectzip As String
-
         sbr1.Visible = True
 
         ofd.InitialDirectory() = "c:\"
@@ -138,9 +132,6 @@ Public Class frmL_Diag
         ofd.RestoreDirectory = True
 
         If ofd.ShowDialog = Windows.Forms.DialogResult.OK Then
-
-            _Selectzip = ofd.FileName
-            Dim f As FileInfo = New FileInfo(_Selectzip)
 
             sbr1.Text = ofd.FileName
         Else

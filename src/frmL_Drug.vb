@@ -1,12 +1,9 @@
 Imports System.IO
 
 Public Class frmL_Drug
-    Dim tmpFilename As String = ""
-    Dim chkFileList(17) As String
+    Dim chkFileList() As String
     Dim fileListUC() As String
-    Dim fileList() As String
     Dim tmpAmount As Integer
-    Dim fileName As String
     Dim fileText1 As String
     Dim DTtxt1 As DataTable
 
@@ -34,7 +31,6 @@ Public Class frmL_Drug
     Private Sub DisplayData(ByVal ds As DataSet)
         Dim drqtl As DataRow
         Dim drL As ListViewItem
-        Dim ColKey() As String = Nothing
 
         Cursor.Current = Cursors.WaitCursor
 
@@ -122,7 +118,6 @@ Public Class frmL_Drug
 
     Private Sub cmdInput_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdInput.Click
         Dim fileDialog As New OpenFileDialog()
-        Dim FileInfo1 As FileInfo
 
         sbr1.Visible = True
         'Set filter options and filter index.
@@ -131,11 +126,7 @@ Public Class frmL_Drug
         fileDialog.FilterIndex = 1
         fileDialog.RestoreDirectory = True
 
-        Dim fileNm As String
-
         If fileDialog.ShowDialog() = DialogResult.OK Then
-            fileNm = fileDialog.FileName
-            FileInfo1 = New FileInfo(fileNm)
             sbr1.Text = fileDialog.FileName
         Else
             Exit Sub

@@ -2,12 +2,10 @@ Imports System.IO
 
 Public Class frmL_ErrorCode
 #Region "Initialization"
-    Dim tmpFilename As String = ""
-    Dim chkFileList(17) As String
+    Dim chkFileList() As String
     Dim fileListUC() As String
-    Dim fileList() As String
     Dim tmpAmount As Integer
-    Dim fileName, fileText1 As String
+    Dim fileText1 As String
     Dim DTtxt1 As DataTable
 #End Region
     Private Sub frmL_ErrorCode_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
@@ -24,7 +22,6 @@ Public Class frmL_ErrorCode
 
     End Sub
     Private Sub DisplayData(ByVal ds As DataSet)
-        Dim tmp As String() = Nothing
         Cursor.Current = Cursors.WaitCursor
         Try
 
@@ -83,12 +80,7 @@ Public Class frmL_ErrorCode
         ofd.FilterIndex = 1
         ofd.RestoreDirectory = True
 
-        Dim str As String
-        Dim fileinf As System.IO.FileInfo
-
         If ofd.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            str = ofd.FileName
-            fileinf = New System.IO.FileInfo(str)
             sbr1.Text = ofd.FileName
         Else
             Exit Sub

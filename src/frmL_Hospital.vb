@@ -2,12 +2,9 @@ Imports System.IO
 
 Public Class frmL_Hospital
 
-    Dim tmpFilename As String = ""
-    Dim chkFileList(17) As String
+    Dim chkFileList() As String
     Dim fileListUC() As String
-    Dim fileList() As String
     Dim tmpAmount As Integer
-    Dim fileName As String
     Dim fileText1 As String
     Dim DTtxt1 As DataTable
 
@@ -26,7 +23,6 @@ Public Class frmL_Hospital
     Private Sub DisplayData(ByVal ds As DataSet)
         Dim row As DataRow = Nothing
         Dim item As ListViewItem
-        Dim dataArray() As String = Nothing
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         Try
             ListView1.Items.Clear()
@@ -71,10 +67,7 @@ Public Class frmL_Hospital
         openFile.FilterIndex = 1
         openFile.RestoreDirectory = True
         Dim intI As Integer
-        Dim intCount As Integer
         If openFile.ShowDialog = Windows.Forms.DialogResult.OK Then
-            Dim tmpFilename As String = openFile.FileName
-            Dim finfo As System.IO.FileInfo = New System.IO.FileInfo(tmpFilename)
             sbr1.Text = openFile.FileName
         Else
             Exit Sub

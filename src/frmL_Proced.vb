@@ -1,11 +1,9 @@
 Imports System.IO
 Public Class frmL_Proced
-    Dim tmpFilename As String = ""
-    Dim chkFileList(17) As String
+    Dim chkFileList() As String
     Dim fileListUC() As String
-    Dim fileList() As String
     Dim tmpAmount As Integer
-    Dim fileName, fileText1 As String
+    Dim fileText1 As String
     Dim DTtxt1 As DataTable
 
     Private Sub frmL_Proced_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -67,9 +65,6 @@ Public Class frmL_Proced
         openFile.FilterIndex = 1
         openFile.RestoreDirectory = True
         If openFile.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            Dim file As String = openFile.FileName
-            Dim aAllFile As New System.IO.FileInfo(file)
-
             sbr1.Text = openFile.FileName
         Else
             Exit Sub
