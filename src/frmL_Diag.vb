@@ -261,7 +261,7 @@ Public Class frmL_Diag
             clsBusinessEntity.Lc_BusinessEntity.updateL_table("L_ICD10", "CODE = 'CODE'")
             clsDataAccess.Lc_DataAcc.getDB_Conn()
             ds = ClsBusiness.Lc_Business.countM_UPLOAD("L_ICD10", "")
-            tmpAmount = CInt(ds.Tables(0).Rows(0).Item("AMOUNT")).ToString("#,##0")
+            tmpAmount = CInt(ds.Tables(0).Rows(0).Item("AMOUNT"))
 
         Catch fu As System.IO.FileNotFoundException
         Catch ex As Exception

@@ -272,7 +272,7 @@ Public Class frmL_Drug
             Call clsDataAccess.Lc_DataAcc.getDB_Conn()
             dsExportL = ClsBusiness.Lc_Business.countM_UPLOAD("L_DRUGS", "")
 
-            tmpAmount = CInt(CInt(dsExportL.Tables(0).Rows(0).Item("AMOUNT")).ToString("#,##0"))
+            tmpAmount = CInt(dsExportL.Tables(0).Rows(0).Item("AMOUNT"))
 
 
         Catch ex As FileNotFoundException

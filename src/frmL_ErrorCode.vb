@@ -145,7 +145,7 @@ Public Class frmL_ErrorCode
 
             lblAmount.Text = "จำนวนข้อมูล " & tmpAmount.ToString("#,##0") & " รายการ"
         Catch ex As Exception
-            MessageBox.Show("เกิดข้อผิดพลาดในการนำเข้าข้อมูล" & Chr(13) & Chr(10) & ex.Message)
+            MessageBox.Show("เกิดข้อผิดพลาดในการนำเข้าข้อมูล" & vbCrLf & ex.Message)
         Finally
             Me.Cursor = Cursors.Hand
         End Try
@@ -203,7 +203,7 @@ Public Class frmL_ErrorCode
             ds = ClsBusiness.Lc_Business.countM_UPLOAD("L_ERROR_CODE", "")
             ' The amount comes from a count taken after the update, not from the number of lines
             ' read.
-            tmpAmount = CInt(ds.Tables(0).Rows(0).Item("AMOUNT")).ToString("#,##0")
+            tmpAmount = CInt(ds.Tables(0).Rows(0).Item("AMOUNT"))
         Catch ex As System.IO.FileNotFoundException
         Catch ex As Exception
             MessageBox.Show("(" & ex.Message & ")")

@@ -175,7 +175,7 @@ Public Class frmL_Hospital
             clsBusinessEntity.Lc_BusinessEntity.update_table("L_HOSPITALS", "")
             clsDataAccess.Lc_DataAcc.getDB_Conn()
             Dim ds As DataSet = ClsBusiness.Lc_Business.countM_UPLOAD("L_HOSPITALS", "")
-            tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0")
+            tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         Catch ex As System.IO.FileNotFoundException
         Catch ex As Exception
             MessageBox.Show("(" & ex.Message & ")")

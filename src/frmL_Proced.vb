@@ -171,7 +171,7 @@ Public Class frmL_Proced
             clsBusinessEntity.Lc_BusinessEntity.updateL_table("L_ICD9", "CODE = 'CODE'")
             Call Lc_DataAcc.getDB_Conn()
             ds1 = Lc_Business.countM_UPLOAD("L_ICD9", "")
-            tmpAmount = CInt(CInt(ds1.Tables(0).Rows(0).Item("AMOUNT")).ToString("#,##0"))
+            tmpAmount = CInt(ds1.Tables(0).Rows(0).Item("AMOUNT"))
         Catch ex As FileNotFoundException
         Catch ex As Exception
             MessageBox.Show("(" & ex.Message & ")")
