@@ -152,20 +152,13 @@ Public Class frmL_Hospital
             ToolStripProgressBar1.Maximum = lines.Length
             Dim intI As Integer
             Dim fields() As String
-            Dim field1, field2, field3, field4, field5, field6 As String
 
             For intI = 0 To lines.Length - 1
                 If lines(intI).Split("|").Length < 6 Then
                     Continue For
                 End If
                 fields = lines(intI).Split("|")
-                field1 = fields(0)
-                field2 = fields(1)
-                field3 = fields(2)
-                field4 = fields(3)
-                field5 = fields(4)
-                field6 = fields(5)
-                DTtxt1.LoadDataRow(New String() {field1, field2, field3, field4, field5, field6}, LoadOption.Upsert)
+                DTtxt1.LoadDataRow(New String() {fields(0), fields(1), fields(2), fields(3), fields(4), fields(5)}, LoadOption.Upsert)
                 ToolStripProgressBar1.PerformStep()
             Next
 
