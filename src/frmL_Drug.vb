@@ -29,7 +29,7 @@ Public Class frmL_Drug
     End Sub
 
     Private Sub DisplayData(ByVal ds As DataSet)
-        Dim drqtl As DataRow
+        Dim row As DataRow
         Dim drL As ListViewItem
 
         Cursor.Current = Cursors.WaitCursor
@@ -41,42 +41,42 @@ Public Class frmL_Drug
 
             For i As Integer = 0 To ds.Tables(0).Rows.Count - 1
 
-                drqtl = ds.Tables(0).Rows(i)
-                drL = ListView1.Items.Add(drqtl("STD_CODE"))
+                row = ds.Tables(0).Rows(i)
+                drL = ListView1.Items.Add(row("STD_CODE"))
 
-                If Not IsDBNull(drqtl("TRADENAME")) Then
-                    drL.SubItems.Add(drqtl("TRADENAME"))
+                If Not IsDBNull(row("TRADENAME")) Then
+                    drL.SubItems.Add(row("TRADENAME"))
                 Else
                     drL.SubItems.Add("-")
                 End If
 
-                If Not IsDBNull(drqtl("DRUGNAME")) Then
-                    drL.SubItems.Add(drqtl("DRUGNAME"))
-                Else
-                    drL.SubItems.Add("-")
-                End If
-
-
-                If Not IsDBNull(drqtl("STRENGTH")) Then
-                    drL.SubItems.Add(drqtl("STRENGTH"))
-                Else
-                    drL.SubItems.Add("-")
-                End If
-                If Not IsDBNull(drqtl("DGDSFNM")) Then
-                    drL.SubItems.Add(drqtl("DGDSFNM"))
-                Else
-                    drL.SubItems.Add("-")
-                End If
-
-                If Not IsDBNull(drqtl("UNIT")) Then
-                    drL.SubItems.Add(drqtl("UNIT"))
+                If Not IsDBNull(row("DRUGNAME")) Then
+                    drL.SubItems.Add(row("DRUGNAME"))
                 Else
                     drL.SubItems.Add("-")
                 End If
 
 
-                If Not IsDBNull(drqtl("COMP")) Then
-                    drL.SubItems.Add(drqtl("COMP"))
+                If Not IsDBNull(row("STRENGTH")) Then
+                    drL.SubItems.Add(row("STRENGTH"))
+                Else
+                    drL.SubItems.Add("-")
+                End If
+                If Not IsDBNull(row("DGDSFNM")) Then
+                    drL.SubItems.Add(row("DGDSFNM"))
+                Else
+                    drL.SubItems.Add("-")
+                End If
+
+                If Not IsDBNull(row("UNIT")) Then
+                    drL.SubItems.Add(row("UNIT"))
+                Else
+                    drL.SubItems.Add("-")
+                End If
+
+
+                If Not IsDBNull(row("COMP")) Then
+                    drL.SubItems.Add(row("COMP"))
                 Else
                     drL.SubItems.Add("-")
                 End If
@@ -221,7 +221,7 @@ Public Class frmL_Drug
 
         Try
             Dim fileName As String
-            Dim THN01 As String
+            Dim UNIT As String
             Dim STD_CODE As String
             Dim TRADENAME As String
             Dim DRUGNAME As String
@@ -229,7 +229,7 @@ Public Class frmL_Drug
             Dim DGDSFNM As String
             Dim COMP As String
 
-            Dim dsExportL As DataSet
+            Dim ds As DataSet
 
 
             fileName = chkFileList(Array.IndexOf(fileListUC, "DRUGS"))
@@ -254,11 +254,11 @@ Public Class frmL_Drug
                     TRADENAME = values(1)
                     DRUGNAME = values(2)
                     STRENGTH = values(3)
-                    THN01 = values(4)
+                    UNIT = values(4)
                     DGDSFNM = values(5)
                     COMP = values(6)
 
-                    DTtxt1.LoadDataRow(New String() {STD_CODE, TRADENAME, DRUGNAME, STRENGTH, THN01, DGDSFNM, COMP}, LoadOption.Upsert)
+                    DTtxt1.LoadDataRow(New String() {STD_CODE, TRADENAME, DRUGNAME, STRENGTH, UNIT, DGDSFNM, COMP}, LoadOption.Upsert)
                     ToolStripProgressBar1.PerformStep()
 
                 End If
@@ -270,9 +270,9 @@ Public Class frmL_Drug
 
 
             Call clsDataAccess.Lc_DataAcc.getDB_Conn()
-            dsExportL = ClsBusiness.Lc_Business.countM_UPLOAD("L_DRUGS", "")
+            ds = ClsBusiness.Lc_Business.countM_UPLOAD("L_DRUGS", "")
 
-            tmpAmount = CInt(dsExportL.Tables(0).Rows(0).Item("AMOUNT"))
+            tmpAmount = CInt(ds.Tables(0).Rows(0).Item("AMOUNT"))
 
 
         Catch ex As FileNotFoundException
