@@ -219,9 +219,9 @@ Public Class frmL_Diag
         Dim AGEDMIN, NOTE, SCORE_0, SCORE_1 As String
 
         Try
-            Dim tmpImportable As String
-            tmpImportable = chkFileList(Array.IndexOf(fileListUC, "ICD10_OP"))
-            fileText1 = My.Computer.FileSystem.ReadAllText(tmpImportable, System.Text.Encoding.Default)
+            Dim filePath As String
+            filePath = chkFileList(Array.IndexOf(fileListUC, "ICD10_OP"))
+            fileText1 = My.Computer.FileSystem.ReadAllText(filePath, System.Text.Encoding.Default)
 
             '......DELETE DATA FROM L_TABLE
             clsBusinessEntity.Lc_BusinessEntity.Delete_table_all("L_ICD10")

@@ -174,20 +174,20 @@ Public Class frmL_ErrorCode
             StatusStrip1.Refresh()
 
             DTtxt1 = ClsBusiness.Lc_Business.ImportDataTable_M_18("L_ERROR_CODE").Tables(0)
-            Dim items As String() = fileText1.Replace(ControlChars.Cr, "").Split(ControlChars.Lf)
-            ToolStripProgressBar1.Maximum = items.Length
-            For j As Integer = 0 To (items.Length) - 1
+            Dim lines As String() = fileText1.Replace(ControlChars.Cr, "").Split(ControlChars.Lf)
+            ToolStripProgressBar1.Maximum = lines.Length
+            For j As Integer = 0 To (lines.Length) - 1
                 ' Lines with fewer than three fields are skipped, which drops blank lines, short
                 ' lines and the empty piece after a final line feed.
-                If items(j).Split("|").Length < 3 Then
+                If lines(j).Split("|").Length < 3 Then
                     Continue For
                 Else
-                    Dim w As String()
+                    Dim fields As String()
                     Dim id, explain, remark As String
-                    w = items(j).Split("|")
-                    id = w(0)
-                    explain = w(1)
-                    remark = w(2)
+                    fields = lines(j).Split("|")
+                    id = fields(0)
+                    explain = fields(1)
+                    remark = fields(2)
                     ' With Upsert, a repeated code replaces the earlier row only if DTtxt1 has a
                     ' primary key. Otherwise each line adds its own row.
                     DTtxt1.LoadDataRow(New String() _
