@@ -5,13 +5,10 @@ Public Class frmL_Diag
 
 #Region " Import  "
 
-    Dim tmpFilename As String = ""
-    Dim chkFileList(17) As String
+    Dim chkFileList() As String
     Dim fileListUC() As String
-    Dim fileList() As String
 
     Dim tmpAmount As Integer
-    Dim fileName As String
     Dim fileText1 As String
     Dim DTtxt1 As DataTable
 
@@ -40,7 +37,6 @@ Public Class frmL_Diag
 
     Private Sub DisplayData(ByVal ds As DataSet)
         Dim Dr As DataRow = Nothing
-        Dim imgTitle As String() = Nothing
         Dim item As ListViewItem
         Cursor.Current = Cursors.WaitCursor
         Try
@@ -128,8 +124,6 @@ Public Class frmL_Diag
     Private Sub cmdInput_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdInput.Click
 
         Dim ofd As New OpenFileDialog
-        Dim _Selectzip As String
-
         sbr1.Visible = True
 
         ofd.InitialDirectory() = "c:\"
@@ -138,9 +132,6 @@ Public Class frmL_Diag
         ofd.RestoreDirectory = True
 
         If ofd.ShowDialog = Windows.Forms.DialogResult.OK Then
-
-            _Selectzip = ofd.FileName
-            Dim f As FileInfo = New FileInfo(_Selectzip)
 
             sbr1.Text = ofd.FileName
         Else
@@ -228,9 +219,9 @@ Public Class frmL_Diag
         Dim AGEDMIN, NOTE, SCORE_0, SCORE_1 As String
 
         Try
-            Dim tmpImportable As String
-            tmpImportable = chkFileList(Array.IndexOf(fileListUC, "ICD10_OP"))
-            fileText1 = My.Computer.FileSystem.ReadAllText(tmpImportable, System.Text.Encoding.Default)
+            Dim filePath As String
+            filePath = chkFileList(Array.IndexOf(fileListUC, "ICD10_OP"))
+            fileText1 = My.Computer.FileSystem.ReadAllText(filePath, System.Text.Encoding.Default)
 
             '......DELETE DATA FROM L_TABLE
             clsBusinessEntity.Lc_BusinessEntity.Delete_table_all("L_ICD10")
@@ -270,7 +261,7 @@ Public Class frmL_Diag
             clsBusinessEntity.Lc_BusinessEntity.updateL_table("L_ICD10", "CODE = 'CODE'")
             clsDataAccess.Lc_DataAcc.getDB_Conn()
             ds = ClsBusiness.Lc_Business.countM_UPLOAD("L_ICD10", "")
-            tmpAmount = CInt(ds.Tables(0).Rows(0).Item("AMOUNT")).ToString("#,##0")
+            tmpAmount = CInt(ds.Tables(0).Rows(0).Item("AMOUNT"))
 
         Catch fu As System.IO.FileNotFoundException
         Catch ex As Exception

@@ -1,12 +1,9 @@
 Imports System.IO
 
 Public Class frmL_Drug
-    Dim tmpFilename As String = ""
-    Dim chkFileList(17) As String
+    Dim chkFileList() As String
     Dim fileListUC() As String
-    Dim fileList() As String
     Dim tmpAmount As Integer
-    Dim fileName As String
     Dim fileText1 As String
     Dim DTtxt1 As DataTable
 
@@ -32,9 +29,8 @@ Public Class frmL_Drug
     End Sub
 
     Private Sub DisplayData(ByVal ds As DataSet)
-        Dim drqtl As DataRow
+        Dim row As DataRow
         Dim drL As ListViewItem
-        Dim ColKey() As String = Nothing
 
         Cursor.Current = Cursors.WaitCursor
 
@@ -45,42 +41,42 @@ Public Class frmL_Drug
 
             For i As Integer = 0 To ds.Tables(0).Rows.Count - 1
 
-                drqtl = ds.Tables(0).Rows(i)
-                drL = ListView1.Items.Add(drqtl("STD_CODE"))
+                row = ds.Tables(0).Rows(i)
+                drL = ListView1.Items.Add(row("STD_CODE"))
 
-                If Not IsDBNull(drqtl("TRADENAME")) Then
-                    drL.SubItems.Add(drqtl("TRADENAME"))
+                If Not IsDBNull(row("TRADENAME")) Then
+                    drL.SubItems.Add(row("TRADENAME"))
                 Else
                     drL.SubItems.Add("-")
                 End If
 
-                If Not IsDBNull(drqtl("DRUGNAME")) Then
-                    drL.SubItems.Add(drqtl("DRUGNAME"))
-                Else
-                    drL.SubItems.Add("-")
-                End If
-
-
-                If Not IsDBNull(drqtl("STRENGTH")) Then
-                    drL.SubItems.Add(drqtl("STRENGTH"))
-                Else
-                    drL.SubItems.Add("-")
-                End If
-                If Not IsDBNull(drqtl("DGDSFNM")) Then
-                    drL.SubItems.Add(drqtl("DGDSFNM"))
-                Else
-                    drL.SubItems.Add("-")
-                End If
-
-                If Not IsDBNull(drqtl("UNIT")) Then
-                    drL.SubItems.Add(drqtl("UNIT"))
+                If Not IsDBNull(row("DRUGNAME")) Then
+                    drL.SubItems.Add(row("DRUGNAME"))
                 Else
                     drL.SubItems.Add("-")
                 End If
 
 
-                If Not IsDBNull(drqtl("COMP")) Then
-                    drL.SubItems.Add(drqtl("COMP"))
+                If Not IsDBNull(row("STRENGTH")) Then
+                    drL.SubItems.Add(row("STRENGTH"))
+                Else
+                    drL.SubItems.Add("-")
+                End If
+                If Not IsDBNull(row("DGDSFNM")) Then
+                    drL.SubItems.Add(row("DGDSFNM"))
+                Else
+                    drL.SubItems.Add("-")
+                End If
+
+                If Not IsDBNull(row("UNIT")) Then
+                    drL.SubItems.Add(row("UNIT"))
+                Else
+                    drL.SubItems.Add("-")
+                End If
+
+
+                If Not IsDBNull(row("COMP")) Then
+                    drL.SubItems.Add(row("COMP"))
                 Else
                     drL.SubItems.Add("-")
                 End If
@@ -122,7 +118,6 @@ Public Class frmL_Drug
 
     Private Sub cmdInput_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdInput.Click
         Dim fileDialog As New OpenFileDialog()
-        Dim FileInfo1 As FileInfo
 
         sbr1.Visible = True
         'Set filter options and filter index.
@@ -131,11 +126,7 @@ Public Class frmL_Drug
         fileDialog.FilterIndex = 1
         fileDialog.RestoreDirectory = True
 
-        Dim fileNm As String
-
         If fileDialog.ShowDialog() = DialogResult.OK Then
-            fileNm = fileDialog.FileName
-            FileInfo1 = New FileInfo(fileNm)
             sbr1.Text = fileDialog.FileName
         Else
             Exit Sub
@@ -230,7 +221,7 @@ Public Class frmL_Drug
 
         Try
             Dim fileName As String
-            Dim THN01 As String
+            Dim UNIT As String
             Dim STD_CODE As String
             Dim TRADENAME As String
             Dim DRUGNAME As String
@@ -238,7 +229,7 @@ Public Class frmL_Drug
             Dim DGDSFNM As String
             Dim COMP As String
 
-            Dim dsExportL As DataSet
+            Dim ds As DataSet
 
 
             fileName = chkFileList(Array.IndexOf(fileListUC, "DRUGS"))
@@ -263,11 +254,11 @@ Public Class frmL_Drug
                     TRADENAME = values(1)
                     DRUGNAME = values(2)
                     STRENGTH = values(3)
-                    THN01 = values(4)
+                    UNIT = values(4)
                     DGDSFNM = values(5)
                     COMP = values(6)
 
-                    DTtxt1.LoadDataRow(New String() {STD_CODE, TRADENAME, DRUGNAME, STRENGTH, THN01, DGDSFNM, COMP}, LoadOption.Upsert)
+                    DTtxt1.LoadDataRow(New String() {STD_CODE, TRADENAME, DRUGNAME, STRENGTH, UNIT, DGDSFNM, COMP}, LoadOption.Upsert)
                     ToolStripProgressBar1.PerformStep()
 
                 End If
@@ -279,9 +270,9 @@ Public Class frmL_Drug
 
 
             Call clsDataAccess.Lc_DataAcc.getDB_Conn()
-            dsExportL = ClsBusiness.Lc_Business.countM_UPLOAD("L_DRUGS", "")
+            ds = ClsBusiness.Lc_Business.countM_UPLOAD("L_DRUGS", "")
 
-            tmpAmount = CInt(CInt(dsExportL.Tables(0).Rows(0).Item("AMOUNT")).ToString("#,##0"))
+            tmpAmount = CInt(ds.Tables(0).Rows(0).Item("AMOUNT"))
 
 
         Catch ex As FileNotFoundException

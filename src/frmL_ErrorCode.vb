@@ -1,14 +1,11 @@
-Imports MySql.Data.MySqlClient
 Imports System.IO
 
 Public Class frmL_ErrorCode
 #Region "Initialization"
-    Dim tmpFilename As String = ""
-    Dim chkFileList(17) As String
+    Dim chkFileList() As String
     Dim fileListUC() As String
-    Dim fileList() As String
     Dim tmpAmount As Integer
-    Dim fileName, fileText1 As String
+    Dim fileText1 As String
     Dim DTtxt1 As DataTable
 #End Region
     Private Sub frmL_ErrorCode_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
@@ -25,7 +22,6 @@ Public Class frmL_ErrorCode
 
     End Sub
     Private Sub DisplayData(ByVal ds As DataSet)
-        Dim tmp As String() = Nothing
         Cursor.Current = Cursors.WaitCursor
         Try
 
@@ -84,12 +80,7 @@ Public Class frmL_ErrorCode
         ofd.FilterIndex = 1
         ofd.RestoreDirectory = True
 
-        Dim str As String
-        Dim fileinf As System.IO.FileInfo
-
         If ofd.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            str = ofd.FileName
-            fileinf = New System.IO.FileInfo(str)
             sbr1.Text = ofd.FileName
         Else
             Exit Sub
@@ -154,7 +145,7 @@ Public Class frmL_ErrorCode
 
             lblAmount.Text = "จำนวนข้อมูล " & tmpAmount.ToString("#,##0") & " รายการ"
         Catch ex As Exception
-            MessageBox.Show("เกิดข้อผิดพลาดในการนำเข้าข้อมูล" & Chr(13) & Chr(10) & ex.Message)
+            MessageBox.Show("เกิดข้อผิดพลาดในการนำเข้าข้อมูล" & vbCrLf & ex.Message)
         Finally
             Me.Cursor = Cursors.Hand
         End Try
@@ -183,20 +174,20 @@ Public Class frmL_ErrorCode
             StatusStrip1.Refresh()
 
             DTtxt1 = ClsBusiness.Lc_Business.ImportDataTable_M_18("L_ERROR_CODE").Tables(0)
-            Dim items As String() = fileText1.Replace(ControlChars.Cr, "").Split(ControlChars.Lf)
-            ToolStripProgressBar1.Maximum = items.Length
-            For j As Integer = 0 To (items.Length) - 1
+            Dim lines As String() = fileText1.Replace(ControlChars.Cr, "").Split(ControlChars.Lf)
+            ToolStripProgressBar1.Maximum = lines.Length
+            For j As Integer = 0 To (lines.Length) - 1
                 ' Lines with fewer than three fields are skipped, which drops blank lines, short
                 ' lines and the empty piece after a final line feed.
-                If items(j).Split("|").Length < 3 Then
+                If lines(j).Split("|").Length < 3 Then
                     Continue For
                 Else
-                    Dim w As String()
+                    Dim fields As String()
                     Dim id, explain, remark As String
-                    w = items(j).Split("|")
-                    id = w(0)
-                    explain = w(1)
-                    remark = w(2)
+                    fields = lines(j).Split("|")
+                    id = fields(0)
+                    explain = fields(1)
+                    remark = fields(2)
                     ' With Upsert, a repeated code replaces the earlier row only if DTtxt1 has a
                     ' primary key. Otherwise each line adds its own row.
                     DTtxt1.LoadDataRow(New String() _
@@ -212,7 +203,7 @@ Public Class frmL_ErrorCode
             ds = ClsBusiness.Lc_Business.countM_UPLOAD("L_ERROR_CODE", "")
             ' The amount comes from a count taken after the update, not from the number of lines
             ' read.
-            tmpAmount = CInt(ds.Tables(0).Rows(0).Item("AMOUNT")).ToString("#,##0")
+            tmpAmount = CInt(ds.Tables(0).Rows(0).Item("AMOUNT"))
         Catch ex As System.IO.FileNotFoundException
         Catch ex As Exception
             MessageBox.Show("(" & ex.Message & ")")

@@ -1,19 +1,10 @@
-#Region "Import"
-Imports ClsUnZip
-Imports clsDataAccess
 Imports System.IO
-Imports System.Text
-Imports System.Data.OleDb
-#End Region
 
 Public Class frmL_Hospital
 
-    Dim tmpFilename As String = ""
-    Dim chkFileList(17) As String
+    Dim chkFileList() As String
     Dim fileListUC() As String
-    Dim fileList() As String
     Dim tmpAmount As Integer
-    Dim fileName As String
     Dim fileText1 As String
     Dim DTtxt1 As DataTable
 
@@ -32,7 +23,6 @@ Public Class frmL_Hospital
     Private Sub DisplayData(ByVal ds As DataSet)
         Dim row As DataRow = Nothing
         Dim item As ListViewItem
-        Dim dataArray() As String = Nothing
         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
         Try
             ListView1.Items.Clear()
@@ -77,10 +67,7 @@ Public Class frmL_Hospital
         openFile.FilterIndex = 1
         openFile.RestoreDirectory = True
         Dim intI As Integer
-        Dim intCount As Integer
         If openFile.ShowDialog = Windows.Forms.DialogResult.OK Then
-            Dim tmpFilename As String = openFile.FileName
-            Dim finfo As System.IO.FileInfo = New System.IO.FileInfo(tmpFilename)
             sbr1.Text = openFile.FileName
         Else
             Exit Sub
@@ -165,20 +152,13 @@ Public Class frmL_Hospital
             ToolStripProgressBar1.Maximum = lines.Length
             Dim intI As Integer
             Dim fields() As String
-            Dim field1, field2, field3, field4, field5, field6 As String
 
             For intI = 0 To lines.Length - 1
                 If lines(intI).Split("|").Length < 6 Then
                     Continue For
                 End If
                 fields = lines(intI).Split("|")
-                field1 = fields(0)
-                field2 = fields(1)
-                field3 = fields(2)
-                field4 = fields(3)
-                field5 = fields(4)
-                field6 = fields(5)
-                DTtxt1.LoadDataRow(New String() {field1, field2, field3, field4, field5, field6}, LoadOption.Upsert)
+                DTtxt1.LoadDataRow(New String() {fields(0), fields(1), fields(2), fields(3), fields(4), fields(5)}, LoadOption.Upsert)
                 ToolStripProgressBar1.PerformStep()
             Next
 
@@ -188,7 +168,7 @@ Public Class frmL_Hospital
             clsBusinessEntity.Lc_BusinessEntity.update_table("L_HOSPITALS", "")
             clsDataAccess.Lc_DataAcc.getDB_Conn()
             Dim ds As DataSet = ClsBusiness.Lc_Business.countM_UPLOAD("L_HOSPITALS", "")
-            tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0")
+            tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         Catch ex As System.IO.FileNotFoundException
         Catch ex As Exception
             MessageBox.Show("(" & ex.Message & ")")

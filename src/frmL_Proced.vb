@@ -1,14 +1,9 @@
 Imports System.IO
-Imports FENTEZA.clsDataAccess
-Imports FENTEZA.ClsBusiness
-Imports System.Text
 Public Class frmL_Proced
-    Dim tmpFilename As String = ""
-    Dim chkFileList(17) As String
+    Dim chkFileList() As String
     Dim fileListUC() As String
-    Dim fileList() As String
     Dim tmpAmount As Integer
-    Dim fileName, fileText1 As String
+    Dim fileText1 As String
     Dim DTtxt1 As DataTable
 
     Private Sub frmL_Proced_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -70,9 +65,6 @@ Public Class frmL_Proced
         openFile.FilterIndex = 1
         openFile.RestoreDirectory = True
         If openFile.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            Dim file As String = openFile.FileName
-            Dim aAllFile As New System.IO.FileInfo(file)
-
             sbr1.Text = openFile.FileName
         Else
             Exit Sub
@@ -179,7 +171,7 @@ Public Class frmL_Proced
             clsBusinessEntity.Lc_BusinessEntity.updateL_table("L_ICD9", "CODE = 'CODE'")
             Call Lc_DataAcc.getDB_Conn()
             ds1 = Lc_Business.countM_UPLOAD("L_ICD9", "")
-            tmpAmount = CInt(CInt(ds1.Tables(0).Rows(0).Item("AMOUNT")).ToString("#,##0"))
+            tmpAmount = CInt(ds1.Tables(0).Rows(0).Item("AMOUNT"))
         Catch ex As FileNotFoundException
         Catch ex As Exception
             MessageBox.Show("(" & ex.Message & ")")
