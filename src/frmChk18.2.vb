@@ -1,10 +1,3 @@
-Imports FENTEZA.clsDataAccess
-Imports FENTEZA.ClsBusiness
-Imports ICSharpCode.SharpZipLib.Core
-Imports ICSharpCode.SharpZipLib.Zip
-Imports ZipForge2003Lib
-
-
 Partial Public Class frmChk18
     Inherits System.Windows.Forms.Form
     Dim tmpAmount As Integer

@@ -1,13 +1,5 @@
 Option Strict Off
 Option Explicit On
-Imports MySql.Data.MySqlClient
-Imports System.Data.OleDb
-Imports System.Data
-Imports System.Object
-Imports System.Drawing.Color
-Imports System.Math
-Imports ICSharpCode.SharpZipLib.Core
-Imports ICSharpCode.SharpZipLib.Zip
 
 Partial Public Class frmChk18
     Inherits System.Windows.Forms.Form

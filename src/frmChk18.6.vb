@@ -1,4 +1,3 @@
-Imports System.Drawing.Printing
 Partial Public Class frmChk18
     Inherits System.Windows.Forms.Form
 

@@ -1,5 +1,3 @@
-Imports System.Data.OleDb
-Imports MySql.Data.MySqlClient
 Partial Public Class frmChk18
     Inherits System.Windows.Forms.Form
 

@@ -1,6 +1,3 @@
-Imports ClsBusiness.Lc_Business
-Imports clsDataAccess.Lc_DataAcc
-Imports clsBusinessEntity.Lc_BusinessEntity
 Public Class frmChkOP
     Dim tmpAmount As Integer
     Dim tmpFile As String = ""

@@ -1,7 +1,3 @@
-Imports ZipForge2003
-Imports System.Data.SqlClient
-Imports MySql.Data.MySqlClient
-
 ''' <summary>
 ''' Runs the checks for one uploaded file set. ListView1 shows the per-file summary, ListView2 the
 ''' records of the chosen file, and ListView3 the explanation of each error code on the chosen
