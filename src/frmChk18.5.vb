@@ -4,9 +4,6 @@ Option Explicit On
 Partial Public Class frmChk18
     Inherits System.Windows.Forms.Form
 
-#Region " Windows Form Designer generated code "
-
-
     ''' <summary>
     ''' Fills ListView2 from the first table of ds, one item per row. Which columns appear depends
     ''' on tmpFile, and each branch must add its sub-items in the same order as that record type's
@@ -453,6 +450,4 @@ Partial Public Class frmChk18
         End Try
 
     End Sub
-
-#End Region
 End Class
