@@ -56,7 +56,6 @@ Public Class frmChk
             Dim i As Integer
             Dim rowData As DataRow
             Dim item As ListViewItem
-            Dim [String]() As String = Nothing
             With ds
                 ListView1.Items.Clear()
 

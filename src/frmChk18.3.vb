@@ -16,8 +16,6 @@ Partial Public Class frmChk18
             Dim i As Integer
 
             clsDataAccess.Lc_DataAcc.getDB_Conn()
-            dtsCheckDup = New DataSet
-            dtsCheckDup.Clear()
 
             dtsCheckDup = ClsBusiness.Lc_Business.checkDup(strTable, strField, strFile)
 
@@ -48,8 +46,6 @@ Partial Public Class frmChk18
             Dim i As Integer
 
             clsDataAccess.Lc_DataAcc.getDB_Conn()
-            dtsCheckDup = New DataSet
-            dtsCheckDup.Clear()
 
             dtsCheckDup = ClsBusiness.Lc_Business.checkDup(strTable, strField, tmpFilenameSend)
 
@@ -167,8 +163,6 @@ Partial Public Class frmChk18
             Dim i As Integer
 
             clsDataAccess.Lc_DataAcc.getDB_Conn()
-            dtsCheckDup = New DataSet
-            dtsCheckDup.Clear()
 
             dtsCheckDup = ClsBusiness.Lc_Business.checkDup2(strTable, strField)
 

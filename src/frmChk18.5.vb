@@ -10,7 +10,6 @@ Partial Public Class frmChk18
     ''' column headers.
     ''' </summary>
     Private Sub DisplayData2(ByVal ds As DataSet)
-        Dim strFieldList() As String
         ' Every branch must assign lstItem before the colouring step at the end of the loop reads
         ' it. Branches are chosen by tmpFile.
         Dim dr As DataRow, lstItem As New ListViewItem

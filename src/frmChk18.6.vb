@@ -36,7 +36,6 @@ Partial Public Class frmChk18
         Dim iRowCount As Integer
         Dim logicalDr As DataRow
         Dim lstviewitem As ListViewItem
-        Dim list() As String = Nothing
 
         Cursor.Current = Cursors.WaitCursor
         Try
@@ -83,7 +82,6 @@ Partial Public Class frmChk18
         Dim iRowCount As Integer
         Dim logicalDr As DataRow
         Dim lstviewitem As ListViewItem
-        Dim list() As String = Nothing
 
         Cursor.Current = Cursors.WaitCursor
         Try

@@ -54,7 +54,6 @@ Partial Public Class frmChk18
 
         Try
             Dim o As ListViewItem
-            Dim str() As String = Nothing
             Dim dr As DataRow
             Dim amt, err, i As Integer
             ListView1.Items.Clear()

@@ -60,7 +60,6 @@ Public Class frmChkOP
     End Sub
 
     Private Sub DisplayData(ByVal ds As DataSet)
-        Dim cArray As String() = Nothing
         Dim dr As DataRow
         Dim li As ListViewItem
         Dim tmpAmount, tmpError, i As Integer
@@ -99,7 +98,7 @@ Public Class frmChkOP
 
     Private Sub cmdCheck_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCheck.Click
         Dim ds As DataSet
-        Dim mtime As New TimeSpan
+        Dim mtime As TimeSpan
         Cursor.Current = Cursors.WaitCursor
         Dim start As Date = Date.Now
         sbr1.Text = "ประมวลผลแฟ้ม PERSON"
@@ -295,8 +294,6 @@ Public Class frmChkOP
         Dim i As Integer
         Try
             Lc_DataAcc.getDB_Conn()
-            ds = New DataSet            ' สร้างชุดข้อมูล
-            ds.Clear()                  ' ล้างชุดข้อมู1
             ds = Lc_Business.checkDup(strTable, strField, tmpFilenameSend)
             If ds.Tables(0).Rows.Count > 0 Then
                 For i = 0 To ds.Tables(0).Rows.Count - 1
@@ -344,8 +341,6 @@ Public Class frmChkOP
         Dim i As Integer
         Try
             Lc_DataAcc.getDB_Conn()
-            ds = New DataSet            ' สร้างชุดข้อมูล
-            ds.Clear()                  ' ล้างชุดข้อมู1
             ds = Lc_Business.checkDup2(strTable, strField)
             If ds.Tables(0).Rows.Count > 0 Then
                 For i = 0 To ds.Tables(0).Rows.Count - 1
@@ -392,8 +387,6 @@ Public Class frmChkOP
         Dim i As Integer
         Try
             Lc_DataAcc.getDB_Conn()
-            ds = New DataSet            ' สร้างชุดข้อมูล
-            ds.Clear()                  ' ล้างชุดข้อมู1
             ds = Lc_Business.checkDup(strTable, strField, tmpFilenameSend)
             If ds.Tables(0).Rows.Count > 0 Then
                 For i = 0 To ds.Tables(0).Rows.Count - 1
@@ -540,7 +533,6 @@ Public Class frmChkOP
 
 #Region "Display ListView 2"
     Private Sub DisplayData2(ByVal ds As DataSet)
-        Dim cArray As String() = Nothing
         Dim dr As DataRow
         Dim li As New ListViewItem
         Cursor.Current = Cursors.WaitCursor
@@ -781,9 +773,8 @@ Public Class frmChkOP
 #Region "Display ListView 3"
 
     Private Sub DisplayData3(ByVal ds As DataSet)
-        Dim cArray As String() = Nothing
         Dim dr As DataRow
-        Dim li As New ListViewItem
+        Dim li As ListViewItem
 
         Cursor.Current = Cursors.WaitCursor
         Try
@@ -812,9 +803,8 @@ Public Class frmChkOP
 
 #Region "listview 4 Error"
     Private Sub DisplayData4(ByVal ds As DataSet)
-        Dim cArray As String() = Nothing
         Dim dr As DataRow
-        Dim li As New ListViewItem
+        Dim li As ListViewItem
 
         Cursor.Current = Cursors.WaitCursor
         Try

@@ -73,7 +73,6 @@ Public Class frmChkPP
     ''' </summary>
     Private Sub DisplayData(ByVal ds As DataSet)
 
-        Dim Items() As String = Nothing
         Dim ar As DataRow
         Dim ListItem As ListViewItem
         Dim Amount As Integer
@@ -454,10 +453,7 @@ Public Class frmChkPP
             Dim strRowID As String
 
             clsDataAccess.Lc_DataAcc.getDB_Conn()
-            ds2 = New DataSet
 
-            'Call Query
-            ds2.Clear()
             'Call business method คืนค่าข้อมูลซ้ำ;
             ds2 = Lc_Business.checkDup(strTable, strField, tmpFilenameSend)
 
@@ -559,10 +555,7 @@ Public Class frmChkPP
             Dim strRowID As String
 
             clsDataAccess.Lc_DataAcc.getDB_Conn()
-            ds2 = New DataSet
 
-            'Call Query
-            ds2.Clear()
             'Call business method คืนค่าข้อมูลซ้ำ;
             ds2 = Lc_Business.checkDup2(strTable, strField)
 
@@ -656,10 +649,7 @@ Public Class frmChkPP
             Dim strCaseWhere As String
 
             clsDataAccess.Lc_DataAcc.getDB_Conn()
-            ds2 = New DataSet
 
-            'Call Query
-            ds2.Clear()
             'Call business method คืนค่าข้อมูลซ้ำ;
             ds2 = Lc_Business.checkDup(strTable, strField, tmpFilenameSend)
 
@@ -870,7 +860,6 @@ Public Class frmChkPP
     ''' </summary>
     Private Sub DisplayData2(ByVal ds As DataSet)
 
-        Dim Items() As String = Nothing
         Dim ar As DataRow
         Dim ListItem As New ListViewItem
         Dim i As Integer
@@ -1169,7 +1158,6 @@ Public Class frmChkPP
         Dim Data2() As String
         Try
             Dim ds As DataSet
-            Dim strValidate As String
             'Clear ListView3
             ListView3.Items.Clear()
 
@@ -1187,9 +1175,8 @@ Public Class frmChkPP
             ' One connection call and one SelectErrorCODE query run per code. Exceptions here are
             ' caught and dropped without a message.
             For Each strValue As String In Data2
-                strValidate = strValue
                 clsDataAccess.Lc_DataAcc.getDB_Conn()
-                ds = Lc_Business.SelectErrorCODE(strValidate)
+                ds = Lc_Business.SelectErrorCODE(strValue)
 
                 DisplayData3(ds)
             Next
@@ -1204,7 +1191,6 @@ Public Class frmChkPP
     ''' </summary>
     Private Sub DisplayData3(ByVal ds As DataSet)
 
-        Dim Items() As String = Nothing
         Dim ar As DataRow
         Dim ListItem As ListViewItem
         Dim i As Integer
