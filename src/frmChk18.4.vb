@@ -29,14 +29,14 @@ Partial Public Class frmChk18
         ' The chosen index in cboSelect becomes a STATUS filter. Index 0 keeps status '1', index 1
         ' keeps '2' or '3', and index 2 keeps all three. If no index is chosen, tmpDataType keeps
         ' the value from the previous click.
-        If CStr(cboSelect.SelectedIndex) = 0 Then
+        If cboSelect.SelectedIndex = 0 Then
             tmpDataType = "'1'"
-        ElseIf CStr(cboSelect.SelectedIndex) = 1 Then
+        ElseIf cboSelect.SelectedIndex = 1 Then
             ' The text opens with a quoted literal and adds its own "OR A.STATUS =" terms. It
             ' reads as a condition only when it follows a STATUS comparison. Keep the quotes and
             ' the A alias in step with the query that receives it.
             tmpDataType = "'2' OR A.STATUS = '3'"
-        ElseIf CStr(cboSelect.SelectedIndex) = 2 Then
+        ElseIf cboSelect.SelectedIndex = 2 Then
             tmpDataType = "'1' OR A.STATUS = '2' OR A.STATUS = '3'"
         End If
         ' The grid is rebuilt from nothing on every click, because each file has its own column

@@ -425,10 +425,8 @@ Partial Public Class frmChk18
                     End If
                 End If
                 ' A row is tinted MistyRose only when its STATUS is "1" and the third filter entry
-                ' (index 2) is selected in cboSelect. With Option Strict Off, the CStr result is
-                ' converted back to a number for the comparison with 2, so this acts as
-                ' SelectedIndex = 2.
-                If dr("STATUS") = "1" And CStr(cboSelect.SelectedIndex) = 2 Then
+                ' (index 2) is selected in cboSelect.
+                If dr("STATUS") = "1" And cboSelect.SelectedIndex = 2 Then
                     If lstItem.Index Mod 2 = 0 Then lstItem.BackColor = Color.MintCream
                     lstItem.BackColor = Color.MistyRose
                 Else

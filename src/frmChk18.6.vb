@@ -16,7 +16,7 @@ Partial Public Class frmChk18
 
             ' Each comma-separated entry is looked up separately, so "A,B" runs two queries;
             ' spaces around an entry stay part of the code.
-            strArr = strVal.Split(CType(",", Char))
+            strArr = strVal.Split(","c)
 
             For Each strVal2 In strArr
                 clsDataAccess.Lc_DataAcc.getDB_Conn()

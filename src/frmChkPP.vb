@@ -689,13 +689,13 @@ Public Class frmChkPP
         
         ' Indexes follow the cboSelect items: failing, passing, all. So failing rows carry STATUS
         ' '1' and passing rows '2' or '3'.
-        If CStr(cboSelect.SelectedIndex) = 0 Then
+        If cboSelect.SelectedIndex = 0 Then
             tmpDataType = "'1'"
-        ElseIf CStr(cboSelect.SelectedIndex) = 1 Then
+        ElseIf cboSelect.SelectedIndex = 1 Then
             ' This text is spliced after a comparison on A.STATUS, so it starts with the first
             ' value and adds OR terms for the others.
             tmpDataType = "'2' OR A.STATUS = '3'"
-        ElseIf CStr(cboSelect.SelectedIndex) = 2 Then
+        ElseIf cboSelect.SelectedIndex = 2 Then
             tmpDataType = "'1' OR A.STATUS = '2' OR A.STATUS = '3'"
         End If
 
@@ -1099,7 +1099,7 @@ Public Class frmChkPP
 
                 ' In "all" mode, failing rows turn MistyRose. That assignment comes after the
                 ' stripe, so it always wins. Other rows only get the even-index stripe.
-                If ar("STATUS") = "1" And CStr(cboSelect.SelectedIndex) = 2 Then
+                If ar("STATUS") = "1" And cboSelect.SelectedIndex = 2 Then
                     If ListItem.Index Mod 2 = 0 Then
                         ListItem.BackColor = System.Drawing.Color.MintCream
                     End If
