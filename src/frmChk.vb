@@ -96,16 +96,16 @@ Public Class frmChk
 
     Private Sub ListView1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListView1.Click
 
-        Dim myUpload18Count As ListViewItem
+        Dim selectedItem As ListViewItem
         Dim i As Integer
         ' If several rows are selected, the values of the last one are kept.
         For i = 0 To ListView1.SelectedItems.Count - 1
-            myUpload18Count = ListView1.SelectedItems(i)
+            selectedItem = ListView1.SelectedItems(i)
             ' Position 0 holds UPLOAD_ID, 1 STATUS, 2 FILENAME_SEND and 5 SEND_DATE.
-            mdConfig.tmpFilenameSend = myUpload18Count.SubItems(0).Text
-            mdConfig.tmpFileStatus = myUpload18Count.SubItems(1).Text
-            mdConfig.tmpFilename_send = myUpload18Count.SubItems(2).Text
-            mdConfig.tmpDate_send = myUpload18Count.SubItems(5).Text
+            mdConfig.tmpFilenameSend = selectedItem.SubItems(0).Text
+            mdConfig.tmpFileStatus = selectedItem.SubItems(1).Text
+            mdConfig.tmpFilename_send = selectedItem.SubItems(2).Text
+            mdConfig.tmpDate_send = selectedItem.SubItems(5).Text
 
         Next i
 

@@ -7,12 +7,12 @@ Partial Public Class frmChk18
     Friend WithEvents lblAmount As System.Windows.Forms.Label
 
     ''' <summary>
-    ''' tmpFile holds the file name taken from the first column of ListView1, and tmpFile2 holds the
+    ''' tmpFile holds the file name taken from the first column of ListView1, and tmpTable holds the
     ''' table name built from it. tmpDataType holds the STATUS filter text. All three persist
     ''' between clicks, so a value that is not reset is reused on the next one.
     ''' </summary>
     Dim tmpFile As String
-    Dim tmpFile2 As String
+    Dim tmpTable As String
     Dim tmpDataType As String
 
     ''' <summary>
@@ -248,7 +248,7 @@ Partial Public Class frmChk18
 
         lblTable.Text = "แฟ้ม " & tmpFile
         ' The table name is the file name with "M_" in front, e.g. "DIAG" gives "M_DIAG".
-        tmpFile2 = "M_" & tmpFile
+        tmpTable = "M_" & tmpFile
 
         ' The connection is set up before either SelectData call, which relies on it.
         Call clsDataAccess.Lc_DataAcc.getDB_Conn()
@@ -257,9 +257,9 @@ Partial Public Class frmChk18
         ' as a second table, and their grids carry the same PID, HN, CID and NAME columns as
         ' PERSON. Both calls are limited to the file set in mdConfig.tmpFilenameSend.
         If tmpFile = "PERSON" Then
-            mds = ClsBusiness.Lc_Business.SelectData(tmpFile2, tmpDataType, mdConfig.tmpFilenameSend)
+            mds = ClsBusiness.Lc_Business.SelectData(tmpTable, tmpDataType, mdConfig.tmpFilenameSend)
         Else
-            mds = ClsBusiness.Lc_Business.SelectData2(tmpFile2, "M_PERSON", tmpDataType, mdConfig.tmpFilenameSend)
+            mds = ClsBusiness.Lc_Business.SelectData2(tmpTable, "M_PERSON", tmpDataType, mdConfig.tmpFilenameSend)
         End If
 
         ' DisplayData2 fills the columns built above, so the column layout must already be in

@@ -1,12 +1,12 @@
 Public Class frmChkOP
     Dim tmpAmount As Integer
     Dim tmpFile As String = ""
-    Dim tmpFile2 As String = ""
+    Dim tmpTable As String = ""
     Dim tmpDataType As String = ""
     Dim tmpFilename As String = ""
 
 #Region "main"
-    Private Sub frmChkM_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub frmChkOP_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
 
         Me.ToolStripProgressBar1.Visible = False
 
@@ -517,12 +517,12 @@ Public Class frmChkOP
             End With
         End If
         Me.lblTable.Text = "แฟ้ม " & tmpFile
-        tmpFile2 = "M_" & tmpFile
+        tmpTable = "M_" & tmpFile
         Lc_DataAcc.getDB_Conn()
         If tmpFile = "PERSON" Then
-            ds = Lc_Business.SelectData(tmpFile2, tmpDataType, tmpFilenameSend)
+            ds = Lc_Business.SelectData(tmpTable, tmpDataType, tmpFilenameSend)
         Else
-            ds = Lc_Business.SelectData2(tmpFile2, "M_PERSON", tmpDataType, tmpFilenameSend)
+            ds = Lc_Business.SelectData2(tmpTable, "M_PERSON", tmpDataType, tmpFilenameSend)
         End If
 
         DisplayData2(ds)

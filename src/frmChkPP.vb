@@ -10,7 +10,7 @@ Public Class frmChkPP
     ''' layout, so it must be set before DisplayData2 runs.
     ''' </summary>
     Dim tmpFile As String = ""
-    Dim tmpFile2 As String = ""
+    Dim tmpTable As String = ""
     ''' <summary>
     ''' SQL fragment for the STATUS filter, set from cboSelect in ListView1_Click.
     ''' </summary>
@@ -21,7 +21,7 @@ Public Class frmChkPP
     ''' Builds the summary and explanation columns, then loads the summary for tmpFilenameSend,
     ''' which comes from outside this class.
     ''' </summary>
-    Private Sub frmChkM_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmChkPP_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ToolStripProgressBar1.Visible = False
 
         With ListView1
@@ -76,7 +76,7 @@ Public Class frmChkPP
         Dim ar As DataRow
         Dim ListItem As ListViewItem
         Dim Amount As Integer
-        Dim Totle As Integer
+        Dim ErrorCount As Integer
         Dim i As Integer
 
         Try
@@ -98,11 +98,11 @@ Public Class frmChkPP
                 Else
                     ListItem.SubItems.Add(CInt(ar("ERROR")).ToString("#,##0"))
                     If CInt(ar("ERROR")) > 0 Then
-                        Totle = (CInt(ar("ERROR")))
+                        ErrorCount = (CInt(ar("ERROR")))
                         ' Pass rate is 100 minus the error share. Example: AMOUNT 250 and ERROR 10
                         ' give 100 - 1000/250 = 96.00. The "/" operator yields a Double, so the
                         ' fraction is kept before formatting.
-                        ListItem.SubItems.Add((100 - ((Totle * 100) / Amount)).ToString("##0.00"))
+                        ListItem.SubItems.Add((100 - ((ErrorCount * 100) / Amount)).ToString("##0.00"))
                     ElseIf CInt(ar("ERROR")) = 0 Then
                         ' Zero errors prints "100.00" directly without dividing by AMOUNT. A
                         ' negative ERROR falls to the "-" branch below.
@@ -639,14 +639,14 @@ Public Class frmChkPP
     End Sub
 
     ''' <summary>
-    ''' Here strCaseWhere holds the duplicated key value itself, not a WHERE text. updateDup
+    ''' strFieldValue holds the duplicated key value itself, not a WHERE text. updateDup
     ''' receives the field name and that value separately.
     ''' </summary>
     Private Sub DupActionPerson(ByVal strTable As String, ByVal strField As String, ByVal strErrorCode As String)
         Dim ds2 As DataSet
         Try
 
-            Dim strCaseWhere As String
+            Dim strFieldValue As String
 
             clsDataAccess.Lc_DataAcc.getDB_Conn()
 
@@ -659,10 +659,10 @@ Public Class frmChkPP
                 For i As Integer = 0 To (ds2.Tables(0).Rows.Count - 1)
 
                     'Check ค่าข้อมูลซ้ำ
-                    strCaseWhere = ds2.Tables(0).Rows(i).Item(strField).ToString
+                    strFieldValue = ds2.Tables(0).Rows(i).Item(strField).ToString
 
                     'Call business method บันทึกข้อมูลลง Database;
-                    clsBusinessEntity.Lc_BusinessEntity.updateDup(strTable, strField, strCaseWhere, strErrorCode, tmpFilenameSend)
+                    clsBusinessEntity.Lc_BusinessEntity.updateDup(strTable, strField, strFieldValue, strErrorCode, tmpFilenameSend)
 
                 Next
 
@@ -830,7 +830,7 @@ Public Class frmChkPP
 
         ' Table names are the file name prefixed with "M_", e.g. "ANC" becomes "M_ANC". FILENAME
         ' values from SelectM_UPLOAD must therefore match these names.
-        tmpFile2 = "M_" + tmpFile
+        tmpTable = "M_" + tmpFile
 
         'connect database
         clsDataAccess.Lc_DataAcc.getDB_Conn()
@@ -838,9 +838,9 @@ Public Class frmChkPP
         If tmpFile = "PERSON" Then
             ' PERSON is read alone. The other files are read together with M_PERSON, and their HN,
             ' CID, NAME and LNAME can be DBNull, which DisplayData2 guards for those files only.
-            ds = Lc_Business.SelectData(tmpFile2, tmpDataType, tmpFilenameSend)
+            ds = Lc_Business.SelectData(tmpTable, tmpDataType, tmpFilenameSend)
         Else
-            ds = Lc_Business.SelectData2(tmpFile2, "M_PERSON", tmpDataType, tmpFilenameSend)
+            ds = Lc_Business.SelectData2(tmpTable, "M_PERSON", tmpDataType, tmpFilenameSend)
         End If
 
         DisplayData2(ds)
@@ -1155,7 +1155,7 @@ Public Class frmChkPP
     ''' </summary>
     Private Sub LoadValidateResult(ByVal strVal As String)
 
-        Dim Data2() As String
+        Dim Codes() As String
         Try
             Dim ds As DataSet
             'Clear ListView3
@@ -1169,12 +1169,12 @@ Public Class frmChkPP
                 ' CODE_ID holds the error codes as one comma-separated text. That is why every
                 ' error code passed in cmdCheck_Click starts with a comma. Each piece is looked up
                 ' on its own.
-                Data2 = strVal.Split(",")
+                Codes = strVal.Split(",")
             End If
 
             ' One connection call and one SelectErrorCODE query run per code. Exceptions here are
             ' caught and dropped without a message.
-            For Each strValue As String In Data2
+            For Each strValue As String In Codes
                 clsDataAccess.Lc_DataAcc.getDB_Conn()
                 ds = Lc_Business.SelectErrorCODE(strValue)
 
