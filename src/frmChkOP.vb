@@ -3,7 +3,6 @@ Public Class frmChkOP
     Dim tmpFile As String = ""
     Dim tmpTable As String = ""
     Dim tmpDataType As String = ""
-    Dim tmpFilename As String = ""
 
 #Region "main"
     Private Sub frmChkOP_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
@@ -46,7 +45,6 @@ Public Class frmChkOP
 
         Me.cboSelect.SelectedIndex = 0
 
-        tmpFilename = tmpFilenameSend
         If tmpFileStatus = "1" Then
             Me.cmdCheck.Enabled = False
         Else

@@ -15,7 +15,6 @@ Public Class frmChkPP
     ''' SQL fragment for the STATUS filter, set from cboSelect in ListView1_Click.
     ''' </summary>
     Dim tmpDataType As String = ""
-    Dim tmpFilename As String = ""
 
     ''' <summary>
     ''' Builds the summary and explanation columns, then loads the summary for tmpFilenameSend,
@@ -52,8 +51,6 @@ Public Class frmChkPP
         ' Index 0 makes the first record view show failing rows, and ListView1_Click always finds
         ' a filter.
         cboSelect.SelectedIndex = 0
-
-        tmpFilename = tmpFilenameSend
 
         ' A file with status "1" can be viewed, but the check cannot be run again from this form.
         If tmpFileStatus = "1" Then
@@ -398,7 +395,7 @@ Public Class frmChkPP
         DupAction("M_MCH", "PCUCODE,PID,GRAVIDA", ",MC9299", "MCH")   ' ตรวจเช็คการซ้ำ  
         DupAction2("M_MCH", "PCUCODE,PID,GRAVIDA", ",MC9299", "MCH")
 
-        ds = Lc_Business.countM_UPLOAD2("M_MCH", tmpFilename)
+        ds = Lc_Business.countM_UPLOAD2("M_MCH", tmpFilenameSend)
 
         tmpAmount = CInt(ds.Tables(0).Rows(0).Item("AMOUNT")).ToString("#,##0")
         clsBusinessEntity.Lc_BusinessEntity.updateCheck("MCH", CStr(tmpAmount), "3", tmpFilenameSend)
