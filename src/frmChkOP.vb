@@ -1,15 +1,11 @@
-Imports ClsBusiness.Lc_Business
-Imports clsDataAccess.Lc_DataAcc
-Imports clsBusinessEntity.Lc_BusinessEntity
 Public Class frmChkOP
     Dim tmpAmount As Integer
     Dim tmpFile As String = ""
-    Dim tmpFile2 As String = ""
+    Dim tmpTable As String = ""
     Dim tmpDataType As String = ""
-    Dim tmpFilename As String = ""
 
 #Region "main"
-    Private Sub frmChkM_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub frmChkOP_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
 
         Me.ToolStripProgressBar1.Visible = False
 
@@ -49,7 +45,6 @@ Public Class frmChkOP
 
         Me.cboSelect.SelectedIndex = 0
 
-        tmpFilename = tmpFilenameSend
         If tmpFileStatus = "1" Then
             Me.cmdCheck.Enabled = False
         Else
@@ -63,7 +58,6 @@ Public Class frmChkOP
     End Sub
 
     Private Sub DisplayData(ByVal ds As DataSet)
-        Dim cArray As String() = Nothing
         Dim dr As DataRow
         Dim li As ListViewItem
         Dim tmpAmount, tmpError, i As Integer
@@ -102,7 +96,7 @@ Public Class frmChkOP
 
     Private Sub cmdCheck_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCheck.Click
         Dim ds As DataSet
-        Dim mtime As New TimeSpan
+        Dim mtime As TimeSpan
         Cursor.Current = Cursors.WaitCursor
         Dim start As Date = Date.Now
         sbr1.Text = "ประมวลผลแฟ้ม PERSON"
@@ -298,8 +292,6 @@ Public Class frmChkOP
         Dim i As Integer
         Try
             Lc_DataAcc.getDB_Conn()
-            ds = New DataSet            ' สร้างชุดข้อมูล
-            ds.Clear()                  ' ล้างชุดข้อมู1
             ds = Lc_Business.checkDup(strTable, strField, tmpFilenameSend)
             If ds.Tables(0).Rows.Count > 0 Then
                 For i = 0 To ds.Tables(0).Rows.Count - 1
@@ -347,8 +339,6 @@ Public Class frmChkOP
         Dim i As Integer
         Try
             Lc_DataAcc.getDB_Conn()
-            ds = New DataSet            ' สร้างชุดข้อมูล
-            ds.Clear()                  ' ล้างชุดข้อมู1
             ds = Lc_Business.checkDup2(strTable, strField)
             If ds.Tables(0).Rows.Count > 0 Then
                 For i = 0 To ds.Tables(0).Rows.Count - 1
@@ -395,8 +385,6 @@ Public Class frmChkOP
         Dim i As Integer
         Try
             Lc_DataAcc.getDB_Conn()
-            ds = New DataSet            ' สร้างชุดข้อมูล
-            ds.Clear()                  ' ล้างชุดข้อมู1
             ds = Lc_Business.checkDup(strTable, strField, tmpFilenameSend)
             If ds.Tables(0).Rows.Count > 0 Then
                 For i = 0 To ds.Tables(0).Rows.Count - 1
@@ -527,12 +515,12 @@ Public Class frmChkOP
             End With
         End If
         Me.lblTable.Text = "แฟ้ม " & tmpFile
-        tmpFile2 = "M_" & tmpFile
+        tmpTable = "M_" & tmpFile
         Lc_DataAcc.getDB_Conn()
         If tmpFile = "PERSON" Then
-            ds = Lc_Business.SelectData(tmpFile2, tmpDataType, tmpFilenameSend)
+            ds = Lc_Business.SelectData(tmpTable, tmpDataType, tmpFilenameSend)
         Else
-            ds = Lc_Business.SelectData2(tmpFile2, "M_PERSON", tmpDataType, tmpFilenameSend)
+            ds = Lc_Business.SelectData2(tmpTable, "M_PERSON", tmpDataType, tmpFilenameSend)
         End If
 
         DisplayData2(ds)
@@ -543,7 +531,6 @@ Public Class frmChkOP
 
 #Region "Display ListView 2"
     Private Sub DisplayData2(ByVal ds As DataSet)
-        Dim cArray As String() = Nothing
         Dim dr As DataRow
         Dim li As New ListViewItem
         Cursor.Current = Cursors.WaitCursor
@@ -784,9 +771,8 @@ Public Class frmChkOP
 #Region "Display ListView 3"
 
     Private Sub DisplayData3(ByVal ds As DataSet)
-        Dim cArray As String() = Nothing
         Dim dr As DataRow
-        Dim li As New ListViewItem
+        Dim li As ListViewItem
 
         Cursor.Current = Cursors.WaitCursor
         Try
@@ -815,9 +801,8 @@ Public Class frmChkOP
 
 #Region "listview 4 Error"
     Private Sub DisplayData4(ByVal ds As DataSet)
-        Dim cArray As String() = Nothing
         Dim dr As DataRow
-        Dim li As New ListViewItem
+        Dim li As ListViewItem
 
         Cursor.Current = Cursors.WaitCursor
         Try

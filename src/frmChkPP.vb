@@ -1,7 +1,3 @@
-Imports ZipForge2003
-Imports System.Data.SqlClient
-Imports MySql.Data.MySqlClient
-
 ''' <summary>
 ''' Runs the checks for one uploaded file set. ListView1 shows the per-file summary, ListView2 the
 ''' records of the chosen file, and ListView3 the explanation of each error code on the chosen
@@ -14,18 +10,17 @@ Public Class frmChkPP
     ''' layout, so it must be set before DisplayData2 runs.
     ''' </summary>
     Dim tmpFile As String = ""
-    Dim tmpFile2 As String = ""
+    Dim tmpTable As String = ""
     ''' <summary>
     ''' SQL fragment for the STATUS filter, set from cboSelect in ListView1_Click.
     ''' </summary>
     Dim tmpDataType As String = ""
-    Dim tmpFilename As String = ""
 
     ''' <summary>
     ''' Builds the summary and explanation columns, then loads the summary for tmpFilenameSend,
     ''' which comes from outside this class.
     ''' </summary>
-    Private Sub frmChkM_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmChkPP_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ToolStripProgressBar1.Visible = False
 
         With ListView1
@@ -57,8 +52,6 @@ Public Class frmChkPP
         ' a filter.
         cboSelect.SelectedIndex = 0
 
-        tmpFilename = tmpFilenameSend
-
         ' A file with status "1" can be viewed, but the check cannot be run again from this form.
         If tmpFileStatus = "1" Then
             cmdCheck.Enabled = False
@@ -77,11 +70,10 @@ Public Class frmChkPP
     ''' </summary>
     Private Sub DisplayData(ByVal ds As DataSet)
 
-        Dim Items() As String = Nothing
         Dim ar As DataRow
         Dim ListItem As ListViewItem
         Dim Amount As Integer
-        Dim Totle As Integer
+        Dim ErrorCount As Integer
         Dim i As Integer
 
         Try
@@ -103,11 +95,11 @@ Public Class frmChkPP
                 Else
                     ListItem.SubItems.Add(CInt(ar("ERROR")).ToString("#,##0"))
                     If CInt(ar("ERROR")) > 0 Then
-                        Totle = (CInt(ar("ERROR")))
+                        ErrorCount = (CInt(ar("ERROR")))
                         ' Pass rate is 100 minus the error share. Example: AMOUNT 250 and ERROR 10
                         ' give 100 - 1000/250 = 96.00. The "/" operator yields a Double, so the
                         ' fraction is kept before formatting.
-                        ListItem.SubItems.Add((100 - ((Totle * 100) / Amount)).ToString("##0.00"))
+                        ListItem.SubItems.Add((100 - ((ErrorCount * 100) / Amount)).ToString("##0.00"))
                     ElseIf CInt(ar("ERROR")) = 0 Then
                         ' Zero errors prints "100.00" directly without dividing by AMOUNT. A
                         ' negative ERROR falls to the "-" branch below.
@@ -403,7 +395,7 @@ Public Class frmChkPP
         DupAction("M_MCH", "PCUCODE,PID,GRAVIDA", ",MC9299", "MCH")   ' ตรวจเช็คการซ้ำ  
         DupAction2("M_MCH", "PCUCODE,PID,GRAVIDA", ",MC9299", "MCH")
 
-        ds = Lc_Business.countM_UPLOAD2("M_MCH", tmpFilename)
+        ds = Lc_Business.countM_UPLOAD2("M_MCH", tmpFilenameSend)
 
         tmpAmount = CInt(ds.Tables(0).Rows(0).Item("AMOUNT")).ToString("#,##0")
         clsBusinessEntity.Lc_BusinessEntity.updateCheck("MCH", CStr(tmpAmount), "3", tmpFilenameSend)
@@ -458,10 +450,7 @@ Public Class frmChkPP
             Dim strRowID As String
 
             clsDataAccess.Lc_DataAcc.getDB_Conn()
-            ds2 = New DataSet
 
-            'Call Query
-            ds2.Clear()
             'Call business method คืนค่าข้อมูลซ้ำ;
             ds2 = Lc_Business.checkDup(strTable, strField, tmpFilenameSend)
 
@@ -563,10 +552,7 @@ Public Class frmChkPP
             Dim strRowID As String
 
             clsDataAccess.Lc_DataAcc.getDB_Conn()
-            ds2 = New DataSet
 
-            'Call Query
-            ds2.Clear()
             'Call business method คืนค่าข้อมูลซ้ำ;
             ds2 = Lc_Business.checkDup2(strTable, strField)
 
@@ -650,20 +636,17 @@ Public Class frmChkPP
     End Sub
 
     ''' <summary>
-    ''' Here strCaseWhere holds the duplicated key value itself, not a WHERE text. updateDup
+    ''' strFieldValue holds the duplicated key value itself, not a WHERE text. updateDup
     ''' receives the field name and that value separately.
     ''' </summary>
     Private Sub DupActionPerson(ByVal strTable As String, ByVal strField As String, ByVal strErrorCode As String)
         Dim ds2 As DataSet
         Try
 
-            Dim strCaseWhere As String
+            Dim strFieldValue As String
 
             clsDataAccess.Lc_DataAcc.getDB_Conn()
-            ds2 = New DataSet
 
-            'Call Query
-            ds2.Clear()
             'Call business method คืนค่าข้อมูลซ้ำ;
             ds2 = Lc_Business.checkDup(strTable, strField, tmpFilenameSend)
 
@@ -673,10 +656,10 @@ Public Class frmChkPP
                 For i As Integer = 0 To (ds2.Tables(0).Rows.Count - 1)
 
                     'Check ค่าข้อมูลซ้ำ
-                    strCaseWhere = ds2.Tables(0).Rows(i).Item(strField).ToString
+                    strFieldValue = ds2.Tables(0).Rows(i).Item(strField).ToString
 
                     'Call business method บันทึกข้อมูลลง Database;
-                    clsBusinessEntity.Lc_BusinessEntity.updateDup(strTable, strField, strCaseWhere, strErrorCode, tmpFilenameSend)
+                    clsBusinessEntity.Lc_BusinessEntity.updateDup(strTable, strField, strFieldValue, strErrorCode, tmpFilenameSend)
 
                 Next
 
@@ -703,13 +686,13 @@ Public Class frmChkPP
         
         ' Indexes follow the cboSelect items: failing, passing, all. So failing rows carry STATUS
         ' '1' and passing rows '2' or '3'.
-        If CStr(cboSelect.SelectedIndex) = 0 Then
+        If cboSelect.SelectedIndex = 0 Then
             tmpDataType = "'1'"
-        ElseIf CStr(cboSelect.SelectedIndex) = 1 Then
+        ElseIf cboSelect.SelectedIndex = 1 Then
             ' This text is spliced after a comparison on A.STATUS, so it starts with the first
             ' value and adds OR terms for the others.
             tmpDataType = "'2' OR A.STATUS = '3'"
-        ElseIf CStr(cboSelect.SelectedIndex) = 2 Then
+        ElseIf cboSelect.SelectedIndex = 2 Then
             tmpDataType = "'1' OR A.STATUS = '2' OR A.STATUS = '3'"
         End If
 
@@ -844,7 +827,7 @@ Public Class frmChkPP
 
         ' Table names are the file name prefixed with "M_", e.g. "ANC" becomes "M_ANC". FILENAME
         ' values from SelectM_UPLOAD must therefore match these names.
-        tmpFile2 = "M_" + tmpFile
+        tmpTable = "M_" + tmpFile
 
         'connect database
         clsDataAccess.Lc_DataAcc.getDB_Conn()
@@ -852,9 +835,9 @@ Public Class frmChkPP
         If tmpFile = "PERSON" Then
             ' PERSON is read alone. The other files are read together with M_PERSON, and their HN,
             ' CID, NAME and LNAME can be DBNull, which DisplayData2 guards for those files only.
-            ds = Lc_Business.SelectData(tmpFile2, tmpDataType, tmpFilenameSend)
+            ds = Lc_Business.SelectData(tmpTable, tmpDataType, tmpFilenameSend)
         Else
-            ds = Lc_Business.SelectData2(tmpFile2, "M_PERSON", tmpDataType, tmpFilenameSend)
+            ds = Lc_Business.SelectData2(tmpTable, "M_PERSON", tmpDataType, tmpFilenameSend)
         End If
 
         DisplayData2(ds)
@@ -874,7 +857,6 @@ Public Class frmChkPP
     ''' </summary>
     Private Sub DisplayData2(ByVal ds As DataSet)
 
-        Dim Items() As String = Nothing
         Dim ar As DataRow
         Dim ListItem As New ListViewItem
         Dim i As Integer
@@ -1114,7 +1096,7 @@ Public Class frmChkPP
 
                 ' In "all" mode, failing rows turn MistyRose. That assignment comes after the
                 ' stripe, so it always wins. Other rows only get the even-index stripe.
-                If ar("STATUS") = "1" And CStr(cboSelect.SelectedIndex) = 2 Then
+                If ar("STATUS") = "1" And cboSelect.SelectedIndex = 2 Then
                     If ListItem.Index Mod 2 = 0 Then
                         ListItem.BackColor = System.Drawing.Color.MintCream
                     End If
@@ -1170,10 +1152,9 @@ Public Class frmChkPP
     ''' </summary>
     Private Sub LoadValidateResult(ByVal strVal As String)
 
-        Dim Data2() As String
+        Dim Codes() As String
         Try
             Dim ds As DataSet
-            Dim strValidate As String
             'Clear ListView3
             ListView3.Items.Clear()
 
@@ -1185,15 +1166,14 @@ Public Class frmChkPP
                 ' CODE_ID holds the error codes as one comma-separated text. That is why every
                 ' error code passed in cmdCheck_Click starts with a comma. Each piece is looked up
                 ' on its own.
-                Data2 = strVal.Split(",")
+                Codes = strVal.Split(",")
             End If
 
             ' One connection call and one SelectErrorCODE query run per code. Exceptions here are
             ' caught and dropped without a message.
-            For Each strValue As String In Data2
-                strValidate = strValue
+            For Each strValue As String In Codes
                 clsDataAccess.Lc_DataAcc.getDB_Conn()
-                ds = Lc_Business.SelectErrorCODE(strValidate)
+                ds = Lc_Business.SelectErrorCODE(strValue)
 
                 DisplayData3(ds)
             Next
@@ -1208,7 +1188,6 @@ Public Class frmChkPP
     ''' </summary>
     Private Sub DisplayData3(ByVal ds As DataSet)
 
-        Dim Items() As String = Nothing
         Dim ar As DataRow
         Dim ListItem As ListViewItem
         Dim i As Integer

@@ -7,12 +7,12 @@ Partial Public Class frmChk18
     Friend WithEvents lblAmount As System.Windows.Forms.Label
 
     ''' <summary>
-    ''' tmpFile holds the file name taken from the first column of ListView1, and tmpFile2 holds the
+    ''' tmpFile holds the file name taken from the first column of ListView1, and tmpTable holds the
     ''' table name built from it. tmpDataType holds the STATUS filter text. All three persist
     ''' between clicks, so a value that is not reset is reused on the next one.
     ''' </summary>
     Dim tmpFile As String
-    Dim tmpFile2 As String
+    Dim tmpTable As String
     Dim tmpDataType As String
 
     ''' <summary>
@@ -29,14 +29,14 @@ Partial Public Class frmChk18
         ' The chosen index in cboSelect becomes a STATUS filter. Index 0 keeps status '1', index 1
         ' keeps '2' or '3', and index 2 keeps all three. If no index is chosen, tmpDataType keeps
         ' the value from the previous click.
-        If CStr(cboSelect.SelectedIndex) = 0 Then
+        If cboSelect.SelectedIndex = 0 Then
             tmpDataType = "'1'"
-        ElseIf CStr(cboSelect.SelectedIndex) = 1 Then
+        ElseIf cboSelect.SelectedIndex = 1 Then
             ' The text opens with a quoted literal and adds its own "OR A.STATUS =" terms. It
             ' reads as a condition only when it follows a STATUS comparison. Keep the quotes and
             ' the A alias in step with the query that receives it.
             tmpDataType = "'2' OR A.STATUS = '3'"
-        ElseIf CStr(cboSelect.SelectedIndex) = 2 Then
+        ElseIf cboSelect.SelectedIndex = 2 Then
             tmpDataType = "'1' OR A.STATUS = '2' OR A.STATUS = '3'"
         End If
         ' The grid is rebuilt from nothing on every click, because each file has its own column
@@ -248,7 +248,7 @@ Partial Public Class frmChk18
 
         lblTable.Text = "แฟ้ม " & tmpFile
         ' The table name is the file name with "M_" in front, e.g. "DIAG" gives "M_DIAG".
-        tmpFile2 = "M_" & tmpFile
+        tmpTable = "M_" & tmpFile
 
         ' The connection is set up before either SelectData call, which relies on it.
         Call clsDataAccess.Lc_DataAcc.getDB_Conn()
@@ -257,9 +257,9 @@ Partial Public Class frmChk18
         ' as a second table, and their grids carry the same PID, HN, CID and NAME columns as
         ' PERSON. Both calls are limited to the file set in mdConfig.tmpFilenameSend.
         If tmpFile = "PERSON" Then
-            mds = ClsBusiness.Lc_Business.SelectData(tmpFile2, tmpDataType, mdConfig.tmpFilenameSend)
+            mds = ClsBusiness.Lc_Business.SelectData(tmpTable, tmpDataType, mdConfig.tmpFilenameSend)
         Else
-            mds = ClsBusiness.Lc_Business.SelectData2(tmpFile2, "M_PERSON", tmpDataType, mdConfig.tmpFilenameSend)
+            mds = ClsBusiness.Lc_Business.SelectData2(tmpTable, "M_PERSON", tmpDataType, mdConfig.tmpFilenameSend)
         End If
 
         ' DisplayData2 fills the columns built above, so the column layout must already be in

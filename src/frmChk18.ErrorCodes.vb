@@ -1,4 +1,3 @@
-Imports System.Drawing.Printing
 Partial Public Class frmChk18
     Inherits System.Windows.Forms.Form
 
@@ -17,7 +16,7 @@ Partial Public Class frmChk18
 
             ' Each comma-separated entry is looked up separately, so "A,B" runs two queries;
             ' spaces around an entry stay part of the code.
-            strArr = strVal.Split(CType(",", Char))
+            strArr = strVal.Split(","c)
 
             For Each strVal2 In strArr
                 clsDataAccess.Lc_DataAcc.getDB_Conn()
@@ -37,7 +36,6 @@ Partial Public Class frmChk18
         Dim iRowCount As Integer
         Dim logicalDr As DataRow
         Dim lstviewitem As ListViewItem
-        Dim list() As String = Nothing
 
         Cursor.Current = Cursors.WaitCursor
         Try
@@ -84,7 +82,6 @@ Partial Public Class frmChk18
         Dim iRowCount As Integer
         Dim logicalDr As DataRow
         Dim lstviewitem As ListViewItem
-        Dim list() As String = Nothing
 
         Cursor.Current = Cursors.WaitCursor
         Try

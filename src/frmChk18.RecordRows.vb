@@ -1,19 +1,8 @@
 Option Strict Off
 Option Explicit On
-Imports MySql.Data.MySqlClient
-Imports System.Data.OleDb
-Imports System.Data
-Imports System.Object
-Imports System.Drawing.Color
-Imports System.Math
-Imports ICSharpCode.SharpZipLib.Core
-Imports ICSharpCode.SharpZipLib.Zip
 
 Partial Public Class frmChk18
     Inherits System.Windows.Forms.Form
-
-#Region " Windows Form Designer generated code "
-
 
     ''' <summary>
     ''' Fills ListView2 from the first table of ds, one item per row. Which columns appear depends
@@ -21,7 +10,6 @@ Partial Public Class frmChk18
     ''' column headers.
     ''' </summary>
     Private Sub DisplayData2(ByVal ds As DataSet)
-        Dim strFieldList() As String
         ' Every branch must assign lstItem before the colouring step at the end of the loop reads
         ' it. Branches are chosen by tmpFile.
         Dim dr As DataRow, lstItem As New ListViewItem
@@ -437,10 +425,8 @@ Partial Public Class frmChk18
                     End If
                 End If
                 ' A row is tinted MistyRose only when its STATUS is "1" and the third filter entry
-                ' (index 2) is selected in cboSelect. With Option Strict Off, the CStr result is
-                ' converted back to a number for the comparison with 2, so this acts as
-                ' SelectedIndex = 2.
-                If dr("STATUS") = "1" And CStr(cboSelect.SelectedIndex) = 2 Then
+                ' (index 2) is selected in cboSelect.
+                If dr("STATUS") = "1" And cboSelect.SelectedIndex = 2 Then
                     If lstItem.Index Mod 2 = 0 Then lstItem.BackColor = Color.MintCream
                     lstItem.BackColor = Color.MistyRose
                 Else
@@ -461,6 +447,4 @@ Partial Public Class frmChk18
         End Try
 
     End Sub
-
-#End Region
 End Class
