@@ -1,6 +1,4 @@
 Imports System.IO
-Imports System.Text
-Imports MySql.Data.MySqlClient
 
 Partial Public Class frmExport
     Inherits System.Windows.Forms.Form

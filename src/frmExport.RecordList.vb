@@ -1,9 +1,5 @@
-Imports System.Data.OleDb
 Imports System.Windows.Forms
 Imports System.Data
-Imports System.Data.SqlClient
-Imports System.Security.Cryptography
-Imports System.Io.StringWriter
 
 Partial Public Class frmExport
     Inherits System.Windows.Forms.Form

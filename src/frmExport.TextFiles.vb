@@ -1,10 +1,4 @@
-Imports System.Text
 Imports System.IO
-Imports System.Data.OleDb
-Imports System.Data.SqlClient
-Imports MySql.Data.MySqlClient
-Imports MySql.Data.Types
-Imports FENTEZA.ClsBusiness
 
 Partial Public Class frmExport
     Inherits System.Windows.Forms.Form
