@@ -1,7 +1,4 @@
 Imports Config = FENTEZA.mdConfig
-Imports CmdDb = FENTEZA.clsDataAccess
-Imports ClsBusiness = FENTEZA.clsBusiness
-Imports ClsBusinessEntity = FENTEZA.clsBusinessEntity
 Imports ComponentAce.Compression.ZipForge
 Imports System.IO
 
@@ -131,7 +128,7 @@ Partial Public Class frmExport
         ' The table read is the file name with M_ in front, e.g. EPI reads M_EPI.
         tmpFile2 = "M_" + tmpFile
 
-        CmdDb.Lc_DataAcc.getDB_Conn()
+        clsDataAccess.Lc_DataAcc.getDB_Conn()
         ' Rows are matched to M_PERSON on PCUCODE, PID and FILENAME.
         _ds = ClsBusiness.Lc_Business.Select_EXPORT_OP(tmpFile2, "M_PERSON", "A.PCUCODE = B.PCUCODE AND A.PID = B.PID AND A.FILENAME = B.FILENAME ")
         DisplayData3(_ds)
@@ -327,7 +324,7 @@ Partial Public Class frmExport
         Try
 
             Dim ds As DataSet
-            CmdDb.Lc_DataAcc.getDB_Conn()
+            clsDataAccess.Lc_DataAcc.getDB_Conn()
             Dim filter As String
             Dim rowId As String
             Dim tmpI As Integer
