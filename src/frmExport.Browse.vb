@@ -6,12 +6,9 @@ Partial Public Class frmExport
     ''' same tmpAmount value. For example, 12345 is shown as "12,345".
     ''' </summary>
     Private Sub DisplayData2(ByVal ds As DataSet, ByVal strFile As String)
-        Dim row As String()
-        Dim dRow As DataRow
         Try
             For intRow As Integer = 0 To ds.Tables(0).Rows.Count - 1
 
-                dRow = ds.Tables(0).Rows(intRow)
                 Dim itm As ListViewItem = lsvPP.Items.Add(strFile)
 
                 itm.SubItems.Add(tmpAmount.ToString("#,##0"))

@@ -329,8 +329,6 @@ Partial Public Class frmExport
             Dim rowId As String
             Dim tmpI As Integer
             'เครื่่องมือส่งไป M ข้อมูลไม่ได้ลบหลัง M
-            ds = New DataSet
-            ds.Clear()
             ds = ClsBusiness.Lc_Business.checkDup3("M_PERSON", "PCUCODE, PID")
             If ds.Tables(0).Rows.Count > 0 Then
                 ' Every row is passed, with a filter on its own PCUCODE and PID plus its ROWID.

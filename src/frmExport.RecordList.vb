@@ -11,7 +11,6 @@ Partial Public Class frmExport
     ''' calls in a branch is the column order on screen.
     ''' </summary>
     Private Sub DisplayData3(ByVal ds As DataSet)
-        Dim Data() As String = Nothing
         Dim dr As DataRow
         ' Starts as a detached item so lvi is never Nothing when the shading test runs, even
         ' before any branch has matched.

@@ -369,13 +369,10 @@ Partial Public Class frmExport
 
     Private Sub DisplayData(ByVal ds As DataSet, ByVal strFile As String)
         Try
-            Dim oData() As String = Nothing
-            Dim oRow As DataRow
             Dim oListViewItem As ListViewItem
 
             ' Adds one list row per data row, and every row shows the same tmpAmount.
             For i As Integer = 0 To ds.Tables(0).Rows.Count - 1
-                oRow = ds.Tables(0).Rows(i)
                 oListViewItem = lstOp1.Items.Add(strFile)
                 ' The format groups thousands, so 12345 shows as 12,345 under a culture that
                 ' groups with commas.
