@@ -226,47 +226,47 @@ Partial Public Class frmExport
         'สำหรับนับจำนวนเคส
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_OP1("M_PERSON", "M_SERVICE", _
                                                     "A.PCUCODE = B.PCUCODE AND A.PID = B.PID")
-        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0")
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         DisplayData(ds, "PERSON")
 
         'สำหรับนับจำนวนเคส
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_SERVICE("M_SERVICE")
-        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0")
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         DisplayData(ds, "SERVICE")
 
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_OP("M_DIAG", "M_SERVICE", _
                                                     "A.PCUCODE = B.PCUCODE AND A.SEQ = B.SEQ AND A.PID = B.PID AND A.DATE_SERV = B.DATE_SERV AND A.CLINIC = B.CLINIC")
-        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0")
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         DisplayData(ds, "DIAG")
 
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_OP("M_PROCED", "M_SERVICE", _
                                                     "A.PCUCODE = B.PCUCODE AND A.SEQ = B.SEQ AND A.PID = B.PID AND A.DATE_SERV = B.DATE_SERV AND A.CLINIC = B.CLINIC")
-        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0")
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         DisplayData(ds, "PROCED")
 
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_OP("M_DRUG", "M_SERVICE", _
                                                     "A.PCUCODE = B.PCUCODE AND A.SEQ = B.SEQ AND A.PID = B.PID AND A.DATE_SERV = B.DATE_SERV AND A.CLINIC = B.CLINIC")
-        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0")
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         DisplayData(ds, "DRUG")
 
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_SERVICE("M_EPI")
-        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0")
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         DisplayData2(ds, "EPI")
 
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_SERVICE("M_ANC")
-        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0")
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         DisplayData2(ds, "ANC")
 
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_SERVICE("M_FP")
-        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0")
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         DisplayData2(ds, "FP")
 
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_SERVICE("M_MCH")
-        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0")
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         DisplayData2(ds, "MCH")
 
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_SERVICE("M_PP")
-        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0")
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         DisplayData2(ds, "PP")
 
         Dim Zip1 As ZipForge = New ZipForge

@@ -283,14 +283,14 @@ Partial Public Class frmExport
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_OP1("M_PERSON", "M_SERVICE", "A.PCUCODE = B.PCUCODE AND A.PID = B.PID")
         ' Rows(0) assumes the count query always returns at least one row; an empty table throws
         ' here and the rest of Load does not run.
-        tmpAmount = CInt(CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0"))
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         ' Must follow the tmpAmount assignment above, because DisplayData shows tmpAmount rather
         ' than reading the row itself.
         Call DisplayData(ds, "PERSON")
 
         ' SERVICE
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_SERVICE("M_SERVICE")
-        tmpAmount = CInt(CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0"))
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         If tmpAmount > 0 Then
             CheckService = True
         End If
@@ -299,12 +299,12 @@ Partial Public Class frmExport
         ' DIAG
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_OP("M_DIAG", "M_SERVICE", "A.PCUCODE = B.PCUCODE AND A.SEQ = B.SEQ AND A.PID = B.PID AND A.DATE_SERV = B.DATE_SERV AND A.CLINIC = B.CLINIC")
         ' DIAG, like PERSON, is counted and listed but sets no Check flag.
-        tmpAmount = CInt(CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0"))
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         Call DisplayData(ds, "DIAG")
 
         ' PROCED
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_OP("M_PROCED", "M_SERVICE", "A.PCUCODE = B.PCUCODE AND A.SEQ = B.SEQ AND A.PID = B.PID AND A.DATE_SERV = B.DATE_SERV AND A.CLINIC = B.CLINIC")
-        tmpAmount = CInt(CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0"))
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         If tmpAmount > 0 Then
             CheckProced = True
         End If
@@ -312,7 +312,7 @@ Partial Public Class frmExport
 
         ' DRUG
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_OP("M_DRUG", "M_SERVICE", "A.PCUCODE = B.PCUCODE AND A.SEQ = B.SEQ AND A.PID = B.PID AND A.DATE_SERV = B.DATE_SERV AND A.CLINIC = B.CLINIC")
-        tmpAmount = CInt(CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0"))
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         If tmpAmount > 0 Then
             CheckDrug = True
         End If
@@ -327,7 +327,7 @@ Partial Public Class frmExport
         lsvPP.GridLines = True
         ' EPI
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_SERVICE("M_EPI")
-        tmpAmount = CInt(CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0"))
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         If tmpAmount > 0 Then
             CheckEpi = True
         End If
@@ -335,7 +335,7 @@ Partial Public Class frmExport
 
         ' ANC
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_SERVICE("M_ANC")
-        tmpAmount = CInt(CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0"))
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         If tmpAmount > 0 Then
             CheckAnc = True
         End If
@@ -343,7 +343,7 @@ Partial Public Class frmExport
 
         ' FP
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_SERVICE("M_FP")
-        tmpAmount = CInt(CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0"))
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         If tmpAmount > 0 Then
             CheckFp = True
         End If
@@ -351,7 +351,7 @@ Partial Public Class frmExport
 
         ' MCH
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_SERVICE("M_MCH")
-        tmpAmount = CInt(CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0"))
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         If tmpAmount > 0 Then
             CheckMch = True
         End If
@@ -359,7 +359,7 @@ Partial Public Class frmExport
 
         ' PP
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_SERVICE("M_PP")
-        tmpAmount = CInt(CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0"))
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         If tmpAmount > 0 Then
             CheckPP = True
         End If
