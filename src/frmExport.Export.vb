@@ -174,36 +174,36 @@ Partial Public Class frmExport
         ' files see the result.
         If Not DupAction() Then Exit Sub
 
-        Path = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_OP + "\PERSON.txt"
-        Path2 = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_OP + "\SERVICE.txt"
-        Path3 = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_OP + "\DIAG.txt"
-        Path4 = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_OP + "\PROCED.txt"
-        Path5 = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_OP + "\DRUG.txt"
-        Path6 = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_PP + "\EPI.txt"
-        Path7 = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_PP + "\ANC.txt"
-        Path8 = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_PP + "\FP.txt"
-        Path9 = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_PP + "\MCH.txt"
-        Path10 = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_PP + "\PP.txt"
-        Path11 = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_PP + "\PERSON.txt"
+        PersonPath = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_OP + "\PERSON.txt"
+        ServicePath = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_OP + "\SERVICE.txt"
+        DiagPath = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_OP + "\DIAG.txt"
+        ProcedPath = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_OP + "\PROCED.txt"
+        DrugPath = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_OP + "\DRUG.txt"
+        EpiPath = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_PP + "\EPI.txt"
+        AncPath = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_PP + "\ANC.txt"
+        FpPath = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_PP + "\FP.txt"
+        MchPath = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_PP + "\MCH.txt"
+        PpPath = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_PP + "\PP.txt"
+        PersonPpPath = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_PP + "\PERSON.txt"
 
         ' PERSON, SERVICE and DIAG are written on every run that passes the check above, whatever
         ' CheckService holds.
         ' A file whose writing failed has been reported; the export stops there, before anything
         ' is marked sent or zipped.
-        If Not Exp_Person(Path) Then Exit Sub
-        If Not Exp_Service(Path2) Then Exit Sub
+        If Not Exp_Person(PersonPath) Then Exit Sub
+        If Not Exp_Service(ServicePath) Then Exit Sub
 
-        If Not Exp_Diag(Path3) Then Exit Sub
-        If CheckProced = True AndAlso Not Exp_Proced(Path4) Then Exit Sub
-        If CheckDrug = True AndAlso Not Exp_Drug(Path5) Then Exit Sub
+        If Not Exp_Diag(DiagPath) Then Exit Sub
+        If CheckProced = True AndAlso Not Exp_Proced(ProcedPath) Then Exit Sub
+        If CheckDrug = True AndAlso Not Exp_Drug(DrugPath) Then Exit Sub
 
-        If CheckEpi = True AndAlso Not Exp_Epi(Path6) Then Exit Sub
-        If CheckAnc = True AndAlso Not Exp_Anc(Path7) Then Exit Sub
-        If CheckFp = True AndAlso Not Exp_Fp(Path8) Then Exit Sub
-        If CheckMch = True AndAlso Not Exp_Mch(Path9) Then Exit Sub
-        If CheckPP = True AndAlso Not Exp_Pp(Path10) Then Exit Sub
+        If CheckEpi = True AndAlso Not Exp_Epi(EpiPath) Then Exit Sub
+        If CheckAnc = True AndAlso Not Exp_Anc(AncPath) Then Exit Sub
+        If CheckFp = True AndAlso Not Exp_Fp(FpPath) Then Exit Sub
+        If CheckMch = True AndAlso Not Exp_Mch(MchPath) Then Exit Sub
+        If CheckPP = True AndAlso Not Exp_Pp(PpPath) Then Exit Sub
         ' The prevention folder gets its own PERSON.txt whenever any prevention file is written.
-        If (CheckEpi = True Or CheckAnc = True Or CheckFp = True Or CheckPP = True Or CheckMch = True) AndAlso Not Exp_Person_pp(Path11) Then Exit Sub
+        If (CheckEpi = True Or CheckAnc = True Or CheckFp = True Or CheckPP = True Or CheckMch = True) AndAlso Not Exp_Person_pp(PersonPpPath) Then Exit Sub
         ' Every table is marked here, even one whose Check flag was false. This happens only after
         ' all text files are written.
         ClsBusinessEntity.Lc_BusinessEntity.update2to3("M_SERVICE")

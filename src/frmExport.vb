@@ -9,17 +9,17 @@ Partial Public Class frmExport
     Dim tmpAmount As Integer = 0
     Dim tmpFile As String = ""
     Dim tmpFile2 As String = ""
-    Dim Path As String = ""
-    Dim Path2 As String = ""
-    Dim Path3 As String = ""
-    Dim Path4 As String = ""
-    Dim Path5 As String = ""
-    Dim Path6 As String = ""
-    Dim Path7 As String = ""
-    Dim Path8 As String = ""
-    Dim Path9 As String = ""
-    Dim Path10 As String = ""
-    Dim Path11 As String = ""
+    Dim PersonPath As String = ""
+    Dim ServicePath As String = ""
+    Dim DiagPath As String = ""
+    Dim ProcedPath As String = ""
+    Dim DrugPath As String = ""
+    Dim EpiPath As String = ""
+    Dim AncPath As String = ""
+    Dim FpPath As String = ""
+    Dim MchPath As String = ""
+    Dim PpPath As String = ""
+    Dim PersonPpPath As String = ""
     ''' <summary>
     ''' These flags start False and Load only ever sets them True, so a file with zero waiting
     ''' records keeps its flag False.
