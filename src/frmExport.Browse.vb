@@ -5,7 +5,7 @@ Partial Public Class frmExport
     ''' Adds one row to lsvPP for every row in the first table of ds, each showing strFile and the
     ''' same tmpAmount value. For example, 12345 is shown as "12,345".
     ''' </summary>
-    Private Sub DisplayData2(ByVal ds As DataSet, ByVal strFile As String)
+    Private Sub DisplayDataPP(ByVal ds As DataSet, ByVal strFile As String)
         Try
             For intRow As Integer = 0 To ds.Tables(0).Rows.Count - 1
 
@@ -141,7 +141,7 @@ Partial Public Class frmExport
 
         lblTable.Text = "แฟ้ม " + tmpFile
         ' The table name is the file name with an M_ prefix. For example, "DIAG" becomes "M_DIAG".
-        tmpFile2 = "M_" + tmpFile
+        tmpTable = "M_" + tmpFile
         ' The connection is opened before either query runs.
         clsDataAccess.Lc_DataAcc.getDB_Conn()
         ' PERSON is joined with M_SERVICE instead of with itself. Every other file is joined with
@@ -151,9 +151,9 @@ Partial Public Class frmExport
             ' same unit, person and exported file.
             ds = ClsBusiness.Lc_Business.Select_EXPORT_OP1("M_PERSON", "M_SERVICE", "A.PCUCODE = B.PCUCODE AND A.PID = B.PID AND A.FILENAME = B.FILENAME")
         Else
-            ds = ClsBusiness.Lc_Business.Select_EXPORT_OP(tmpFile2, "M_PERSON", "A.PCUCODE = B.PCUCODE AND A.PID = B.PID AND A.FILENAME = B.FILENAME ")
+            ds = ClsBusiness.Lc_Business.Select_EXPORT_OP(tmpTable, "M_PERSON", "A.PCUCODE = B.PCUCODE AND A.PID = B.PID AND A.FILENAME = B.FILENAME ")
         End If
-        DisplayData3(ds)
+        DisplayRecords(ds)
         ' The count comes from the joined result, so records with no matching row on the other
         ' side are not counted. For example, 1234 is shown as "1,234".
         lblAmount.Text = "จำนวนข้อมูล " + ds.Tables(0).Rows.Count.ToString("#,##0") + " รายการ"

@@ -126,12 +126,12 @@ Partial Public Class frmExport
         End If
         lblTable.Text = "แฟ้ม " + tmpFile
         ' The table read is the file name with M_ in front, e.g. EPI reads M_EPI.
-        tmpFile2 = "M_" + tmpFile
+        tmpTable = "M_" + tmpFile
 
         clsDataAccess.Lc_DataAcc.getDB_Conn()
         ' Rows are matched to M_PERSON on PCUCODE, PID and FILENAME.
-        _ds = ClsBusiness.Lc_Business.Select_EXPORT_OP(tmpFile2, "M_PERSON", "A.PCUCODE = B.PCUCODE AND A.PID = B.PID AND A.FILENAME = B.FILENAME ")
-        DisplayData3(_ds)
+        _ds = ClsBusiness.Lc_Business.Select_EXPORT_OP(tmpTable, "M_PERSON", "A.PCUCODE = B.PCUCODE AND A.PID = B.PID AND A.FILENAME = B.FILENAME ")
+        DisplayRecords(_ds)
         ' The count is shown with thousands separators, e.g. 12345 becomes 12,345.
         lblAmount.Text = "จำนวนข้อมูล " + _ds.Tables(0).Rows.Count.ToString("#,##0") + " รายการ"
 
@@ -251,23 +251,23 @@ Partial Public Class frmExport
 
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_SERVICE("M_EPI")
         tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
-        DisplayData2(ds, "EPI")
+        DisplayDataPP(ds, "EPI")
 
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_SERVICE("M_ANC")
         tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
-        DisplayData2(ds, "ANC")
+        DisplayDataPP(ds, "ANC")
 
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_SERVICE("M_FP")
         tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
-        DisplayData2(ds, "FP")
+        DisplayDataPP(ds, "FP")
 
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_SERVICE("M_MCH")
         tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
-        DisplayData2(ds, "MCH")
+        DisplayDataPP(ds, "MCH")
 
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_SERVICE("M_PP")
         tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
-        DisplayData2(ds, "PP")
+        DisplayDataPP(ds, "PP")
 
         Dim Zip1 As ZipForge = New ZipForge
         Try

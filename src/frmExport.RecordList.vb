@@ -10,7 +10,7 @@ Partial Public Class frmExport
     ''' PCUCODE, PID, HN, CID and the joined name. File-specific fields follow, so the order of Add
     ''' calls in a branch is the column order on screen.
     ''' </summary>
-    Private Sub DisplayData3(ByVal ds As DataSet)
+    Private Sub DisplayRecords(ByVal ds As DataSet)
         Dim dr As DataRow
         ' Starts as a detached item so lvi is never Nothing when the shading test runs, even
         ' before any branch has matched.

@@ -8,7 +8,7 @@ Partial Public Class frmExport
     ''' </summary>
     Dim tmpAmount As Integer = 0
     Dim tmpFile As String = ""
-    Dim tmpFile2 As String = ""
+    Dim tmpTable As String = ""
     Dim PersonPath As String = ""
     Dim ServicePath As String = ""
     Dim DiagPath As String = ""
@@ -318,7 +318,7 @@ Partial Public Class frmExport
         End If
         Call DisplayData(ds, "DRUG")
 
-        ' PP-package files go to this second list through DisplayData2, not DisplayData.
+        ' PP-package files go to this second list through DisplayDataPP, not DisplayData.
         With lsvPP
             .Columns.Add("แฟ้ม", 60, HorizontalAlignment.Center)
             .Columns.Add("จำนวนข้อมูลรอส่ง", 120, HorizontalAlignment.Center)
@@ -331,7 +331,7 @@ Partial Public Class frmExport
         If tmpAmount > 0 Then
             CheckEpi = True
         End If
-        Call DisplayData2(ds, "EPI")
+        Call DisplayDataPP(ds, "EPI")
 
         ' ANC
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_SERVICE("M_ANC")
@@ -339,7 +339,7 @@ Partial Public Class frmExport
         If tmpAmount > 0 Then
             CheckAnc = True
         End If
-        Call DisplayData2(ds, "ANC")
+        Call DisplayDataPP(ds, "ANC")
 
         ' FP
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_SERVICE("M_FP")
@@ -347,7 +347,7 @@ Partial Public Class frmExport
         If tmpAmount > 0 Then
             CheckFp = True
         End If
-        Call DisplayData2(ds, "FP")
+        Call DisplayDataPP(ds, "FP")
 
         ' MCH
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_SERVICE("M_MCH")
@@ -355,7 +355,7 @@ Partial Public Class frmExport
         If tmpAmount > 0 Then
             CheckMch = True
         End If
-        Call DisplayData2(ds, "MCH")
+        Call DisplayDataPP(ds, "MCH")
 
         ' PP
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_SERVICE("M_PP")
@@ -363,7 +363,7 @@ Partial Public Class frmExport
         If tmpAmount > 0 Then
             CheckPP = True
         End If
-        Call DisplayData2(ds, "PP")
+        Call DisplayDataPP(ds, "PP")
 
     End Sub
 
