@@ -161,7 +161,6 @@ Partial Public Class frmExport
             Directory.CreateDirectory(Application.StartupPath + "\" + "Export")
         End If
         Directory.CreateDirectory(Application.StartupPath + "\" + "Export\" + tmpFolder)
-        Directory.CreateDirectory(Application.StartupPath + "\" + "Export\" + tmpFolder)
 
         ' The FOP_ folder is always created. The FPP_ folder is created only when a prevention
         ' flag is set.

@@ -11,7 +11,7 @@ Partial Public Class frmExport
         ' False overwrites an existing file, and text is written in the system's default ANSI code
         ' page.
         Dim s As New StreamWriter(Path, False, System.Text.Encoding.Default)
-        Dim ds As New DataSet
+        Dim ds As DataSet
         Dim dt As New DataTable
         Dim SField As String = ""
         ' The header comes from these columns, not from the query, so they must match the field
@@ -78,7 +78,7 @@ Partial Public Class frmExport
 
     Private Function Exp_Person_pp(ByVal Path As String) As Boolean
         Dim s As New StreamWriter(Path, False, System.Text.Encoding.Default)
-        Dim ds As New DataSet
+        Dim ds As DataSet
         Dim dt As New DataTable
         Dim SField As String = ""
         dt.Columns.Add("PCUCODE")  '1

@@ -17,7 +17,7 @@ Partial Public Class frmExport
         ' and no file is written. Append is False, so an existing file is replaced.
         ' Encoding.Default is the system ANSI code page, not UTF-8.
         Dim sw As New StreamWriter(Path, False, System.Text.Encoding.Default)
-        Dim DS As New DataSet
+        Dim DS As DataSet
         Dim dt As New DataTable
 
         ' These columns only supply the header names. Their order is the field order of every line
@@ -117,7 +117,7 @@ Partial Public Class frmExport
         Dim Str As String = ""
 
         Dim sw As New StreamWriter(Path, False, System.Text.Encoding.Default)
-        Dim DS As New DataSet
+        Dim DS As DataSet
         Dim dt As New DataTable
 
         dt.Columns.Add("PCUCODE")
@@ -184,7 +184,7 @@ Partial Public Class frmExport
         Dim Str As String = ""
 
         Dim sw As New StreamWriter(Path, False, System.Text.Encoding.Default)
-        Dim DS As New DataSet
+        Dim DS As DataSet
         Dim dt As New DataTable
 
         dt.Columns.Add("PCUCODE")
@@ -237,7 +237,7 @@ Partial Public Class frmExport
         Dim Str As String = ""
 
         Dim sw As New StreamWriter(Path, False, System.Text.Encoding.Default)
-        Dim DS As New DataSet
+        Dim DS As DataSet
         Dim dt As New DataTable
 
         dt.Columns.Add("PCUCODE")
@@ -290,7 +290,7 @@ Partial Public Class frmExport
         Dim Str As String = ""
 
         Dim sw As New StreamWriter(Path, False, System.Text.Encoding.Default)
-        Dim DS As New DataSet
+        Dim DS As DataSet
         Dim dt As New DataTable
 
         dt.Columns.Add("PCUCODE")
@@ -349,7 +349,7 @@ Partial Public Class frmExport
         Dim Str As String = ""
 
         Dim sw As New StreamWriter(Path, False, System.Text.Encoding.Default)
-        Dim DS As New DataSet
+        Dim DS As DataSet
         Dim dt As New DataTable
 
         dt.Columns.Add("PCUCODE")
@@ -402,7 +402,7 @@ Partial Public Class frmExport
         Dim Str As String = ""
 
         Dim sw As New StreamWriter(Path, False, System.Text.Encoding.Default)
-        Dim DS As New DataSet
+        Dim DS As DataSet
         Dim dt As New DataTable
 
         dt.Columns.Add("PCUCODE")
@@ -459,7 +459,7 @@ Partial Public Class frmExport
         Dim Str As String = ""
 
         Dim sw As New StreamWriter(Path, False, System.Text.Encoding.Default)
-        Dim DS As New DataSet
+        Dim DS As DataSet
         Dim dt As New DataTable
 
         dt.Columns.Add("PCUCODE")
@@ -515,7 +515,7 @@ Partial Public Class frmExport
         Dim Str As String = ""
 
         Dim sw As New StreamWriter(Path, False, System.Text.Encoding.Default)
-        Dim DS As New DataSet
+        Dim DS As DataSet
         Dim dt As New DataTable
 
         dt.Columns.Add("PCUCODE")
