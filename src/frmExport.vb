@@ -8,18 +8,18 @@ Partial Public Class frmExport
     ''' </summary>
     Dim tmpAmount As Integer = 0
     Dim tmpFile As String = ""
-    Dim tmpFile2 As String = ""
-    Dim Path As String = ""
-    Dim Path2 As String = ""
-    Dim Path3 As String = ""
-    Dim Path4 As String = ""
-    Dim Path5 As String = ""
-    Dim Path6 As String = ""
-    Dim Path7 As String = ""
-    Dim Path8 As String = ""
-    Dim Path9 As String = ""
-    Dim Path10 As String = ""
-    Dim Path11 As String = ""
+    Dim tmpTable As String = ""
+    Dim PersonPath As String = ""
+    Dim ServicePath As String = ""
+    Dim DiagPath As String = ""
+    Dim ProcedPath As String = ""
+    Dim DrugPath As String = ""
+    Dim EpiPath As String = ""
+    Dim AncPath As String = ""
+    Dim FpPath As String = ""
+    Dim MchPath As String = ""
+    Dim PpPath As String = ""
+    Dim PersonPpPath As String = ""
     ''' <summary>
     ''' These flags start False and Load only ever sets them True, so a file with zero waiting
     ''' records keeps its flag False.
@@ -283,14 +283,14 @@ Partial Public Class frmExport
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_OP1("M_PERSON", "M_SERVICE", "A.PCUCODE = B.PCUCODE AND A.PID = B.PID")
         ' Rows(0) assumes the count query always returns at least one row; an empty table throws
         ' here and the rest of Load does not run.
-        tmpAmount = CInt(CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0"))
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         ' Must follow the tmpAmount assignment above, because DisplayData shows tmpAmount rather
         ' than reading the row itself.
         Call DisplayData(ds, "PERSON")
 
         ' SERVICE
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_SERVICE("M_SERVICE")
-        tmpAmount = CInt(CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0"))
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         If tmpAmount > 0 Then
             CheckService = True
         End If
@@ -299,12 +299,12 @@ Partial Public Class frmExport
         ' DIAG
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_OP("M_DIAG", "M_SERVICE", "A.PCUCODE = B.PCUCODE AND A.SEQ = B.SEQ AND A.PID = B.PID AND A.DATE_SERV = B.DATE_SERV AND A.CLINIC = B.CLINIC")
         ' DIAG, like PERSON, is counted and listed but sets no Check flag.
-        tmpAmount = CInt(CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0"))
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         Call DisplayData(ds, "DIAG")
 
         ' PROCED
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_OP("M_PROCED", "M_SERVICE", "A.PCUCODE = B.PCUCODE AND A.SEQ = B.SEQ AND A.PID = B.PID AND A.DATE_SERV = B.DATE_SERV AND A.CLINIC = B.CLINIC")
-        tmpAmount = CInt(CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0"))
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         If tmpAmount > 0 Then
             CheckProced = True
         End If
@@ -312,13 +312,13 @@ Partial Public Class frmExport
 
         ' DRUG
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_OP("M_DRUG", "M_SERVICE", "A.PCUCODE = B.PCUCODE AND A.SEQ = B.SEQ AND A.PID = B.PID AND A.DATE_SERV = B.DATE_SERV AND A.CLINIC = B.CLINIC")
-        tmpAmount = CInt(CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0"))
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         If tmpAmount > 0 Then
             CheckDrug = True
         End If
         Call DisplayData(ds, "DRUG")
 
-        ' PP-package files go to this second list through DisplayData2, not DisplayData.
+        ' PP-package files go to this second list through DisplayDataPP, not DisplayData.
         With lsvPP
             .Columns.Add("แฟ้ม", 60, HorizontalAlignment.Center)
             .Columns.Add("จำนวนข้อมูลรอส่ง", 120, HorizontalAlignment.Center)
@@ -327,55 +327,52 @@ Partial Public Class frmExport
         lsvPP.GridLines = True
         ' EPI
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_SERVICE("M_EPI")
-        tmpAmount = CInt(CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0"))
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         If tmpAmount > 0 Then
             CheckEpi = True
         End If
-        Call DisplayData2(ds, "EPI")
+        Call DisplayDataPP(ds, "EPI")
 
         ' ANC
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_SERVICE("M_ANC")
-        tmpAmount = CInt(CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0"))
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         If tmpAmount > 0 Then
             CheckAnc = True
         End If
-        Call DisplayData2(ds, "ANC")
+        Call DisplayDataPP(ds, "ANC")
 
         ' FP
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_SERVICE("M_FP")
-        tmpAmount = CInt(CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0"))
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         If tmpAmount > 0 Then
             CheckFp = True
         End If
-        Call DisplayData2(ds, "FP")
+        Call DisplayDataPP(ds, "FP")
 
         ' MCH
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_SERVICE("M_MCH")
-        tmpAmount = CInt(CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0"))
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         If tmpAmount > 0 Then
             CheckMch = True
         End If
-        Call DisplayData2(ds, "MCH")
+        Call DisplayDataPP(ds, "MCH")
 
         ' PP
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_SERVICE("M_PP")
-        tmpAmount = CInt(CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0"))
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         If tmpAmount > 0 Then
             CheckPP = True
         End If
-        Call DisplayData2(ds, "PP")
+        Call DisplayDataPP(ds, "PP")
 
     End Sub
 
     Private Sub DisplayData(ByVal ds As DataSet, ByVal strFile As String)
         Try
-            Dim oData() As String = Nothing
-            Dim oRow As DataRow
             Dim oListViewItem As ListViewItem
 
             ' Adds one list row per data row, and every row shows the same tmpAmount.
             For i As Integer = 0 To ds.Tables(0).Rows.Count - 1
-                oRow = ds.Tables(0).Rows(i)
                 oListViewItem = lstOp1.Items.Add(strFile)
                 ' The format groups thousands, so 12345 shows as 12,345 under a culture that
                 ' groups with commas.

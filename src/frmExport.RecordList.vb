@@ -1,9 +1,5 @@
-Imports System.Data.OleDb
 Imports System.Windows.Forms
 Imports System.Data
-Imports System.Data.SqlClient
-Imports System.Security.Cryptography
-Imports System.Io.StringWriter
 
 Partial Public Class frmExport
     Inherits System.Windows.Forms.Form
@@ -14,8 +10,7 @@ Partial Public Class frmExport
     ''' PCUCODE, PID, HN, CID and the joined name. File-specific fields follow, so the order of Add
     ''' calls in a branch is the column order on screen.
     ''' </summary>
-    Private Sub DisplayData3(ByVal ds As DataSet)
-        Dim Data() As String = Nothing
+    Private Sub DisplayRecords(ByVal ds As DataSet)
         Dim dr As DataRow
         ' Starts as a detached item so lvi is never Nothing when the shading test runs, even
         ' before any branch has matched.

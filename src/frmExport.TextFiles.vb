@@ -1,10 +1,4 @@
-Imports System.Text
 Imports System.IO
-Imports System.Data.OleDb
-Imports System.Data.SqlClient
-Imports MySql.Data.MySqlClient
-Imports MySql.Data.Types
-Imports FENTEZA.ClsBusiness
 
 Partial Public Class frmExport
     Inherits System.Windows.Forms.Form
@@ -23,7 +17,7 @@ Partial Public Class frmExport
         ' and no file is written. Append is False, so an existing file is replaced.
         ' Encoding.Default is the system ANSI code page, not UTF-8.
         Dim sw As New StreamWriter(Path, False, System.Text.Encoding.Default)
-        Dim DS As New DataSet
+        Dim DS As DataSet
         Dim dt As New DataTable
 
         ' These columns only supply the header names. Their order is the field order of every line
@@ -123,7 +117,7 @@ Partial Public Class frmExport
         Dim Str As String = ""
 
         Dim sw As New StreamWriter(Path, False, System.Text.Encoding.Default)
-        Dim DS As New DataSet
+        Dim DS As DataSet
         Dim dt As New DataTable
 
         dt.Columns.Add("PCUCODE")
@@ -190,7 +184,7 @@ Partial Public Class frmExport
         Dim Str As String = ""
 
         Dim sw As New StreamWriter(Path, False, System.Text.Encoding.Default)
-        Dim DS As New DataSet
+        Dim DS As DataSet
         Dim dt As New DataTable
 
         dt.Columns.Add("PCUCODE")
@@ -243,7 +237,7 @@ Partial Public Class frmExport
         Dim Str As String = ""
 
         Dim sw As New StreamWriter(Path, False, System.Text.Encoding.Default)
-        Dim DS As New DataSet
+        Dim DS As DataSet
         Dim dt As New DataTable
 
         dt.Columns.Add("PCUCODE")
@@ -296,7 +290,7 @@ Partial Public Class frmExport
         Dim Str As String = ""
 
         Dim sw As New StreamWriter(Path, False, System.Text.Encoding.Default)
-        Dim DS As New DataSet
+        Dim DS As DataSet
         Dim dt As New DataTable
 
         dt.Columns.Add("PCUCODE")
@@ -355,7 +349,7 @@ Partial Public Class frmExport
         Dim Str As String = ""
 
         Dim sw As New StreamWriter(Path, False, System.Text.Encoding.Default)
-        Dim DS As New DataSet
+        Dim DS As DataSet
         Dim dt As New DataTable
 
         dt.Columns.Add("PCUCODE")
@@ -408,7 +402,7 @@ Partial Public Class frmExport
         Dim Str As String = ""
 
         Dim sw As New StreamWriter(Path, False, System.Text.Encoding.Default)
-        Dim DS As New DataSet
+        Dim DS As DataSet
         Dim dt As New DataTable
 
         dt.Columns.Add("PCUCODE")
@@ -465,7 +459,7 @@ Partial Public Class frmExport
         Dim Str As String = ""
 
         Dim sw As New StreamWriter(Path, False, System.Text.Encoding.Default)
-        Dim DS As New DataSet
+        Dim DS As DataSet
         Dim dt As New DataTable
 
         dt.Columns.Add("PCUCODE")
@@ -521,7 +515,7 @@ Partial Public Class frmExport
         Dim Str As String = ""
 
         Dim sw As New StreamWriter(Path, False, System.Text.Encoding.Default)
-        Dim DS As New DataSet
+        Dim DS As DataSet
         Dim dt As New DataTable
 
         dt.Columns.Add("PCUCODE")

@@ -1,7 +1,4 @@
 Imports Config = FENTEZA.mdConfig
-Imports CmdDb = FENTEZA.clsDataAccess
-Imports ClsBusiness = FENTEZA.clsBusiness
-Imports ClsBusinessEntity = FENTEZA.clsBusinessEntity
 Imports ComponentAce.Compression.ZipForge
 Imports System.IO
 
@@ -129,12 +126,12 @@ Partial Public Class frmExport
         End If
         lblTable.Text = "แฟ้ม " + tmpFile
         ' The table read is the file name with M_ in front, e.g. EPI reads M_EPI.
-        tmpFile2 = "M_" + tmpFile
+        tmpTable = "M_" + tmpFile
 
-        CmdDb.Lc_DataAcc.getDB_Conn()
+        clsDataAccess.Lc_DataAcc.getDB_Conn()
         ' Rows are matched to M_PERSON on PCUCODE, PID and FILENAME.
-        _ds = ClsBusiness.Lc_Business.Select_EXPORT_OP(tmpFile2, "M_PERSON", "A.PCUCODE = B.PCUCODE AND A.PID = B.PID AND A.FILENAME = B.FILENAME ")
-        DisplayData3(_ds)
+        _ds = ClsBusiness.Lc_Business.Select_EXPORT_OP(tmpTable, "M_PERSON", "A.PCUCODE = B.PCUCODE AND A.PID = B.PID AND A.FILENAME = B.FILENAME ")
+        DisplayRecords(_ds)
         ' The count is shown with thousands separators, e.g. 12345 becomes 12,345.
         lblAmount.Text = "จำนวนข้อมูล " + _ds.Tables(0).Rows.Count.ToString("#,##0") + " รายการ"
 
@@ -164,7 +161,6 @@ Partial Public Class frmExport
             Directory.CreateDirectory(Application.StartupPath + "\" + "Export")
         End If
         Directory.CreateDirectory(Application.StartupPath + "\" + "Export\" + tmpFolder)
-        Directory.CreateDirectory(Application.StartupPath + "\" + "Export\" + tmpFolder)
 
         ' The FOP_ folder is always created. The FPP_ folder is created only when a prevention
         ' flag is set.
@@ -177,36 +173,36 @@ Partial Public Class frmExport
         ' files see the result.
         If Not DupAction() Then Exit Sub
 
-        Path = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_OP + "\PERSON.txt"
-        Path2 = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_OP + "\SERVICE.txt"
-        Path3 = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_OP + "\DIAG.txt"
-        Path4 = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_OP + "\PROCED.txt"
-        Path5 = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_OP + "\DRUG.txt"
-        Path6 = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_PP + "\EPI.txt"
-        Path7 = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_PP + "\ANC.txt"
-        Path8 = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_PP + "\FP.txt"
-        Path9 = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_PP + "\MCH.txt"
-        Path10 = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_PP + "\PP.txt"
-        Path11 = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_PP + "\PERSON.txt"
+        PersonPath = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_OP + "\PERSON.txt"
+        ServicePath = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_OP + "\SERVICE.txt"
+        DiagPath = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_OP + "\DIAG.txt"
+        ProcedPath = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_OP + "\PROCED.txt"
+        DrugPath = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_OP + "\DRUG.txt"
+        EpiPath = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_PP + "\EPI.txt"
+        AncPath = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_PP + "\ANC.txt"
+        FpPath = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_PP + "\FP.txt"
+        MchPath = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_PP + "\MCH.txt"
+        PpPath = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_PP + "\PP.txt"
+        PersonPpPath = Application.StartupPath + "\" + "Export\" + tmpFolder + "\" + FileName_PP + "\PERSON.txt"
 
         ' PERSON, SERVICE and DIAG are written on every run that passes the check above, whatever
         ' CheckService holds.
         ' A file whose writing failed has been reported; the export stops there, before anything
         ' is marked sent or zipped.
-        If Not Exp_Person(Path) Then Exit Sub
-        If Not Exp_Service(Path2) Then Exit Sub
+        If Not Exp_Person(PersonPath) Then Exit Sub
+        If Not Exp_Service(ServicePath) Then Exit Sub
 
-        If Not Exp_Diag(Path3) Then Exit Sub
-        If CheckProced = True AndAlso Not Exp_Proced(Path4) Then Exit Sub
-        If CheckDrug = True AndAlso Not Exp_Drug(Path5) Then Exit Sub
+        If Not Exp_Diag(DiagPath) Then Exit Sub
+        If CheckProced = True AndAlso Not Exp_Proced(ProcedPath) Then Exit Sub
+        If CheckDrug = True AndAlso Not Exp_Drug(DrugPath) Then Exit Sub
 
-        If CheckEpi = True AndAlso Not Exp_Epi(Path6) Then Exit Sub
-        If CheckAnc = True AndAlso Not Exp_Anc(Path7) Then Exit Sub
-        If CheckFp = True AndAlso Not Exp_Fp(Path8) Then Exit Sub
-        If CheckMch = True AndAlso Not Exp_Mch(Path9) Then Exit Sub
-        If CheckPP = True AndAlso Not Exp_Pp(Path10) Then Exit Sub
+        If CheckEpi = True AndAlso Not Exp_Epi(EpiPath) Then Exit Sub
+        If CheckAnc = True AndAlso Not Exp_Anc(AncPath) Then Exit Sub
+        If CheckFp = True AndAlso Not Exp_Fp(FpPath) Then Exit Sub
+        If CheckMch = True AndAlso Not Exp_Mch(MchPath) Then Exit Sub
+        If CheckPP = True AndAlso Not Exp_Pp(PpPath) Then Exit Sub
         ' The prevention folder gets its own PERSON.txt whenever any prevention file is written.
-        If (CheckEpi = True Or CheckAnc = True Or CheckFp = True Or CheckPP = True Or CheckMch = True) AndAlso Not Exp_Person_pp(Path11) Then Exit Sub
+        If (CheckEpi = True Or CheckAnc = True Or CheckFp = True Or CheckPP = True Or CheckMch = True) AndAlso Not Exp_Person_pp(PersonPpPath) Then Exit Sub
         ' Every table is marked here, even one whose Check flag was false. This happens only after
         ' all text files are written.
         ClsBusinessEntity.Lc_BusinessEntity.update2to3("M_SERVICE")
@@ -229,48 +225,48 @@ Partial Public Class frmExport
         'สำหรับนับจำนวนเคส
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_OP1("M_PERSON", "M_SERVICE", _
                                                     "A.PCUCODE = B.PCUCODE AND A.PID = B.PID")
-        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0")
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         DisplayData(ds, "PERSON")
 
         'สำหรับนับจำนวนเคส
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_SERVICE("M_SERVICE")
-        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0")
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         DisplayData(ds, "SERVICE")
 
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_OP("M_DIAG", "M_SERVICE", _
                                                     "A.PCUCODE = B.PCUCODE AND A.SEQ = B.SEQ AND A.PID = B.PID AND A.DATE_SERV = B.DATE_SERV AND A.CLINIC = B.CLINIC")
-        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0")
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         DisplayData(ds, "DIAG")
 
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_OP("M_PROCED", "M_SERVICE", _
                                                     "A.PCUCODE = B.PCUCODE AND A.SEQ = B.SEQ AND A.PID = B.PID AND A.DATE_SERV = B.DATE_SERV AND A.CLINIC = B.CLINIC")
-        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0")
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         DisplayData(ds, "PROCED")
 
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_OP("M_DRUG", "M_SERVICE", _
                                                     "A.PCUCODE = B.PCUCODE AND A.SEQ = B.SEQ AND A.PID = B.PID AND A.DATE_SERV = B.DATE_SERV AND A.CLINIC = B.CLINIC")
-        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0")
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
         DisplayData(ds, "DRUG")
 
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_SERVICE("M_EPI")
-        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0")
-        DisplayData2(ds, "EPI")
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
+        DisplayDataPP(ds, "EPI")
 
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_SERVICE("M_ANC")
-        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0")
-        DisplayData2(ds, "ANC")
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
+        DisplayDataPP(ds, "ANC")
 
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_SERVICE("M_FP")
-        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0")
-        DisplayData2(ds, "FP")
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
+        DisplayDataPP(ds, "FP")
 
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_SERVICE("M_MCH")
-        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0")
-        DisplayData2(ds, "MCH")
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
+        DisplayDataPP(ds, "MCH")
 
         ds = ClsBusiness.Lc_Business.countM_TO_EXPORT_SERVICE("M_PP")
-        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT")).ToString("#,##0")
-        DisplayData2(ds, "PP")
+        tmpAmount = CInt(ds.Tables(0).Rows(0)("AMOUNT"))
+        DisplayDataPP(ds, "PP")
 
         Dim Zip1 As ZipForge = New ZipForge
         Try
@@ -327,13 +323,11 @@ Partial Public Class frmExport
         Try
 
             Dim ds As DataSet
-            CmdDb.Lc_DataAcc.getDB_Conn()
+            clsDataAccess.Lc_DataAcc.getDB_Conn()
             Dim filter As String
             Dim rowId As String
             Dim tmpI As Integer
             'เครื่่องมือส่งไป M ข้อมูลไม่ได้ลบหลัง M
-            ds = New DataSet
-            ds.Clear()
             ds = ClsBusiness.Lc_Business.checkDup3("M_PERSON", "PCUCODE, PID")
             If ds.Tables(0).Rows.Count > 0 Then
                 ' Every row is passed, with a filter on its own PCUCODE and PID plus its ROWID.
