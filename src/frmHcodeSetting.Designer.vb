@@ -29,7 +29,7 @@ Partial Class frmHcodeSetting
         Me.txtProvinceName = New System.Windows.Forms.TextBox
         Me.cmdSearch = New System.Windows.Forms.Button
         Me.cmdSave = New System.Windows.Forms.Button
-        Me.txtCancle = New System.Windows.Forms.Button
+        Me.cmdCancel = New System.Windows.Forms.Button
         Me.SuspendLayout()
         '
         'Label14
@@ -134,21 +134,21 @@ Partial Class frmHcodeSetting
         Me.cmdSave.Text = "บันทึก"
         Me.cmdSave.UseVisualStyleBackColor = True
         '
-        'txtCancle
+        'cmdCancel
         '
-        Me.txtCancle.Location = New System.Drawing.Point(271, 177)
-        Me.txtCancle.Name = "txtCancle"
-        Me.txtCancle.Size = New System.Drawing.Size(75, 23)
-        Me.txtCancle.TabIndex = 25
-        Me.txtCancle.Text = "ยกเลิก"
-        Me.txtCancle.UseVisualStyleBackColor = True
+        Me.cmdCancel.Location = New System.Drawing.Point(271, 177)
+        Me.cmdCancel.Name = "cmdCancel"
+        Me.cmdCancel.Size = New System.Drawing.Size(75, 23)
+        Me.cmdCancel.TabIndex = 25
+        Me.cmdCancel.Text = "ยกเลิก"
+        Me.cmdCancel.UseVisualStyleBackColor = True
         '
         'frmHcodeSetting
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(537, 212)
-        Me.Controls.Add(Me.txtCancle)
+        Me.Controls.Add(Me.cmdCancel)
         Me.Controls.Add(Me.cmdSave)
         Me.Controls.Add(Me.cmdSearch)
         Me.Controls.Add(Me.txtProvinceName)
@@ -179,5 +179,5 @@ Partial Class frmHcodeSetting
     Friend WithEvents txtProvinceName As System.Windows.Forms.TextBox
     Friend WithEvents cmdSearch As System.Windows.Forms.Button
     Friend WithEvents cmdSave As System.Windows.Forms.Button
-    Friend WithEvents txtCancle As System.Windows.Forms.Button
+    Friend WithEvents cmdCancel As System.Windows.Forms.Button
 End Class

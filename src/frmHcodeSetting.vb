@@ -1,7 +1,3 @@
-Imports ClsBusiness.Lc_Business
-Imports clsBusinessEntity.Lc_BusinessEntity
-Imports clsDataAccess.Lc_DataAcc
-
 Public Class frmHcodeSetting
 
     Private Sub frmHcodeSetting_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -32,7 +28,6 @@ Public Class frmHcodeSetting
 
 
             Dim dt As DataSet
-            dt = Nothing
 
             Dim chk As Boolean = False
 
@@ -78,11 +73,10 @@ Public Class frmHcodeSetting
 
     Private Sub cmdSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSave.Click
         Try
-            Dim _Msg As String = ""
             ' Existing configuration is deleted first; only the insert's result decides the
             ' message shown.
-            Dim chk As Boolean = Lc_BusinessEntity.Delete_ConfigHcode()
-            chk = Lc_BusinessEntity.InstTables_L_CONFIGHCODE(txtHcode.Text, txtProvinceID.Text)
+            Lc_BusinessEntity.Delete_ConfigHcode()
+            Dim chk As Boolean = Lc_BusinessEntity.InstTables_L_CONFIGHCODE(txtHcode.Text, txtProvinceID.Text)
             If chk = True Then
                 MessageBox.Show("บันทึกเสร็จเรียบร้อยแล้ว โปรแกรมจะปิดเพื่อเข้าระบบใหม่ !!!", "ผลการทำงาน", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 ' End stops the whole process after closing, so the user has to start the program
@@ -109,7 +103,7 @@ Public Class frmHcodeSetting
         End Try
     End Sub
 
-    Private Sub txtCancle_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtCancle.Click
+    Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
         Me.Close()
     End Sub
 End Class
