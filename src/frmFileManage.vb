@@ -1,18 +1,12 @@
-#Region "Imports"
-Imports System.Data.OleDb
-Imports Microsoft.Win32
-
-#End Region
-
 Public Class frmFileManage
 
 #Region "ตัวแปร"
     ''' <summary>
-    ''' tmpFilename holds the hidden ROWID of the chosen upload and tmpFilename2 its file name,
-    ''' which is used only in messages. An empty tmpFilename means no row has been chosen.
+    ''' tmpRowId holds the hidden ROWID of the chosen upload and tmpFilename its file name,
+    ''' which is used only in messages. An empty tmpRowId means no row has been chosen.
     ''' </summary>
+    Dim tmpRowId As String = ""
     Dim tmpFilename As String = ""
-    Dim tmpFilename2 As String = ""
 #End Region
 
 #Region "Form Event"
@@ -49,7 +43,6 @@ Public Class frmFileManage
 
     Private Sub DisplayData(ByVal ds As DataSet)
 
-        Dim tempItem As String() = Nothing
         Dim row As DataRow
 
         Try
@@ -107,16 +100,16 @@ Public Class frmFileManage
     Private Sub ListView1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListView1.Click
         For index As Integer = 0 To ListView1.SelectedItems.Count - 1
             Dim s As ListViewItem = ListView1.SelectedItems(index)
-            tmpFilename = s.SubItems(0).Text
-            tmpFilename2 = s.SubItems(1).Text
+            tmpRowId = s.SubItems(0).Text
+            tmpFilename = s.SubItems(1).Text
         Next index
     End Sub
 
     Private Sub ListView1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListView1.SelectedIndexChanged
         For index As Integer = 0 To ListView1.SelectedItems.Count - 1
             Dim s As ListViewItem = ListView1.SelectedItems(index)
-            tmpFilename = s.SubItems(0).Text
-            tmpFilename2 = s.SubItems(1).Text
+            tmpRowId = s.SubItems(0).Text
+            tmpFilename = s.SubItems(1).Text
         Next index
     End Sub
 
@@ -125,17 +118,17 @@ Public Class frmFileManage
 #Region "Button Events"
 
     Private Sub cmdDel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDel.Click
-        If tmpFilename = "" Then
+        If tmpRowId = "" Then
             MessageBox.Show("เลือกไฟล์ที่ต้องการลบก่อน", "ผลการทำงาน", MessageBoxButtons.OK, MessageBoxIcon.Warning)
         Else
-            If MessageBox.Show("ต้องการลบไฟล์ " & tmpFilename2 & " ใช่หรือไม่?", "ยืนยันการลบไฟล์ที่นำเข้า", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
+            If MessageBox.Show("ต้องการลบไฟล์ " & tmpFilename & " ใช่หรือไม่?", "ยืนยันการลบไฟล์ที่นำเข้า", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
                 Me.Cursor = Cursors.WaitCursor
 
                 ' Every table filled by an import is cleared by the same ROWID, with the upload
                 ' records last. A table added to Delete_Batch also belongs in cmdDelAll_Click.
-                Lc_BusinessEntity.Delete_Batch(tmpFilename)
+                Lc_BusinessEntity.Delete_Batch(tmpRowId)
 
-                MessageBox.Show("ลบข้อมูลจากไฟล์ " & tmpFilename2 & " เรียบร้อยแล้ว", "ผลการทำงาน", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                MessageBox.Show("ลบข้อมูลจากไฟล์ " & tmpFilename & " เรียบร้อยแล้ว", "ผลการทำงาน", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 ' Reloads the list so the removed file drops out.
                 showData()
                 Me.Cursor = Cursors.Hand
