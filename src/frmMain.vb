@@ -11,28 +11,25 @@ Public Class frmMain
     Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.Text = "โปรแกรมตรวจสอบข้อมูล OP/PP Individual Data เบื้องต้น : OP-PP NHSO 2554 (Verson Beta 1.0.7 -25112554)"
 
-        Dim strtmpDBIPServer As String = ""
-        Dim strOldDBUserName As String = ""
-        Dim strOldDBPort As String = ""
-        Dim strOldDBPwd As String = ""
+        Dim strDBIPServer As String = ""
+        Dim strDBUserName As String = ""
+        Dim strDBPort As String = ""
+        Dim strDBPwd As String = ""
 
-        strOldDBUserName = ""
-        strOldDBPwd = ""
-        strOldDBPort = ""
         ' These are the values from before the config file was read, kept so they can be put back
         ' if the connection test fails.
         Dim strOldDBIPServer As String = clsDataAccess.G_DBIPServer
-        Dim strOldDBUserName2 As String = clsDataAccess.G_DBUserName
-        Dim strOldDBPwd2 As String = clsDataAccess.G_DBPassword
-        Dim strOldDBPort2 As String = clsDataAccess.G_DBPortServer
+        Dim strOldDBUserName As String = clsDataAccess.G_DBUserName
+        Dim strOldDBPwd As String = clsDataAccess.G_DBPassword
+        Dim strOldDBPort As String = clsDataAccess.G_DBPortServer
         Dim strOldTypeDBValue As String = clsDataAccess.Lc_DataAcc.TypeDBValue
 
         ' The four connection globals are cleared before the file is read. If loading fails, they
         ' stay empty and the connection test below fails instead of reusing earlier values.
-        clsDataAccess.G_DBIPServer = strtmpDBIPServer
-        clsDataAccess.G_DBPortServer = strOldDBPort
-        clsDataAccess.G_DBUserName = strOldDBUserName
-        clsDataAccess.G_DBPassword = strOldDBPwd
+        clsDataAccess.G_DBIPServer = strDBIPServer
+        clsDataAccess.G_DBPortServer = strDBPort
+        clsDataAccess.G_DBUserName = strDBUserName
+        clsDataAccess.G_DBPassword = strDBPwd
 
         Try
             Dim XmlDocLoad As New XmlDocument
@@ -43,21 +40,21 @@ Public Class frmMain
             ' The settings are read by position, not by element name: children 1 to 5 of the first
             ' DBMS node. Reordering or inserting elements in that node in the config file shifts
             ' which value lands in which setting.
-            Dim tmpTypeDBValue As String = ConfigurationsList(0).ChildNodes(1).InnerText.ToString()
-            strtmpDBIPServer = ConfigurationsList(0).ChildNodes(2).InnerText.ToString()
-            strOldDBUserName = ConfigurationsList(0).ChildNodes(3).InnerText.ToString()
-            strOldDBPwd = ConfigurationsList(0).ChildNodes(4).InnerText.ToString()
-            strOldDBPort = ConfigurationsList(0).ChildNodes(5).InnerText.ToString()
+            Dim tmpTypeDBValue As String = ConfigurationsList(0).ChildNodes(1).InnerText
+            strDBIPServer = ConfigurationsList(0).ChildNodes(2).InnerText
+            strDBUserName = ConfigurationsList(0).ChildNodes(3).InnerText
+            strDBPwd = ConfigurationsList(0).ChildNodes(4).InnerText
+            strDBPort = ConfigurationsList(0).ChildNodes(5).InnerText
             clsDataAccess.Lc_DataAcc.TypeDBValue = tmpTypeDBValue
 
         Catch ex As Exception
-            MessageBox.Show(ex.Message.ToString())
+            MessageBox.Show(ex.Message)
         End Try
 
-        clsDataAccess.G_DBIPServer = strtmpDBIPServer
-        clsDataAccess.G_DBPortServer = strOldDBPort
-        clsDataAccess.G_DBUserName = strOldDBUserName
-        clsDataAccess.G_DBPassword = strOldDBPwd
+        clsDataAccess.G_DBIPServer = strDBIPServer
+        clsDataAccess.G_DBPortServer = strDBPort
+        clsDataAccess.G_DBUserName = strDBUserName
+        clsDataAccess.G_DBPassword = strDBPwd
 
 
         'ทดสอบการเชื่อต่อ mysql
@@ -68,9 +65,9 @@ Public Class frmMain
             ' settings.
             clsDataAccess.Lc_DataAcc.TypeDBValue = strOldTypeDBValue
             clsDataAccess.G_DBIPServer = strOldDBIPServer
-            clsDataAccess.G_DBPortServer = strOldDBPort2
-            clsDataAccess.G_DBUserName = strOldDBUserName2
-            clsDataAccess.G_DBPassword = strOldDBPwd2
+            clsDataAccess.G_DBPortServer = strOldDBPort
+            clsDataAccess.G_DBUserName = strOldDBUserName
+            clsDataAccess.G_DBPassword = strOldDBPwd
 
             'Load ส่วนของการตั้งค่าเชื่อมต่อเครือข่าย
 
@@ -86,7 +83,7 @@ Public Class frmMain
                 ' Only the first configured row's code is used.
                 If dt.Tables(0).Rows.Count > 0 Then
                     tmpHcode = dt.Tables(0).Rows(0)("hcode").ToString()
-                    mdConfig.tmpHcode_Send = tmpHcode.ToString()
+                    mdConfig.tmpHcode_Send = tmpHcode
                     ' This must run before the status text is built, because it fills tmpHname. If
                     ' no hospital row matches, the name stays empty and only the code is shown.
                     SearchHcode(tmpHcode)
@@ -108,8 +105,7 @@ Public Class frmMain
     End Sub
 
     Private Sub SearchHcode(ByVal strHcode As String)
-        Dim mySet As DataSet = Nothing
-        mySet = ClsBusiness.Lc_Business.FnTableHospital(strHcode.Trim())
+        Dim mySet As DataSet = ClsBusiness.Lc_Business.FnTableHospital(strHcode.Trim())
 
         ' The lookup result is expected in a table named "Table1". With no matching row, tmpHname
         ' keeps its previous value.
@@ -127,9 +123,9 @@ Public Class frmMain
         Dim frmHcode As New frmHcodeSetting
         frmHcode.ShowDialog()
     End Sub
-    Private Sub SubMenuImportM_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SubMenuImportOP.Click
-        Dim frmImportMain As New frmImportOP
-        frmImportMain.ShowDialog()
+    Private Sub SubMenuImportOP_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SubMenuImportOP.Click
+        Dim frmOP As New frmImportOP
+        frmOP.ShowDialog()
     End Sub
 
     Private Sub SubMenuImportPP_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SubMenuImportPP.Click
@@ -145,10 +141,10 @@ Public Class frmMain
         frmCheck18.ShowDialog()
     End Sub
 
-    Private Sub SubMenuCheckM_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SubMenuCheckOP.Click
+    Private Sub SubMenuCheckOP_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SubMenuCheckOP.Click
         mdConfig.tmpChkFrm = "OP"
-        Dim frmCheckM As New frmChk
-        frmCheckM.ShowDialog()
+        Dim frmCheckOP As New frmChk
+        frmCheckOP.ShowDialog()
     End Sub
 
     Private Sub SubMenuCheckPP_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SubMenuCheckPP.Click
@@ -197,7 +193,7 @@ Public Class frmMain
         frmEx.ShowDialog()
     End Sub
 
-    Private Sub ToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles subMenuFileManger.Click
+    Private Sub subMenuFileManger_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles subMenuFileManger.Click
         Dim frmFm As New frmFileManage
         frmFm.ShowDialog()
     End Sub
