@@ -1,5 +1,4 @@
 Imports ICSharpCode.SharpZipLib.Zip
-Imports ICSharpCode.SharpZipLib.Checksums
 Imports System.IO
 Public Class ClsUnZip
     Public Shared unzip As New ClsUnZip
@@ -8,7 +7,6 @@ Public Class ClsUnZip
     ''' </summary>
     Public Sub ExtractArchive(ByVal zipFilename As String, ByVal ExtractDir As String)
 
-        Dim iOfCount As Integer = 1
         Dim s As ZipInputStream = New ZipInputStream(New FileStream(zipFilename, FileMode.Open, FileAccess.Read))
         Dim theEntry As ZipEntry = Nothing
         Dim stream As FileStream = Nothing
@@ -34,13 +32,13 @@ Public Class ClsUnZip
                     stream = New FileStream(ExtractDir & "\" + theEntry.Name, FileMode.Create, FileAccess.Write)
                     ' data(4096) holds 4097 bytes; each read fills at most 4096.
                     Dim data(4096) As Byte
-                    Dim decryptedBytesInEntry As Integer
+                    Dim bytesRead As Integer
 
 
-                    decryptedBytesInEntry = s.Read(data, 0, 4096)
-                    While decryptedBytesInEntry > 0
-                        stream.Write(data, 0, decryptedBytesInEntry)
-                        decryptedBytesInEntry = s.Read(data, 0, 4096)
+                    bytesRead = s.Read(data, 0, 4096)
+                    While bytesRead > 0
+                        stream.Write(data, 0, bytesRead)
+                        bytesRead = s.Read(data, 0, 4096)
                     End While
 
                     stream.Close()
