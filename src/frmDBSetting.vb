@@ -11,10 +11,10 @@ Public Class frmDBSetting
             XmlDocLoad.Load(ClsVariableShare.XmlConfigDbPath)
             Dim ConfigurationsList As XmlNodeList = XmlDocLoad.SelectNodes("/Configuration/Configurations/DBMS")
 
-            txtServer.Text = ConfigurationsList(0).ChildNodes(2).InnerText.ToString()
-            txtUserName.Text = ConfigurationsList(0).ChildNodes(3).InnerText.ToString()
-            txtPassword.Text = ConfigurationsList(0).ChildNodes(4).InnerText.ToString()
-            txtPort.Text = ConfigurationsList(0).ChildNodes(5).InnerText.ToString()
+            txtServer.Text = ConfigurationsList(0).ChildNodes(2).InnerText
+            txtUserName.Text = ConfigurationsList(0).ChildNodes(3).InnerText
+            txtPassword.Text = ConfigurationsList(0).ChildNodes(4).InnerText
+            txtPort.Text = ConfigurationsList(0).ChildNodes(5).InnerText
         Catch ex As Exception
 
         End Try
