@@ -76,10 +76,8 @@ Public Class clsDataAccess
         Dim chkConfigDB As Boolean
 
         Dim PathFileConFig As String = Application.StartupPath & "\Datas\DBconfig.ini"
-        Dim DBConfig() As String = Nothing
         Dim DBConfigs() As String = Nothing
         Dim loopConfigDB As Integer = 0
-        Dim TypeDBs As String = ""
 
 
         If Not File.Exists(PathFileConFig) Then
@@ -131,10 +129,10 @@ Public Class clsDataAccess
                 ' earlier value, and an unrecognised type name leaves the code unchanged.
                 For loopConfigDB = 0 To DBConfigs.Length - 1
 
-                    Dim g As String
-                    g = DBConfigs(loopConfigDB)
+                    Dim strLine As String
+                    strLine = DBConfigs(loopConfigDB)
 
-                    If g = "[DBTYPE]" Then
+                    If strLine = "[DBTYPE]" Then
                         chkTypeDB = True
                         If DBConfigs(loopConfigDB + 1) = "Access" Then
                             TypeDB = "1"
@@ -145,7 +143,7 @@ Public Class clsDataAccess
                         ElseIf DBConfigs(loopConfigDB + 1) = "MySql" Then
                             TypeDB = "4"
                         End If
-                    ElseIf g = "[PATHNAME]" Then
+                    ElseIf strLine = "[PATHNAME]" Then
                         chkPathName = True
                         pathName = DBConfigs(loopConfigDB + 1)
 
