@@ -123,7 +123,7 @@ Public Class ClsBusiness
         Return ds
     End Function
 
-    Public Function SelectM_UPLOAD(ByVal strType As String, ByVal strfile As String) As DataSet
+    Public Function SelectM_UPLOAD(ByVal strType As String, ByVal strUploadId As String) As DataSet
         Dim ds As DataSet = Nothing
 
         Lc_sb = New System.Text.StringBuilder
@@ -131,7 +131,7 @@ Public Class ClsBusiness
             Lc_sb.Remove(0, Lc_sb.Length)
             Lc_sb.Append("SELECT * ")
             Lc_sb.Append(" FROM m_upload ")
-            Lc_sb.Append(" where type = '" + EscapeValue(strType) + "' and UPLOAD_ID = '" + EscapeValue(strfile) + "' order by date_send asc")
+            Lc_sb.Append(" where type = '" + EscapeValue(strType) + "' and UPLOAD_ID = '" + EscapeValue(strUploadId) + "' order by date_send asc")
             Lc_SQL = Lc_sb.ToString
             ds = GetDataAdp(Lc_SQL, "Table1", ds)
         Catch ex As Exception
@@ -140,14 +140,14 @@ Public Class ClsBusiness
         Return ds
     End Function
 
-    Public Function UpdateM_UPLOAD(ByVal strTable As String, ByVal strfile As String) As DataSet
+    Public Function UpdateM_UPLOAD(ByVal strTable As String, ByVal strUploadId As String) As DataSet
         Dim ds As DataSet = Nothing
 
         Lc_sb = New System.Text.StringBuilder
         Try
             Lc_sb.Remove(0, Lc_sb.Length)
             Lc_sb.Append("UPDATE " & strTable & " SET STATUS = '1' ")
-            Lc_sb.Append(" WHERE UPLOAD_ID = '" & EscapeValue(strfile) & "'")
+            Lc_sb.Append(" WHERE UPLOAD_ID = '" & EscapeValue(strUploadId) & "'")
             Lc_SQL = Lc_sb.ToString
             ds = GetDataAdp(Lc_SQL, "Table1", ds)
         Catch ex As Exception
@@ -156,14 +156,14 @@ Public Class ClsBusiness
         Return ds
     End Function
 
-    Public Function UpdateM_UPLOAD2(ByVal strTable As String, ByVal strfile As String) As DataSet
+    Public Function UpdateM_UPLOAD2(ByVal strTable As String, ByVal strRowId As String) As DataSet
         Dim ds As DataSet = Nothing
 
         Lc_sb = New System.Text.StringBuilder
         Try
             Lc_sb.Remove(0, Lc_sb.Length)
             Lc_sb.Append("UPDATE " & strTable & " SET STATUS = '1' ")
-            Lc_sb.Append(" WHERE ROWID = '" & EscapeValue(strfile) & "'")
+            Lc_sb.Append(" WHERE ROWID = '" & EscapeValue(strRowId) & "'")
             Lc_SQL = Lc_sb.ToString
             ds = GetDataAdp(Lc_SQL, "Table1", ds)
         Catch ex As Exception
@@ -205,7 +205,7 @@ Public Class ClsBusiness
         Return ds
     End Function
 
-    Public Function SelectM_UPLOAD_GROUP(ByVal strType As String) As DataSet
+    Public Function SelectM_UPLOAD_GROUP(ByVal strWhere As String) As DataSet
         Dim ds As DataSet = Nothing
 
         Lc_sb = New System.Text.StringBuilder
@@ -213,7 +213,7 @@ Public Class ClsBusiness
             Lc_sb.Remove(0, Lc_sb.Length)
             Lc_sb.Append("SELECT UPLOAD_ID, FILENAME_SEND, TYPE_DESC, STATUS, SUM(AMOUNT) AS SUM_AMOUNT, MIN(DATE_SEND) AS SEND_DATE ")
             Lc_sb.Append(" FROM m_upload ")
-            Lc_sb.Append(" where " & strType & "")
+            Lc_sb.Append(" where " & strWhere & "")
             Lc_sb.Append(" GROUP BY UPLOAD_ID,FILENAME_SEND, TYPE_DESC order by date_send desc ")
             Lc_SQL = Lc_sb.ToString
             ds = GetDataAdp(Lc_SQL, "Table1", ds)
@@ -223,7 +223,7 @@ Public Class ClsBusiness
         Return ds
     End Function
 
-    Public Function SelectM_UPLOAD_GROUP_EXPORT(ByVal strType As String) As DataSet
+    Public Function SelectM_UPLOAD_GROUP_EXPORT(ByVal strWhere As String) As DataSet
         Dim ds As DataSet = Nothing
 
         Lc_sb = New System.Text.StringBuilder
@@ -231,7 +231,7 @@ Public Class ClsBusiness
             Lc_sb.Remove(0, Lc_sb.Length)
             Lc_sb.Append("SELECT UPLOAD_ID, FILENAME_SEND, TYPE_DESC, STATUS, SUM(AMOUNT) AS SUM_AMOUNT, MIN(DATE_SEND) AS SEND_DATE ")
             Lc_sb.Append(" FROM m_upload ")
-            Lc_sb.Append(" where " & strType & "")
+            Lc_sb.Append(" where " & strWhere & "")
             Lc_sb.Append(" GROUP BY UPLOAD_ID,FILENAME_SEND, TYPE_DESC order by date_send desc ")
             Lc_SQL = Lc_sb.ToString
             ds = GetDataAdp(Lc_SQL, "Table1", ds)
@@ -258,14 +258,14 @@ Public Class ClsBusiness
         Return ds
     End Function
 
-    Public Function countM_UPLOAD(ByVal strType As String, ByVal tmpFilename As String) As DataSet
+    Public Function countM_UPLOAD(ByVal strTable As String, ByVal tmpFilename As String) As DataSet
         Dim ds As DataSet = Nothing
 
         Lc_sb = New System.Text.StringBuilder
         Try
             Lc_sb.Remove(0, Lc_sb.Length)
             Lc_sb.Append("SELECT COUNT(*) AS AMOUNT ")
-            Lc_sb.Append(" FROM " & strType & " WHERE FILENAME = '" & EscapeValue(tmpFilename) & "'")
+            Lc_sb.Append(" FROM " & strTable & " WHERE FILENAME = '" & EscapeValue(tmpFilename) & "'")
             Lc_SQL = Lc_sb.ToString
             ds = GetDataAdp(Lc_SQL, "Table1", ds)
         Catch ex As Exception
@@ -290,14 +290,14 @@ Public Class ClsBusiness
         Return ds
     End Function
 
-    Public Function countM_UPLOAD2(ByVal strType As String, ByVal strFile As String) As DataSet
+    Public Function countM_UPLOAD2(ByVal strTable As String, ByVal strFile As String) As DataSet
         Dim ds As DataSet = Nothing
 
         Lc_sb = New System.Text.StringBuilder
         Try
             Lc_sb.Remove(0, Lc_sb.Length)
             Lc_sb.Append("SELECT COUNT(*) AS AMOUNT ")
-            Lc_sb.Append(" FROM " & strType & " WHERE STATUS = '1' ")
+            Lc_sb.Append(" FROM " & strTable & " WHERE STATUS = '1' ")
             Lc_sb.Append(" AND FILENAME = '" & EscapeValue(strFile) & "'")
             Lc_SQL = Lc_sb.ToString
             ds = GetDataAdp(Lc_SQL, "Table1", ds)
@@ -307,14 +307,14 @@ Public Class ClsBusiness
         Return ds
     End Function
 
-    Public Function countM_TO_EXPORT_OP1(ByVal strFile As String, ByVal strFile2 As String, ByVal strJoin As String) As DataSet
+    Public Function countM_TO_EXPORT_OP1(ByVal strTable As String, ByVal strTable2 As String, ByVal strJoin As String) As DataSet
         Dim ds As DataSet = Nothing
 
         Lc_sb = New System.Text.StringBuilder
         Try
             Lc_sb.Remove(0, Lc_sb.Length)
             Lc_sb.Append("SELECT COUNT(DISTINCT(PID)) AS AMOUNT ")
-            Lc_sb.Append(" FROM " & strFile & "  WHERE STATUS = '2' ")
+            Lc_sb.Append(" FROM " & strTable & "  WHERE STATUS = '2' ")
             Lc_SQL = Lc_sb.ToString
             ds = GetDataAdp(Lc_SQL, "Table1", ds)
         Catch ex As Exception
@@ -323,14 +323,14 @@ Public Class ClsBusiness
         Return ds
     End Function
 
-    Public Function countM_TO_EXPORT_OP(ByVal strFile As String, ByVal strFile2 As String, ByVal strJoin As String) As DataSet
+    Public Function countM_TO_EXPORT_OP(ByVal strTable As String, ByVal strTable2 As String, ByVal strJoin As String) As DataSet
         Dim ds As DataSet = Nothing
 
         Lc_sb = New System.Text.StringBuilder
         Try
             Lc_sb.Remove(0, Lc_sb.Length)
             Lc_sb.Append("SELECT COUNT(*) AS AMOUNT ")
-            Lc_sb.Append(" FROM " & strFile & " A JOIN  " & strFile2 & " B ON(" & strJoin & ") WHERE A.STATUS = '2' AND B.STATUS = '2' ")
+            Lc_sb.Append(" FROM " & strTable & " A JOIN  " & strTable2 & " B ON(" & strJoin & ") WHERE A.STATUS = '2' AND B.STATUS = '2' ")
             Lc_SQL = Lc_sb.ToString
             ds = GetDataAdp(Lc_SQL, "Table1", ds)
         Catch ex As Exception
@@ -339,14 +339,14 @@ Public Class ClsBusiness
         Return ds
     End Function
 
-    Public Function Select_EXPORT_OP1(ByVal strFile As String, ByVal strFile2 As String, ByVal strJoin As String) As DataSet
+    Public Function Select_EXPORT_OP1(ByVal strTable As String, ByVal strTable2 As String, ByVal strJoin As String) As DataSet
         Dim ds As DataSet = Nothing
 
         Lc_sb = New System.Text.StringBuilder
         Try
             Lc_sb.Remove(0, Lc_sb.Length)
             Lc_sb.Append("SELECT * ")
-            Lc_sb.Append(" FROM " & strFile & " WHERE STATUS = '2' ")
+            Lc_sb.Append(" FROM " & strTable & " WHERE STATUS = '2' ")
             Lc_SQL = Lc_sb.ToString
             ds = GetDataAdp(Lc_SQL, "Table1", ds)
         Catch ex As Exception
@@ -355,14 +355,14 @@ Public Class ClsBusiness
         Return ds
     End Function
 
-    Public Function Select_EXPORT_OP(ByVal strFile As String, ByVal strFile2 As String, ByVal strJoin As String) As DataSet
+    Public Function Select_EXPORT_OP(ByVal strTable As String, ByVal strTable2 As String, ByVal strJoin As String) As DataSet
         Dim ds As DataSet = Nothing
 
         Lc_sb = New System.Text.StringBuilder
         Try
             Lc_sb.Remove(0, Lc_sb.Length)
             Lc_sb.Append("SELECT * ")
-            Lc_sb.Append(" FROM " & strFile & " A JOIN " & strFile2 & " B ON(" & strJoin & ") WHERE A.STATUS = '2' AND B.STATUS = '2' ")
+            Lc_sb.Append(" FROM " & strTable & " A JOIN " & strTable2 & " B ON(" & strJoin & ") WHERE A.STATUS = '2' AND B.STATUS = '2' ")
             Lc_SQL = Lc_sb.ToString
             ds = GetDataAdp(Lc_SQL, "Table1", ds)
         Catch ex As Exception
@@ -371,14 +371,14 @@ Public Class ClsBusiness
         Return ds
     End Function
 
-    Public Function Select_EXPORT_TEXT(ByVal strField As String, ByVal strFile As String, ByVal strWhere As String) As DataSet
+    Public Function Select_EXPORT_TEXT(ByVal strField As String, ByVal strTable As String, ByVal strWhere As String) As DataSet
         Dim ds As DataSet = Nothing
 
         Lc_sb = New System.Text.StringBuilder
         Try
             Lc_sb.Remove(0, Lc_sb.Length)
             Lc_sb.Append("SELECT " & strField & " ")
-            Lc_sb.Append(" FROM " & strFile & " WHERE " & strWhere & " ")
+            Lc_sb.Append(" FROM " & strTable & " WHERE " & strWhere & " ")
             Lc_SQL = Lc_sb.ToString
             ds = GetDataAdp(Lc_SQL, "Table1", ds)
         Catch ex As Exception
@@ -387,14 +387,14 @@ Public Class ClsBusiness
         Return ds
     End Function
 
-    Public Function countM_TO_EXPORT_SERVICE(ByVal strFile As String) As DataSet
+    Public Function countM_TO_EXPORT_SERVICE(ByVal strTable As String) As DataSet
         Dim ds As DataSet = Nothing
 
         Lc_sb = New System.Text.StringBuilder
         Try
             Lc_sb.Remove(0, Lc_sb.Length)
             Lc_sb.Append("SELECT COUNT(*) AS AMOUNT ")
-            Lc_sb.Append(" FROM " & strFile & " WHERE STATUS = '2'")
+            Lc_sb.Append(" FROM " & strTable & " WHERE STATUS = '2'")
             Lc_SQL = Lc_sb.ToString
             ds = GetDataAdp(Lc_SQL, "Table1", ds)
         Catch ex As Exception
@@ -469,14 +469,14 @@ Public Class ClsBusiness
         Return ds
     End Function
 
-    Public Function SelectData(ByVal strTable As String, ByVal strField As String, ByVal strFile As String) As DataSet
+    Public Function SelectData(ByVal strTable As String, ByVal strStatus As String, ByVal strFile As String) As DataSet
         Dim ds As New DataSet
         ds.Clear()
 
         Lc_sb = New System.Text.StringBuilder
         Try
             Lc_sb.Remove(0, Lc_sb.Length)
-            Lc_sb.Append("SELECT * FROM " & strTable & " A WHERE (A.STATUS = " & strField & ") AND FILENAME = '" & EscapeValue(strFile) & "'")
+            Lc_sb.Append("SELECT * FROM " & strTable & " A WHERE (A.STATUS = " & strStatus & ") AND FILENAME = '" & EscapeValue(strFile) & "'")
             Lc_SQL = Lc_sb.ToString
             ds = GetDataAdp(Lc_SQL, "Table1", ds)
         Catch ex As Exception
@@ -485,14 +485,14 @@ Public Class ClsBusiness
         Return ds
     End Function
 
-    Public Function SelectData2(ByVal strTable As String, ByVal strTable2 As String, ByVal strField As String, ByVal strFile As String) As DataSet
+    Public Function SelectData2(ByVal strTable As String, ByVal strTable2 As String, ByVal strStatus As String, ByVal strFile As String) As DataSet
         Dim ds As New DataSet
         ds.Clear()
 
         Lc_sb = New System.Text.StringBuilder
         Try
             Lc_sb.Remove(0, Lc_sb.Length)
-            Lc_sb.Append("SELECT * FROM " & strTable & " A LEFT JOIN " & strTable2 & " B ON(A.PID = B.PID AND A.FILENAME = B.FILENAME) WHERE A.FILENAME = '" & EscapeValue(strFile) & "' AND (A.STATUS = " & strField & ")")
+            Lc_sb.Append("SELECT * FROM " & strTable & " A LEFT JOIN " & strTable2 & " B ON(A.PID = B.PID AND A.FILENAME = B.FILENAME) WHERE A.FILENAME = '" & EscapeValue(strFile) & "' AND (A.STATUS = " & strStatus & ")")
             Lc_SQL = Lc_sb.ToString
             ds = GetDataAdp(Lc_SQL, "Table1", ds)
         Catch ex As Exception
@@ -501,14 +501,14 @@ Public Class ClsBusiness
         Return ds
     End Function
 
-    Public Function SelectErrorCODE(ByVal strField As String) As DataSet
+    Public Function SelectErrorCODE(ByVal strCodeId As String) As DataSet
         Dim ds As New DataSet
         ds.Clear()
 
         Lc_sb = New System.Text.StringBuilder
         Try
             Lc_sb.Remove(0, Lc_sb.Length)
-            Lc_sb.Append("SELECT * FROM l_error_code WHERE CODE_ID = '" & EscapeValue(strField) & "'")
+            Lc_sb.Append("SELECT * FROM l_error_code WHERE CODE_ID = '" & EscapeValue(strCodeId) & "'")
             Lc_SQL = Lc_sb.ToString
             ds = GetDataAdp(Lc_SQL, "Table1", ds)
         Catch ex As Exception
