@@ -470,8 +470,7 @@ Public Class ClsBusiness
     End Function
 
     Public Function SelectData(ByVal strTable As String, ByVal strStatus As String, ByVal strFile As String) As DataSet
-        Dim ds As New DataSet
-        ds.Clear()
+        Dim ds As DataSet = Nothing
 
         Lc_sb = New System.Text.StringBuilder
         Try
@@ -486,8 +485,7 @@ Public Class ClsBusiness
     End Function
 
     Public Function SelectData2(ByVal strTable As String, ByVal strTable2 As String, ByVal strStatus As String, ByVal strFile As String) As DataSet
-        Dim ds As New DataSet
-        ds.Clear()
+        Dim ds As DataSet = Nothing
 
         Lc_sb = New System.Text.StringBuilder
         Try
@@ -502,8 +500,7 @@ Public Class ClsBusiness
     End Function
 
     Public Function SelectErrorCODE(ByVal strCodeId As String) As DataSet
-        Dim ds As New DataSet
-        ds.Clear()
+        Dim ds As DataSet = Nothing
 
         Lc_sb = New System.Text.StringBuilder
         Try
