@@ -588,13 +588,13 @@ Public Class clsBusinessEntity
 
 
     '-Update Teble error ตารางที่ซ้ำกัน
-    Public Function updateDup(ByVal strTable As String, ByVal strField As String, ByVal strField2 As String, ByVal strErrCode As String, ByVal strFile As String) As Boolean
+    Public Function updateDup(ByVal strTable As String, ByVal strField As String, ByVal strValue As String, ByVal strErrCode As String, ByVal strFile As String) As Boolean
         updateDup = False
         Try
             Lc_sb = New Text.StringBuilder
             Lc_sb.Remove(0, Lc_sb.Length)
             Lc_sb.Append(" UPDATE " & strTable & " SET STATUS = '1', CODE_ID = CONCAT(REPLACE(IFNULL(CODE_ID,''),'" & strErrCode & "',''),'" & strErrCode & "')")
-            Lc_sb.Append(" WHERE " & strField & " = '" & SqlText(strField2) & "' AND FILENAME = '" & SqlText(strFile) & "'")
+            Lc_sb.Append(" WHERE " & strField & " = '" & SqlText(strValue) & "' AND FILENAME = '" & SqlText(strFile) & "'")
 
             Lc_SQL = Lc_sb.ToString()
 
@@ -612,13 +612,13 @@ Public Class clsBusinessEntity
     Public Function DupParams(ByVal dr As DataRow, ByVal strField As String) As MySqlParameter()
         Return Array.ConvertAll(strField.Split(","), Function(f) New MySqlParameter("@" & f, dr.Item(f).ToString))
     End Function
-    Public Function updateDup2(ByVal strTable As String, ByVal strField As String, ByVal strField2 As String, ByVal strErrCode As String, ByVal strFile As String, Optional ByVal params() As MySqlParameter = Nothing) As Boolean
+    Public Function updateDup2(ByVal strTable As String, ByVal strWhere As String, ByVal strRowId As String, ByVal strErrCode As String, ByVal strFile As String, Optional ByVal params() As MySqlParameter = Nothing) As Boolean
         updateDup2 = False
         Try
             Lc_sb = New Text.StringBuilder
             Lc_sb.Remove(0, Lc_sb.Length)
             Lc_sb.Append(" UPDATE " & strTable & " SET STATUS = '1', CODE_ID = CONCAT(REPLACE(IFNULL(CODE_ID,''),'" & strErrCode & "',''),'" & strErrCode & "')")
-            Lc_sb.Append(" WHERE FILENAME  = '" & SqlText(strFile) & "' AND (" & strField & ") AND (ROWID+0) > (" & strField2 & "+0) ")
+            Lc_sb.Append(" WHERE FILENAME  = '" & SqlText(strFile) & "' AND (" & strWhere & ") AND (ROWID+0) > (" & strRowId & "+0) ")
 
             Lc_SQL = Lc_sb.ToString()
 
@@ -629,13 +629,13 @@ Public Class clsBusinessEntity
             MsgBox(ex.Message)
         End Try
     End Function
-    Public Function updateDup3(ByVal strTable As String, ByVal strField As String, ByVal strField2 As String, Optional ByVal params() As MySqlParameter = Nothing) As Boolean
+    Public Function updateDup3(ByVal strTable As String, ByVal strWhere As String, ByVal strRowId As String, Optional ByVal params() As MySqlParameter = Nothing) As Boolean
         updateDup3 = False
         Try
             Lc_sb = New Text.StringBuilder
             Lc_sb.Remove(0, Lc_sb.Length)
             Lc_sb.Append(" UPDATE " & strTable & " SET STATUS = '3' ")
-            Lc_sb.Append(" WHERE (ROWID+0) > (" & strField2 & "+0) AND STATUS = '2' AND (" & strField & ")")
+            Lc_sb.Append(" WHERE (ROWID+0) > (" & strRowId & "+0) AND STATUS = '2' AND (" & strWhere & ")")
 
             Lc_SQL = Lc_sb.ToString()
 
@@ -647,13 +647,13 @@ Public Class clsBusinessEntity
         End Try
     End Function
 
-    Public Function updateDup_2(ByVal strTable As String, ByVal strField As String, ByVal strField2 As String, ByVal strErrCode As String, ByVal strFile As String, Optional ByVal params() As MySqlParameter = Nothing) As Boolean
+    Public Function updateDup_2(ByVal strTable As String, ByVal strWhere As String, ByVal strRowId As String, ByVal strErrCode As String, ByVal strFile As String, Optional ByVal params() As MySqlParameter = Nothing) As Boolean
         updateDup_2 = False
         Try
             Lc_sb = New Text.StringBuilder
             Lc_sb.Remove(0, Lc_sb.Length)
             Lc_sb.Append(" UPDATE " & strTable & " SET STATUS = '1', CODE_ID = CONCAT(REPLACE(IFNULL(CODE_ID,''),'" & strErrCode & "',''),'" & strErrCode & "')")
-            Lc_sb.Append(" WHERE (" & strField & ") AND (ROWID+0) > (" & strField2 & "+0) ")
+            Lc_sb.Append(" WHERE (" & strWhere & ") AND (ROWID+0) > (" & strRowId & "+0) ")
 
             Lc_SQL = Lc_sb.ToString()
 
