@@ -1,9 +1,5 @@
 Imports System.IO
 Imports System.Data
-Imports MySql.Data.MySqlClient
-Imports MySql.Data
-Imports ZipForge2003
-Imports ICSharpCode.SharpZipLib.Zip
 Public Class frmImport18zip
 
     ''' <summary>

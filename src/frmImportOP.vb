@@ -1,7 +1,4 @@
-Imports System.Data.SqlClient
 Imports System.IO
-Imports ClsUnZip
-Imports IOFile.Classes
 Public Class frmImportOP
 
     ''' <summary>

@@ -1,9 +1,6 @@
 Imports System.IO
-Imports System.Data.OleDb
 Imports System
 Imports Microsoft.VisualBasic
-Imports System.Text
-Imports System.Data.SqlClient
 Imports FENTEZA.ClsUnZip
 
 ''' <summary>
