@@ -52,7 +52,7 @@ Public Class frmImport18
     ''' <summary>
     ''' The result list columns are added here. Button1 stays disabled until Import completes.
     ''' </summary>
-    Private Sub frmImportM_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmImport18_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Hidden until ImportText shows it.
         Me.ToolStripProgressBar1.Visible = False
         With lsvResult

@@ -52,7 +52,7 @@ Public Class frmImportOP
     Dim tableList() As String = {"PER", "SER", "DIA", "PRO"}
 
    
-    Private Sub frmImportM_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmImportOP_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.ToolStripProgressBar1.Visible = False  '*** เอาไว้ Reset แถบ Progressbar
         With Me.lsvResult
             .Columns.Add("แฟ้ม", 100, HorizontalAlignment.Center)

@@ -33,7 +33,7 @@ Public Class frmImportPP
     ''' The four columns line up with the FILENAME, AMOUNT, TYPE_DESC and DATE_SEND values added in
     ''' DisplayData.
     ''' </summary>
-    Private Sub frmImportM_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmImportPP_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ToolStripProgressBar1.Visible = False
 
         With lsvResult
