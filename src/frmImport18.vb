@@ -230,7 +230,7 @@ Public Class frmImport18
                 Else
                     allowedEffects = allowedEffects.Copy Or allowedEffects.Move
                 End If
-                Dim dde As DragDropEffects = .DoDragDrop(dobj, allowedEffects)
+                .DoDragDrop(dobj, allowedEffects)
             End If
         End With
     End Sub
@@ -362,7 +362,6 @@ Public Class frmImport18
         StatusStrip1.Refresh()
 
         Dim strArrLine() As String
-        Dim strLine As String
         Dim ods As DataSet
 
         ' This must be copied before sbr1.Text is overwritten with the progress messages below.
@@ -1234,7 +1233,6 @@ Public Class frmImport18
     ''' </summary>
     Private Sub DisplayData(ByVal ds As DataSet)
         Dim dr As DataRow = Nothing
-        Dim meXname As String() = Nothing
         Try
             lsvResult.Items.Clear()
 

@@ -725,7 +725,6 @@ Public Class frmImportOP
     ''' Error002. Even rows get a tint.
     ''' </summary>
     Private Sub DisplayData(ByVal ds As DataSet)
-        Dim arr As String() = Nothing
         Dim oRow As DataRow
         Dim LItem As ListViewItem
         Try

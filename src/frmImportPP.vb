@@ -798,7 +798,6 @@ Public Class frmImportPP
     ''' </summary>
     Private Sub DisplayData(ByVal ds As DataSet)
         Dim row As DataRow
-        Dim strSection As String() = Nothing
         Dim lvItem As ListViewItem
 
         Try
