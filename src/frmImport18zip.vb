@@ -268,16 +268,16 @@ Public Class frmImport18zip
     Public Sub ImportText()
         ToolStripProgressBar1.Visible = True
         StatusStrip1.Refresh()
-        Dim fileName1 As String
-        Dim filename2 As String
-        Dim filename3 As String
-        Dim filename4 As String
-        Dim filename5 As String
-        Dim filename6 As String
-        Dim filename7 As String
-        Dim filename8 As String
-        Dim filename9 As String
-        Dim filename10 As String
+        Dim tmpSourceDrug As String
+        Dim tmpSourceEpi As String
+        Dim tmpSourceDiag As String
+        Dim tmpSourceSer As String
+        Dim tmpSourceProc As String
+        Dim tmpSourceAnc As String
+        Dim tmpSourceFp As String
+        Dim tmpSourceMch As String
+        Dim tmpSourcePp As String
+        Dim tmpSourcePers As String
         Dim ds As DataSet
 
         Try
@@ -286,32 +286,30 @@ Public Class frmImport18zip
             ' stops before InstTables_M_FILE_UPLOAD is called. Only PERSON, SERVICE and DIAG get
             ' their own message in cmdImport_Click; a missing optional file shows just the
             ' exception text.
-            filename10 = chkFileList(Array.IndexOf(fileListUC, "PERSON"))            '- PERSON
-            filename4 = chkFileList(Array.IndexOf(fileListUC, "SERVICE"))           '- SERVICE
-            filename3 = chkFileList(Array.IndexOf(fileListUC, "DIAG"))              '- DIAG
-            filename5 = chkFileList(Array.IndexOf(fileListUC, "PROCED"))
+            tmpSourcePers = chkFileList(Array.IndexOf(fileListUC, "PERSON"))
+            tmpSourceSer = chkFileList(Array.IndexOf(fileListUC, "SERVICE"))
+            tmpSourceDiag = chkFileList(Array.IndexOf(fileListUC, "DIAG"))
+            tmpSourceProc = chkFileList(Array.IndexOf(fileListUC, "PROCED"))
 
-            filename1 = chkFileList(Array.IndexOf(fileListUC, "DRUG"))
-            filename2 = chkFileList(Array.IndexOf(fileListUC, "EPI"))
-            filename6 = chkFileList(Array.IndexOf(fileListUC, "ANC"))
-            filename7 = chkFileList(Array.IndexOf(fileListUC, "FP"))
-            filename8 = chkFileList(Array.IndexOf(fileListUC, "MCH"))
-            filename9 = chkFileList(Array.IndexOf(fileListUC, "PP"))
-            ' fileTextN follows the section order and DTtxtN, not the filenameN numbering.
-            ' fileText1 is read from filename10 (PERSON), fileText9 from filename9 (PP) and
-            ' fileText10 from filename8 (MCH). Keep the pairs in step when adding or moving a
-            ' file. Encoding.Default is the machine's ANSI code page, so text decodes correctly
+            tmpSourceDrug = chkFileList(Array.IndexOf(fileListUC, "DRUG"))
+            tmpSourceEpi = chkFileList(Array.IndexOf(fileListUC, "EPI"))
+            tmpSourceAnc = chkFileList(Array.IndexOf(fileListUC, "ANC"))
+            tmpSourceFp = chkFileList(Array.IndexOf(fileListUC, "FP"))
+            tmpSourceMch = chkFileList(Array.IndexOf(fileListUC, "MCH"))
+            tmpSourcePp = chkFileList(Array.IndexOf(fileListUC, "PP"))
+            ' fileTextN follows the section order and DTtxtN: fileText9 is PP and fileText10 is
+            ' MCH. Encoding.Default is the machine's ANSI code page, so text decodes correctly
             ' only when the file was written in that code page.
-            fileText1 = My.Computer.FileSystem.ReadAllText(filename10, System.Text.Encoding.Default)
-            fileText2 = My.Computer.FileSystem.ReadAllText(filename4, System.Text.Encoding.Default)
-            fileText3 = My.Computer.FileSystem.ReadAllText(filename3, System.Text.Encoding.Default)
-            fileText4 = My.Computer.FileSystem.ReadAllText(filename5, System.Text.Encoding.Default)
-            fileText5 = My.Computer.FileSystem.ReadAllText(filename1, System.Text.Encoding.Default)
-            fileText6 = My.Computer.FileSystem.ReadAllText(filename2, System.Text.Encoding.Default)
-            fileText7 = My.Computer.FileSystem.ReadAllText(filename6, System.Text.Encoding.Default)
-            fileText8 = My.Computer.FileSystem.ReadAllText(filename7, System.Text.Encoding.Default)
-            fileText9 = My.Computer.FileSystem.ReadAllText(filename9, System.Text.Encoding.Default)
-            fileText10 = My.Computer.FileSystem.ReadAllText(filename8, System.Text.Encoding.Default)
+            fileText1 = My.Computer.FileSystem.ReadAllText(tmpSourcePers, System.Text.Encoding.Default)
+            fileText2 = My.Computer.FileSystem.ReadAllText(tmpSourceSer, System.Text.Encoding.Default)
+            fileText3 = My.Computer.FileSystem.ReadAllText(tmpSourceDiag, System.Text.Encoding.Default)
+            fileText4 = My.Computer.FileSystem.ReadAllText(tmpSourceProc, System.Text.Encoding.Default)
+            fileText5 = My.Computer.FileSystem.ReadAllText(tmpSourceDrug, System.Text.Encoding.Default)
+            fileText6 = My.Computer.FileSystem.ReadAllText(tmpSourceEpi, System.Text.Encoding.Default)
+            fileText7 = My.Computer.FileSystem.ReadAllText(tmpSourceAnc, System.Text.Encoding.Default)
+            fileText8 = My.Computer.FileSystem.ReadAllText(tmpSourceFp, System.Text.Encoding.Default)
+            fileText9 = My.Computer.FileSystem.ReadAllText(tmpSourcePp, System.Text.Encoding.Default)
+            fileText10 = My.Computer.FileSystem.ReadAllText(tmpSourceMch, System.Text.Encoding.Default)
 
             clsDataAccess.Lc_DataAcc.getDB_Conn()
             ds = clsBusiness.Lc_Business.countM_FILE_UPLOAD("M_FILES_UPLOAD")
