@@ -492,7 +492,6 @@ Public Class frmImport18
                     ' This holds the first five fields of the line being parsed, joined by commas
                     ' and followed by "...". It is overwritten on every loaded line.
                     tmpError = str01 & "," & str02 & "," & str03 & "," & str04 & "," & str05 & "..."
-                    Dim tmpSPROVIDER As String = tmpRowID
                     ' After the row id, values go in file field order, with the batch id last: 35
                     ' values for 33 fields. The DataTable's columns must line up with this array.
                     ' LoadOption.Upsert adds a row in the Added state unless the table's key
@@ -500,7 +499,7 @@ Public Class frmImport18
                     DTtxt1.LoadDataRow(New Object() {strRowID, str01, str02, str03, str04, str05, str06, str07, str08, str09, str10 _
                     , str11, str12, str13, str14, str15, str16, str17, str18, str19, str20, str21 _
                     , str22, str23, str24, str25, str26, str27, str28, str29, str30, str31 _
-                    , str32, str33, tmpSPROVIDER}, LoadOption.Upsert)
+                    , str32, str33, tmpRowID}, LoadOption.Upsert)
                     Me.ToolStripProgressBar1.PerformStep()
                 End If
             Next
@@ -594,14 +593,12 @@ Public Class frmImport18
                     Else
                         strCLINIC = ""
                     End If
-                    Dim tmpSERVICE As String = strCLINIC
                     tmpError = str01 & "," & str02 & "," & str09 & "," & str11 & "," & str12 & "..."
-                    Dim tmpSPROVIDER As String = tmpRowID
-                    ' The array restores file order 0 to 19, then adds tmpSERVICE and the batch
+                    ' The array restores file order 0 to 19, then adds strCLINIC and the batch
                     ' id, for 23 values. Keep this order in step with the reads above when editing
                     ' either.
                     DTtxt2.LoadDataRow(New Object() {strSetRowID, str01, str02, str09, str11, str12, str13, str14, str15, str16, str17 _
-                    , str03, str04, str05, str06, str07, str08, str18, str19, str20, str21, tmpSERVICE, tmpSPROVIDER}, LoadOption.Upsert)
+                    , str03, str04, str05, str06, str07, str08, str18, str19, str20, str21, strCLINIC, tmpRowID}, LoadOption.Upsert)
                     Me.ToolStripProgressBar1.PerformStep()
                 End If
             Next
@@ -671,10 +668,9 @@ Public Class frmImport18
                     Dim str08 As String = strArrValue(7).ToString.Replace(vbCr, "")
 
                     tmpError = str01 & "," & str02 & "," & str03 & "," & str04 & "," & str05 & "..."
-                    Dim tmpSPROVIDER As String = tmpRowID
                     ' 8 fields plus the row id and batch id make 10 values.
                     DTtxt3.LoadDataRow(New Object() {strRowID, str01, str02, str03, str04 _
-                    , str05, str06, str07, str08, tmpSPROVIDER}, LoadOption.Upsert)
+                    , str05, str06, str07, str08, tmpRowID}, LoadOption.Upsert)
 
                     Me.ToolStripProgressBar1.PerformStep()
                 End If
@@ -731,9 +727,8 @@ Public Class frmImport18
                     Dim str08 As String = strArrValue(7).ToString.Replace(vbCr, "")
 
                     tmpError = str01 & "," & str02 & "," & str03 & "," & str04 & "," & str05 & "..."
-                    Dim tmpSPROVIDER As String = tmpRowID
                     DTtxt4.LoadDataRow(New Object() {strRowID, str01, str02, str03, str04 _
-                    , str05, str06, str07, str08, tmpSPROVIDER}, LoadOption.Upsert)
+                    , str05, str06, str07, str08, tmpRowID}, LoadOption.Upsert)
                     Me.ToolStripProgressBar1.PerformStep()
                 End If
             Next
@@ -798,11 +793,10 @@ Public Class frmImport18
                     Dim str10 As String = strArrValue(13).ToString.Replace(vbCr, "")
 
                     tmpError = str01 & "," & str02 & "," & str11 & "," & str12 & "," & str13 & "..."
-                    Dim tmpSPROVIDER As String = tmpRowID
                     ' The array restores file order 0 to 13 and adds the row id and batch id, for
                     ' 16 values.
                     DTtxt5.LoadDataRow(New Object() {strRowID, str01, str02, str11, str12, str13, str14, str03, str04, str05 _
-                        , str06, str07, str08, str09, str10, tmpSPROVIDER}, LoadOption.Upsert)
+                        , str06, str07, str08, str09, str10, tmpRowID}, LoadOption.Upsert)
                     Me.ToolStripProgressBar1.PerformStep()
                 End If
             Next
@@ -864,9 +858,8 @@ Public Class frmImport18
                     Dim str07 As String = strArrValue(6)
 
                     tmpError = str01 & "," & str02 & "," & str03 & "," & str04 & "," & str05 & "..."
-                    Dim tmpSPROVIDER As String = tmpRowID
                     ' 7 fields plus the row id and batch id make 9 values.
-                    DTtxt6.LoadDataRow(New Object() {strRowID, str01, str02, str03, str04, str05, str06, str07, tmpSPROVIDER}, LoadOption.Upsert)
+                    DTtxt6.LoadDataRow(New Object() {strRowID, str01, str02, str03, str04, str05, str06, str07, tmpRowID}, LoadOption.Upsert)
                     Me.ToolStripProgressBar1.PerformStep()
                 End If
             Next
@@ -926,10 +919,9 @@ Public Class frmImport18
                     Dim str10 As String = strArrValue(9)
 
                     tmpError = str01 & "," & str02 & "," & str03 & "," & str04 & "," & str05 & "..."
-                    Dim tmpSPROVIDER As String = tmpRowID
                     ' 10 fields plus the row id and batch id make 12 values.
                     DTtxt7.LoadDataRow(New Object() {strRowID, str01, str02, str03, str04, str05, str06, str07, str08, str09 _
-                    , str10, tmpSPROVIDER}, LoadOption.Upsert)
+                    , str10, tmpRowID}, LoadOption.Upsert)
                     Me.ToolStripProgressBar1.PerformStep()
                 End If
             Next
@@ -987,10 +979,9 @@ Public Class frmImport18
                     Dim str08 As String = strArrValue(7)
                     Dim str09 As String = strArrValue(8)
                     tmpError = str01 & "," & str02 & "," & str03 & "," & str04 & "," & str05 & "..."
-                    Dim tmpSPROVIDER As String = tmpRowID
                     ' 9 fields plus the row id and batch id make 11 values.
                     DTtxt8.LoadDataRow(New Object() {strRowID, str01, str02, str03, str04, str05, str06, str07, str08, str09 _
-                    , tmpSPROVIDER}, LoadOption.Upsert)
+                    , tmpRowID}, LoadOption.Upsert)
                     Me.ToolStripProgressBar1.PerformStep()
                 End If
             Next
@@ -1058,12 +1049,11 @@ Public Class frmImport18
                     Dim str17 As String = strArrValue(16)
 
                     tmpError = str01 & "," & str02 & "," & str03 & "," & str04 & "," & str05 & "..."
-                    Dim tmpSPROVIDER As String = tmpRowID
                     ' 17 fields plus the row id and batch id make 19 values.
                     DTtxt9.LoadDataRow(New Object() {strRowID, str01, str02, str03, str04 _
                     , str05, str06, str07, str08, str09, str10 _
                     , str11, str12, str13, str14, str15 _
-                    , str16, str17, tmpSPROVIDER}, LoadOption.Upsert)
+                    , str16, str17, tmpRowID}, LoadOption.Upsert)
                     Me.ToolStripProgressBar1.PerformStep()
                 End If
             Next
@@ -1152,7 +1142,6 @@ Public Class frmImport18
                     Dim str28 As String = strArrValue(27)
 
                     tmpError = str01 & "," & str02 & "," & str18 & "," & str03 & "," & str04 & "..."
-                    Dim tmpSPROVIDER As String = tmpRowID
                     ' The array restores file order 0 to 27 and adds the row id and batch id, for
                     ' 30 values.
                     DTtxt10.LoadDataRow(New Object() {strRowID, str01, str02, str18, str03, str04 _
@@ -1160,7 +1149,7 @@ Public Class frmImport18
                     , str10, str11, str12, str13, str14 _
                     , str15, str16, str17, str19, str20 _
                     , str21, str22, str23, str24, str25 _
-                    , str26, str27, str28, tmpSPROVIDER}, LoadOption.Upsert)
+                    , str26, str27, str28, tmpRowID}, LoadOption.Upsert)
 
 
                     Me.ToolStripProgressBar1.PerformStep()

@@ -391,13 +391,12 @@ Public Class frmImport18zip
                     Dim P1_34 As String = strArr2(32)
 
                     tmpError = P1_2 & "," & P1_3 & "," & P1_4 & "," & P1_5 & "," & P1_6 & "..."
-                    Dim ampcode_add As String = tmpROWID
                     ' Values go to columns by position. This array must follow the column order of
                     ' the table from ImportDataTable_M_18: row key first, then the file fields,
                     ' then the batch id last. With LoadOption.Upsert, if DTtxt1 has a primary key
                     ' and already holds a row with that key, that row is updated instead of a new
                     ' one being added.
-                    DTtxt1.LoadDataRow(New String() {P1_1, P1_2, P1_3, P1_4, P1_5, P1_6, P1_7, P1_8, P1_9, P1_10, P1_11, P1_12, P1_13, P1_14, P1_15, P1_16, P1_17, P1_18, P1_19, P1_20, P1_21, P1_22, P1_23, P1_24, P1_25, P1_26, P1_27, P1_28, P1_29, P1_30, P1_31, P1_32, P1_33, P1_34, ampcode_add}, _
+                    DTtxt1.LoadDataRow(New String() {P1_1, P1_2, P1_3, P1_4, P1_5, P1_6, P1_7, P1_8, P1_9, P1_10, P1_11, P1_12, P1_13, P1_14, P1_15, P1_16, P1_17, P1_18, P1_19, P1_20, P1_21, P1_22, P1_23, P1_24, P1_25, P1_26, P1_27, P1_28, P1_29, P1_30, P1_31, P1_32, P1_33, P1_34, tmpROWID}, _
                                 LoadOption.Upsert)
 
                     ToolStripProgressBar1.PerformStep()
@@ -482,10 +481,9 @@ Public Class frmImport18zip
                     End If
                     Dim S2_22 As String = tmpDataClinic
                     tmpError = S2_2 & "," & S2_3 & "," & S2_4 & "," & S2_5 & "," & S2_6 & "..."
-                    Dim ampcode_add As String = tmpROWID
                     ' SERVICE rows hold 21 file fields, then tmpDataClinic, then the batch id, in
                     ' that column order.
-                    DTtxt2.LoadDataRow(New String() {S2_1, S2_2, S2_3, S2_4, S2_5, S2_6, S2_7, S2_8, S2_9, S2_10, S2_11, S2_12, S2_13, S2_14, S2_15, S2_16, S2_17, S2_18, S2_19, S2_20, S2_21, S2_22, ampcode_add}, _
+                    DTtxt2.LoadDataRow(New String() {S2_1, S2_2, S2_3, S2_4, S2_5, S2_6, S2_7, S2_8, S2_9, S2_10, S2_11, S2_12, S2_13, S2_14, S2_15, S2_16, S2_17, S2_18, S2_19, S2_20, S2_21, S2_22, tmpROWID}, _
                     LoadOption.Upsert)
                     ToolStripProgressBar1.PerformStep()
                 End If
@@ -549,8 +547,7 @@ Public Class frmImport18zip
                     Dim D3_8 As String = strArr7(6)
                     Dim D3_9 As String = strArr7(7).ToString.Replace(vbCr, "")
                     tmpError = D3_2 & "," & D3_3 & "," & D3_4 & "," & D3_5 & "," & D3_6 & "..."
-                    Dim ampcode_add As String = tmpROWID
-                    DTtxt3.LoadDataRow(New String() {D3_1, D3_2, D3_3, D3_4, D3_5, D3_6, D3_7, D3_8, D3_9, ampcode_add}, _
+                    DTtxt3.LoadDataRow(New String() {D3_1, D3_2, D3_3, D3_4, D3_5, D3_6, D3_7, D3_8, D3_9, tmpROWID}, _
                                 LoadOption.Upsert)
                     ToolStripProgressBar1.PerformStep()
                 End If
@@ -607,8 +604,7 @@ Public Class frmImport18zip
 
                     Dim X4_9 As String = strArr9(7).ToString.Replace(vbCr, "")
                     tmpError = X4_2 & "," & X4_3 & "," & X4_4 & "," & X4_5 & "," & X4_6 & "..."
-                    Dim ampcode_add As String = tmpROWID
-                    DTtxt4.LoadDataRow(New String() {X4_1, X4_2, X4_3, X4_4, X4_5, X4_6, X4_7, X4_8, X4_9, ampcode_add}, _
+                    DTtxt4.LoadDataRow(New String() {X4_1, X4_2, X4_3, X4_4, X4_5, X4_6, X4_7, X4_8, X4_9, tmpROWID}, _
                                 LoadOption.Upsert)
                     ToolStripProgressBar1.PerformStep()
                 End If
@@ -667,8 +663,7 @@ Public Class frmImport18zip
 
                     tmpError = R1_2 & "," & R1_3 & "," & R1_4 & "," & R1_5 & "," & R1_6 & "..."
                     Dim R1_15 As String = strArr11(13).ToString.Replace(vbCr, "")
-                    Dim ampcode_add As String = tmpROWID
-                    DTtxt5.LoadDataRow(New String() {R1_1, R1_2, R1_3, R1_4, R1_5, R1_6, R1_7, R1_8, R1_9, R1_10, R1_11, R1_12, R1_13, R1_14, R1_15, ampcode_add}, _
+                    DTtxt5.LoadDataRow(New String() {R1_1, R1_2, R1_3, R1_4, R1_5, R1_6, R1_7, R1_8, R1_9, R1_10, R1_11, R1_12, R1_13, R1_14, R1_15, tmpROWID}, _
                                 LoadOption.Upsert)
                     ToolStripProgressBar1.PerformStep()
                 End If
@@ -726,8 +721,7 @@ Public Class frmImport18zip
                     Dim E5_8 As String = strArr13(6)
 
                     tmpError = E5_2 & "," & E5_3 & "," & E5_4 & "," & E5_5 & "," & E5_6 & "..."
-                    Dim ampcode_add As String = tmpROWID
-                    DTtxt6.LoadDataRow(New String() {E5_1, E5_2, E5_3, E5_4, E5_5, E5_6, E5_7, E5_8, ampcode_add}, _
+                    DTtxt6.LoadDataRow(New String() {E5_1, E5_2, E5_3, E5_4, E5_5, E5_6, E5_7, E5_8, tmpROWID}, _
                     LoadOption.Upsert)
                     ToolStripProgressBar1.PerformStep()
                 End If
@@ -784,8 +778,7 @@ Public Class frmImport18zip
                     Dim E6_10 As String = strArr15(8)
                     Dim E6_11 As String = strArr15(9)
                     tmpError = E6_2 & "," & E6_3 & "," & E6_4 & "," & E6_5 & "," & E6_6 & "..."
-                    Dim ampcode_add As String = tmpROWID
-                    DTtxt7.LoadDataRow(New String() {E6_1, E6_2, E6_3, E6_4, E6_5, E6_6, E6_7, E6_8, E6_9, E6_10, E6_11, ampcode_add}, _
+                    DTtxt7.LoadDataRow(New String() {E6_1, E6_2, E6_3, E6_4, E6_5, E6_6, E6_7, E6_8, E6_9, E6_10, E6_11, tmpROWID}, _
                     LoadOption.Upsert)
                     ToolStripProgressBar1.PerformStep()
                 End If
@@ -843,8 +836,7 @@ Public Class frmImport18zip
                     Dim E7_9 As String = strArr17(7)
                     Dim E7_10 As String = strArr17(8)
                     tmpError = E7_2 & "," & E7_3 & "," & E7_4 & "," & E7_5 & "," & E7_6 & "..."
-                    Dim ampcode_add As String = tmpROWID
-                    DTtxt8.LoadDataRow(New String() {E7_1, E7_2, E7_3, E7_4, E7_5, E7_6, E7_7, E7_8, E7_9, E7_10, ampcode_add}, _
+                    DTtxt8.LoadDataRow(New String() {E7_1, E7_2, E7_3, E7_4, E7_5, E7_6, E7_7, E7_8, E7_9, E7_10, tmpROWID}, _
                     LoadOption.Upsert)
                     ToolStripProgressBar1.PerformStep()
                 End If
@@ -907,8 +899,7 @@ Public Class frmImport18zip
                     Dim E8_17 As String = strArr19(15)
                     Dim E8_18 As String = strArr19(16)
                     tmpError = E8_2 & "," & E8_3 & "," & E8_4 & "," & E8_5 & "," & E8_6 & "..."
-                    Dim ampcode_add As String = tmpROWID
-                    DTtxt9.LoadDataRow(New String() {E8_1, E8_2, E8_3, E8_4, E8_5, E8_6, E8_7, E8_8, E8_9, E8_10, E8_11, E8_12, E8_13, E8_14, E8_15, E8_16, E8_17, E8_18, ampcode_add}, _
+                    DTtxt9.LoadDataRow(New String() {E8_1, E8_2, E8_3, E8_4, E8_5, E8_6, E8_7, E8_8, E8_9, E8_10, E8_11, E8_12, E8_13, E8_14, E8_15, E8_16, E8_17, E8_18, tmpROWID}, _
                     LoadOption.Upsert)
                     ToolStripProgressBar1.PerformStep()
                 End If
@@ -989,8 +980,7 @@ Public Class frmImport18zip
                     Dim M1_29 As String = strArr21(27)
 
                     tmpError = M1_2 & "," & M1_3 & "," & M1_4 & "," & M1_5 & "," & M1_6 & "..."
-                    Dim ampcode_add As String = tmpROWID
-                    DTtxt10.LoadDataRow(New String() {M1_1, M1_2, M1_3, M1_4, M1_5, M1_6, M1_7, M1_8, M1_9, M1_10, M1_11, M1_12, M1_13, M1_14, M1_15, M1_16, M1_17, M1_18, M1_19, M1_20, M1_21, M1_22, M1_23, M1_24, M1_25, M1_26, M1_27, M1_28, M1_29, ampcode_add}, _
+                    DTtxt10.LoadDataRow(New String() {M1_1, M1_2, M1_3, M1_4, M1_5, M1_6, M1_7, M1_8, M1_9, M1_10, M1_11, M1_12, M1_13, M1_14, M1_15, M1_16, M1_17, M1_18, M1_19, M1_20, M1_21, M1_22, M1_23, M1_24, M1_25, M1_26, M1_27, M1_28, M1_29, tmpROWID}, _
                     LoadOption.Upsert)
                     ToolStripProgressBar1.PerformStep()
                 End If
