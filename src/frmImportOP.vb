@@ -248,21 +248,21 @@ Public Class frmImportOP
         Me.ToolStripProgressBar1.Visible = True '*** เอาไว้ Reset แถบ Progressbar
         Me.StatusStrip1.Refresh()
 
-        Dim Filedataset_person As String
-        Dim Filedataset_service As String
-        Dim Filedataset_diag As String
+        Dim fPERSON As String
+        Dim fSERVICE As String
+        Dim fDIAG As String
 
         Try
 
-            Filedataset_person = chkFileList(Array.IndexOf(fileListUC, "PERSON"))
-            Filedataset_service = chkFileList(Array.IndexOf(fileListUC, "SERVICE"))
-            Filedataset_diag = chkFileList(Array.IndexOf(fileListUC, "DIAG"))
+            fPERSON = chkFileList(Array.IndexOf(fileListUC, "PERSON"))
+            fSERVICE = chkFileList(Array.IndexOf(fileListUC, "SERVICE"))
+            fDIAG = chkFileList(Array.IndexOf(fileListUC, "DIAG"))
 
             ' Encoding.Default is the system ANSI code page, so the text files must be saved in
             ' that code page for the Thai text to read correctly.
-            fileText1 = My.Computer.FileSystem.ReadAllText(Filedataset_person, System.Text.Encoding.Default)
-            fileText2 = My.Computer.FileSystem.ReadAllText(Filedataset_service, System.Text.Encoding.Default)
-            fileText3 = My.Computer.FileSystem.ReadAllText(Filedataset_diag, System.Text.Encoding.Default)
+            fileText1 = My.Computer.FileSystem.ReadAllText(fPERSON, System.Text.Encoding.Default)
+            fileText2 = My.Computer.FileSystem.ReadAllText(fSERVICE, System.Text.Encoding.Default)
+            fileText3 = My.Computer.FileSystem.ReadAllText(fDIAG, System.Text.Encoding.Default)
           
             clsDataAccess.Lc_DataAcc.getDB_Conn()
             Dim ds As DataSet
@@ -569,8 +569,8 @@ Public Class frmImportOP
                     tmpDataRowID = 0
                 End If
 
-                Dim Filedataset4 As String = chkFileList(Array.IndexOf(fileListUC, "PROCED"))
-                fileText4 = My.Computer.FileSystem.ReadAllText(Filedataset4, System.Text.Encoding.Default)
+                Dim fPROCED As String = chkFileList(Array.IndexOf(fileListUC, "PROCED"))
+                fileText4 = My.Computer.FileSystem.ReadAllText(fPROCED, System.Text.Encoding.Default)
 
                 DTtxt4 = ClsBusiness.Lc_Business.ImportDataTable_M_18("M_PROCED").Tables(0)
                 Dim strs4() As String = fileText4.Split(vbLf)
@@ -628,8 +628,8 @@ Public Class frmImportOP
             If Array.IndexOf(fileListUC, "DRUG") = -1 Then
             Else
                 Me.ToolStripProgressBar1.Value = 0
-                Dim Filedataset5 As String = chkFileList(Array.IndexOf(fileListUC, "DRUG"))
-                fileText5 = My.Computer.FileSystem.ReadAllText(Filedataset5, System.Text.Encoding.Default)
+                Dim fDRUG As String = chkFileList(Array.IndexOf(fileListUC, "DRUG"))
+                fileText5 = My.Computer.FileSystem.ReadAllText(fDRUG, System.Text.Encoding.Default)
 
                 sbr1.Text = "นำเข้าแฟ้ม DRUG"
                 Me.StatusStrip1.Refresh()
