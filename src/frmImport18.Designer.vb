@@ -30,7 +30,7 @@ Partial Class frmImport18
         Me.ColumnHeaderModifyDate = New System.Windows.Forms.ColumnHeader
         Me.Label1 = New System.Windows.Forms.Label
         Me.Label52 = New System.Windows.Forms.Label
-        Me.txtCancle = New System.Windows.Forms.Button
+        Me.cmdExit = New System.Windows.Forms.Button
         Me.cmdImport = New System.Windows.Forms.Button
         Me.StatusStrip1 = New System.Windows.Forms.StatusStrip
         Me.sbr1 = New System.Windows.Forms.ToolStripStatusLabel
@@ -132,14 +132,14 @@ Partial Class frmImport18
         Me.Label52.TabIndex = 314
         Me.Label52.Text = "เลือกไดร์ที่เก็บไฟล์"
         '
-        'txtCancle
+        'cmdExit
         '
-        Me.txtCancle.Location = New System.Drawing.Point(764, 508)
-        Me.txtCancle.Name = "txtCancle"
-        Me.txtCancle.Size = New System.Drawing.Size(87, 25)
-        Me.txtCancle.TabIndex = 321
-        Me.txtCancle.Text = "ออก"
-        Me.txtCancle.UseVisualStyleBackColor = True
+        Me.cmdExit.Location = New System.Drawing.Point(764, 508)
+        Me.cmdExit.Name = "cmdExit"
+        Me.cmdExit.Size = New System.Drawing.Size(87, 25)
+        Me.cmdExit.TabIndex = 321
+        Me.cmdExit.Text = "ออก"
+        Me.cmdExit.UseVisualStyleBackColor = True
         '
         'cmdImport
         '
@@ -212,7 +212,7 @@ Partial Class frmImport18
         Me.Controls.Add(Me.Button1)
         Me.Controls.Add(Me.GroupBox2)
         Me.Controls.Add(Me.StatusStrip1)
-        Me.Controls.Add(Me.txtCancle)
+        Me.Controls.Add(Me.cmdExit)
         Me.Controls.Add(Me.cmdImport)
         Me.Controls.Add(Me.Label1)
         Me.Controls.Add(Me.Label52)
@@ -244,7 +244,7 @@ Partial Class frmImport18
     Friend WithEvents ColumnHeaderModifyDate As System.Windows.Forms.ColumnHeader
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents Label52 As System.Windows.Forms.Label
-    Friend WithEvents txtCancle As System.Windows.Forms.Button
+    Friend WithEvents cmdExit As System.Windows.Forms.Button
     Friend WithEvents cmdImport As System.Windows.Forms.Button
     Friend WithEvents StatusStrip1 As System.Windows.Forms.StatusStrip
     Friend WithEvents sbr1 As System.Windows.Forms.ToolStripStatusLabel

@@ -1242,7 +1242,7 @@ Public Class frmImport18
         End Try
     End Sub
 
-    Private Sub txtCancle_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtCancle.Click
+    Private Sub cmdExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdExit.Click
         Me.Close()
     End Sub
 
