@@ -226,9 +226,9 @@ Public Class frmImport18
                 Dim allowedEffects As DragDropEffects
                 ' Right-button drags also allow Link.
                 If (e.Button = System.Windows.Forms.MouseButtons.Right) Then
-                    allowedEffects = allowedEffects.Copy Or allowedEffects.Move Or allowedEffects.Link
+                    allowedEffects = DragDropEffects.Copy Or DragDropEffects.Move Or DragDropEffects.Link
                 Else
-                    allowedEffects = allowedEffects.Copy Or allowedEffects.Move
+                    allowedEffects = DragDropEffects.Copy Or DragDropEffects.Move
                 End If
                 .DoDragDrop(dobj, allowedEffects)
             End If
@@ -588,8 +588,8 @@ Public Class frmImport18
                     Dim str20 As String = strArrValue(18)
                     Dim str21 As String = strArrValue(19)
                     Dim strCLINIC As String
-                    If Not str19.ToString.Trim = "" Then
-                        strCLINIC = Mid(strArrValue(17).ToString, 1, 3)
+                    If Not str19.Trim = "" Then
+                        strCLINIC = Mid(strArrValue(17), 1, 3)
                     Else
                         strCLINIC = ""
                     End If
@@ -665,7 +665,7 @@ Public Class frmImport18
                     Dim str07 As String = strArrValue(6)
                     ' DIAG, PROCED and DRUG strip the carriage return from the last field they
                     ' read; the other files strip it from the line before it is split.
-                    Dim str08 As String = strArrValue(7).ToString.Replace(vbCr, "")
+                    Dim str08 As String = strArrValue(7).Replace(vbCr, "")
 
                     tmpError = str01 & "," & str02 & "," & str03 & "," & str04 & "," & str05 & "..."
                     ' 8 fields plus the row id and batch id make 10 values.
@@ -724,7 +724,7 @@ Public Class frmImport18
                     Dim str05 As String = strArrValue(4)
                     Dim str06 As String = strArrValue(5)
                     Dim str07 As String = strArrValue(6)
-                    Dim str08 As String = strArrValue(7).ToString.Replace(vbCr, "")
+                    Dim str08 As String = strArrValue(7).Replace(vbCr, "")
 
                     tmpError = str01 & "," & str02 & "," & str03 & "," & str04 & "," & str05 & "..."
                     DTtxt4.LoadDataRow(New Object() {strRowID, str01, str02, str03, str04 _
@@ -790,7 +790,7 @@ Public Class frmImport18
                     Dim str07 As String = strArrValue(10)
                     Dim str08 As String = strArrValue(11)
                     Dim str09 As String = strArrValue(12)
-                    Dim str10 As String = strArrValue(13).ToString.Replace(vbCr, "")
+                    Dim str10 As String = strArrValue(13).Replace(vbCr, "")
 
                     tmpError = str01 & "," & str02 & "," & str11 & "," & str12 & "," & str13 & "..."
                     ' The array restores file order 0 to 13 and adds the row id and batch id, for
@@ -1233,7 +1233,7 @@ Public Class frmImport18
                 lvi.SubItems.Add(dr("TYPE_DESC"))
                 lvi.SubItems.Add(dr("DATE_SEND"))
 
-                If CInt(lvi.Index Mod 2) = 0 Then
+                If lvi.Index Mod 2 = 0 Then
                     lvi.BackColor = Color.MintCream
                 End If
             Next

@@ -474,8 +474,8 @@ Public Class frmImport18zip
                     Dim S2_20 As String = strArr5(18)
                     Dim S2_21 As String = strArr5(19)
                     'MODIFY 10.01to11
-                    If S2_19.ToString.Trim <> "" Then
-                        tmpDataClinic = Mid(strArr5(17).ToString, 1, 3)
+                    If S2_19.Trim <> "" Then
+                        tmpDataClinic = Mid(strArr5(17), 1, 3)
                     Else
                         tmpDataClinic = ""
                     End If
@@ -545,7 +545,7 @@ Public Class frmImport18zip
                     Dim D3_6 As String = strArr7(4)
                     Dim D3_7 As String = strArr7(5)
                     Dim D3_8 As String = strArr7(6)
-                    Dim D3_9 As String = strArr7(7).ToString.Replace(vbCr, "")
+                    Dim D3_9 As String = strArr7(7).Replace(vbCr, "")
                     tmpError = D3_2 & "," & D3_3 & "," & D3_4 & "," & D3_5 & "," & D3_6 & "..."
                     DTtxt3.LoadDataRow(New String() {D3_1, D3_2, D3_3, D3_4, D3_5, D3_6, D3_7, D3_8, D3_9, tmpROWID}, _
                                 LoadOption.Upsert)
@@ -602,7 +602,7 @@ Public Class frmImport18zip
                     Dim X4_7 As String = strArr9(5)
                     Dim X4_8 As String = strArr9(6)
 
-                    Dim X4_9 As String = strArr9(7).ToString.Replace(vbCr, "")
+                    Dim X4_9 As String = strArr9(7).Replace(vbCr, "")
                     tmpError = X4_2 & "," & X4_3 & "," & X4_4 & "," & X4_5 & "," & X4_6 & "..."
                     DTtxt4.LoadDataRow(New String() {X4_1, X4_2, X4_3, X4_4, X4_5, X4_6, X4_7, X4_8, X4_9, tmpROWID}, _
                                 LoadOption.Upsert)
@@ -662,7 +662,7 @@ Public Class frmImport18zip
                     Dim R1_14 As String = strArr11(12)
 
                     tmpError = R1_2 & "," & R1_3 & "," & R1_4 & "," & R1_5 & "," & R1_6 & "..."
-                    Dim R1_15 As String = strArr11(13).ToString.Replace(vbCr, "")
+                    Dim R1_15 As String = strArr11(13).Replace(vbCr, "")
                     DTtxt5.LoadDataRow(New String() {R1_1, R1_2, R1_3, R1_4, R1_5, R1_6, R1_7, R1_8, R1_9, R1_10, R1_11, R1_12, R1_13, R1_14, R1_15, tmpROWID}, _
                                 LoadOption.Upsert)
                     ToolStripProgressBar1.PerformStep()

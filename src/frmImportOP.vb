@@ -153,7 +153,7 @@ Public Class frmImportOP
             Next
 
             ' The folder name relative to the Import folder, used for the name match below.
-            test.Text = tmpSubDir.ToString.Replace(Application.StartupPath & "\Import" & Path.DirectorySeparatorChar, "")
+            test.Text = tmpSubDir.Replace(Application.StartupPath & "\Import" & Path.DirectorySeparatorChar, "")
 
             ' The package must unpack into a folder named after the first 24 characters of the zip
             ' name. Any other name stops the import here, before anything is written to the
@@ -190,7 +190,7 @@ Public Class frmImportOP
     ''' skipped silently. tmpSubDir ends as the last subfolder pushed, which is what the caller
     ''' relies on.
     ''' </summary>
-    Private Function GetFilesRecursive(ByVal initial As String) As List(Of [String])
+    Private Function GetFilesRecursive(ByVal initial As String) As List(Of String)
         Dim result As New List(Of String)
         Dim stack As New Stack(Of String)
         stack.Push(initial)
@@ -300,7 +300,7 @@ Public Class frmImportOP
 
                     Dim strsFields1() As String = strs1(i).Replace(vbCr, "").Split("|")
 
-                    Dim tmpos As String = CStr(i + tmpDataRowID).ToString
+                    Dim tmpos As String = CStr(i + tmpDataRowID)
                     Dim tmpPCUCODE As String = strsFields1(0)
                     Dim tmpPID As String = strsFields1(1)
                     Dim tmpPrefix11 As String = strsFields1(2)
@@ -409,7 +409,7 @@ Public Class frmImportOP
                 If (strs2(i).IndexOf("|")) <> -1 Then
                     Dim strsFields2() As String = strs2(i).Replace(vbCr, "").Split("|")
 
-                    Dim tmpos As String = CStr(i + tmpDataRowID).ToString
+                    Dim tmpos As String = CStr(i + tmpDataRowID)
                     Dim tmpPCUCODE As String = strsFields2(0)
                     Dim tmpPID As String = strsFields2(1)
                     Dim tmpDateserv As String = strsFields2(2)
@@ -430,10 +430,10 @@ Public Class frmImportOP
                     Dim tmpPRICE As String = strsFields2(17)
                     Dim tmpPAY As String = strsFields2(18)
                     Dim tmpSERVICE_TYPE As String = strsFields2(19)
-                    If tmpPRICE.ToString.Trim <> "" Then
+                    If tmpPRICE.Trim <> "" Then
                         ' ClinicShort takes the first three characters of field 17 (all of a
                         ' shorter value) and is empty when that field is blank.
-                        tmpDataClinic = Mid(strsFields2(17).ToString, 1, 3)
+                        tmpDataClinic = Mid(strsFields2(17), 1, 3)
                     Else
                         tmpDataClinic = ""
                     End If
@@ -505,7 +505,7 @@ Public Class frmImportOP
 
                     Dim strsFields3() As String = strs3(i).Split("|")
 
-                    Dim tmpos As String = CStr(i + tmpDataRowID).ToString
+                    Dim tmpos As String = CStr(i + tmpDataRowID)
 
                     Dim tmpPCUCODE As String = strsFields3(0)
                     Dim tmpPID As String = strsFields3(1)
@@ -516,7 +516,7 @@ Public Class frmImportOP
                     Dim tmpDIAG As String = strsFields3(6)
                     ' DIAGTYPE is the last field, so the trailing CR from CRLF lines is removed
                     ' before the value is compared against '1' to '5'.
-                    Dim tmpDIAGTYPE As String = strsFields3(7).ToString.Replace(vbCr, "")
+                    Dim tmpDIAGTYPE As String = strsFields3(7).Replace(vbCr, "")
                     Dim tmpROWidUpdate = tmpROWid
 
                     tmpError = tmpPCUCODE & "," & tmpPID & "," & tmpDateserv & "," & tmpTime_serv & "," & tmpSEQ & "..."
@@ -581,7 +581,7 @@ Public Class frmImportOP
 
                         Dim strsFields4() As String = strs4(i).Split("|")
 
-                        Dim tmpos As String = CStr(i + tmpDataRowID).ToString
+                        Dim tmpos As String = CStr(i + tmpDataRowID)
                         Dim tmpPCUCODE As String = strsFields4(0)
                         Dim tmpPID As String = strsFields4(1)
                         Dim tmpDateserv As String = strsFields4(2)
@@ -589,7 +589,7 @@ Public Class frmImportOP
                         Dim tmpSEQ As String = strsFields4(4)
                         Dim tmpCLINIC As String = strsFields4(5)
                         Dim tmpPROCED As String = strsFields4(6)
-                        Dim tmpOPER_ID As String = strsFields4(7).ToString.Replace(vbCr, "")
+                        Dim tmpOPER_ID As String = strsFields4(7).Replace(vbCr, "")
                         Dim tmpROWidUpdate = tmpROWid
 
                         tmpError = tmpPCUCODE & "," & tmpPID & "," & tmpDateserv & "," & tmpTime_serv & "," & tmpSEQ & "..."
@@ -648,7 +648,7 @@ Public Class frmImportOP
 
                         Dim strsFields5() As String = strs5(i).Split("|")
 
-                        Dim tmpos As String = CStr(i + tmpDataRowID).ToString
+                        Dim tmpos As String = CStr(i + tmpDataRowID)
                         Dim tmpPCUCODE As String = strsFields5(0)
                         Dim tmpPID As String = strsFields5(1)
                         Dim tmpDateserv As String = strsFields5(2)
@@ -663,7 +663,7 @@ Public Class frmImportOP
                         Dim tmpDRUGCOST As String = strsFields5(11)
                         Dim tmpPROVIDER As String = strsFields5(12)
                         ' The last DRUG field loses its trailing CR before it is stored.
-                        Dim tmpM_DRUG_ID As String = strsFields5(13).ToString.Replace(vbCr, "")
+                        Dim tmpM_DRUG_ID As String = strsFields5(13).Replace(vbCr, "")
 
                         tmpError = tmpPCUCODE & "," & tmpPID & "," & tmpDateserv & "," & tmpTime_serv & "," & tmpSEQ & "..."
                         Dim tmpROWidUpdate = tmpROWid

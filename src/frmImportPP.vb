@@ -132,7 +132,7 @@ Public Class frmImportPP
 
                     ' The hidden test box holds the extracted folder's name relative to the Import
                     ' folder, for comparison with the package name.
-                    test.Text = tmpSubDir.ToString.Replace(Application.StartupPath & "\Import" & Path.DirectorySeparatorChar, "")
+                    test.Text = tmpSubDir.Replace(Application.StartupPath & "\Import" & Path.DirectorySeparatorChar, "")
 
                     ' The first 24 characters of the package name must equal the extracted folder
                     ' name. With the 28-character length rule, that leaves 4 characters for an
@@ -282,7 +282,7 @@ Public Class frmImportPP
                     ' including lines that were skipped. Example: if AMOUNT returns 100, the first
                     ' line gets 101 and the fourth line gets 104. A skipped second line leaves 102
                     ' unused.
-                    Dim PERSONROWNO As String = CStr(i + tmpDataRowID).ToString
+                    Dim PERSONROWNO As String = CStr(i + tmpDataRowID)
                     Dim PCUCODE As String = fields(0)
                     Dim CID As String = fields(1)
                     Dim PID As String = fields(2)
@@ -394,7 +394,7 @@ Public Class frmImportPP
                     If Data6(i).IndexOf("|") = -1 Then
                     Else
                         Dim fields As String() = Data6(i).Replace(vbCr, "").Split("|")
-                        Dim EPIROWNO As String = CStr(i + tmpDataRowID).ToString
+                        Dim EPIROWNO As String = CStr(i + tmpDataRowID)
                         Dim PCUCODE As String = fields(0)
                         Dim PID As String = fields(1)
                         Dim SEQ As String = fields(2)
@@ -462,7 +462,7 @@ Public Class frmImportPP
                     If Data7(i).IndexOf("|") = -1 Then
                     Else
                         Dim fields As String() = Data7(i).Replace(vbCr, "").Split("|")
-                        Dim ANCROWNO As String = CStr(i + tmpDataRowID).ToString
+                        Dim ANCROWNO As String = CStr(i + tmpDataRowID)
                         Dim PCUCODE As String = fields(0)
                         Dim PID As String = fields(1)
                         Dim SEQ As String = fields(2)
@@ -533,7 +533,7 @@ Public Class frmImportPP
                     If Data8(i).IndexOf("|") = -1 Then
                     Else
                         Dim fields As String() = Data8(i).Replace(vbCr, "").Split("|")
-                        Dim FPROWNO As String = CStr(i + tmpDataRowID).ToString
+                        Dim FPROWNO As String = CStr(i + tmpDataRowID)
                         Dim PCUCODE As String = fields(0)
                         Dim PID As String = fields(1)
                         Dim SEQ As String = fields(2)
@@ -603,7 +603,7 @@ Public Class frmImportPP
                     If Data10(i).IndexOf("|") = -1 Then
                     Else
                         Dim fields As String() = Data10(i).Replace(vbCr, "").Split("|")
-                        Dim MCHROWNO As String = CStr(i + tmpDataRowID).ToString
+                        Dim MCHROWNO As String = CStr(i + tmpDataRowID)
                         Dim PCUCODE As String = fields(0)
                         Dim PID As String = fields(1)
                         Dim SEQ As String = fields(2)
@@ -715,7 +715,7 @@ Public Class frmImportPP
                     If Data9(i).IndexOf("|") = -1 Then
                     Else
                         Dim fields As String() = Data9(i).Replace(vbCr, "").Split("|")
-                        Dim PPROWNO As String = CStr(i + tmpDataRowID).ToString
+                        Dim PPROWNO As String = CStr(i + tmpDataRowID)
                         Dim PCUCODE As String = fields(0)
                         Dim PID As String = fields(1)
                         Dim SEQ As String = fields(2)
