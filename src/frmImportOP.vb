@@ -335,8 +335,6 @@ Public Class frmImportOP
                     Dim tmpDeathDate As String = strsFields1(31)
                     Dim tmpDual_Card_ID As String = strsFields1(32)
 
-                    Dim tmpROWidUpdate = tmpROWid
-
                     ' tmpError is set before the row is loaded so that a failure on this line
                     ' shows its leading fields in the error message.
                     tmpError = tmpPCUCODE & "," & tmpPID & "," & tmpPrefix11 & "," & tmpFirstname11 & "," & tmpLastname11 & "..."
@@ -349,7 +347,7 @@ Public Class frmImportOP
                     tmpTumbon11, tmpAmpur11, tmpChangewt11, tmpCID, tmpPrefix, tmpFirstname, tmpLastname, _
                     tmpHouseid, tmpVillageid, tmpTumbon, tmpAmpur, tmpChangewt, _
                     tmpDead, tmpMove, tmpNewid, tmpBirth, tmpSex, tmpMstatus, tmpOccupa, _
-                    tmpNation, tmpPerson_ID, tmpE_Mail, tmpTypearea, tmpCard_ID, tmpDeathDate, tmpDual_Card_ID, tmpROWidUpdate _
+                    tmpNation, tmpPerson_ID, tmpE_Mail, tmpTypearea, tmpCard_ID, tmpDeathDate, tmpDual_Card_ID, tmpROWid _
                     }, LoadOption.Upsert)
 
                     Me.ToolStripProgressBar1.PerformStep()
@@ -439,7 +437,6 @@ Public Class frmImportOP
                     End If
 
                     Dim tmpClinicShort As String = tmpDataClinic
-                    Dim tmpROWidUpdate = tmpROWid
 
                     tmpError = tmpPCUCODE & "," & tmpPID & "," & tmpDateserv & "," & tmpTime_serv & "," & tmpSEQ & "..."
 
@@ -448,7 +445,7 @@ Public Class frmImportOP
                     DTtxt2.LoadDataRow(New String() _
                     {tmpos, tmpPCUCODE, tmpPID, tmpDateserv, tmpTime_serv, tmpSEQ, tmpCLINIC, tmpDIAG, _
                     tmpCAUSEOUT, tmpITEMSRC, tmpPROVIDER, tmpM_SERVICE_ID, tmpREFERIN, tmpREFERINHOS, tmpCAUSEIN, _
-                    tmpREFEROUT, tmpREFOUHOS, tmpCAUSEOUT1, tmpPRICE, tmpPAY, tmpSERVICE_TYPE, tmpClinicShort, tmpROWidUpdate _
+                    tmpREFEROUT, tmpREFOUHOS, tmpCAUSEOUT1, tmpPRICE, tmpPAY, tmpSERVICE_TYPE, tmpClinicShort, tmpROWid _
                      }, LoadOption.Upsert)
 
                     Me.ToolStripProgressBar1.PerformStep()
@@ -517,12 +514,11 @@ Public Class frmImportOP
                     ' DIAGTYPE is the last field, so the trailing CR from CRLF lines is removed
                     ' before the value is compared against '1' to '5'.
                     Dim tmpDIAGTYPE As String = strsFields3(7).Replace(vbCr, "")
-                    Dim tmpROWidUpdate = tmpROWid
 
                     tmpError = tmpPCUCODE & "," & tmpPID & "," & tmpDateserv & "," & tmpTime_serv & "," & tmpSEQ & "..."
                     DTtxt3.LoadDataRow(New String() _
                     {tmpos, tmpPCUCODE, tmpPID, tmpDateserv, tmpTime_serv, tmpSEQ, tmpCLINIC, tmpDIAG, _
-                    tmpDIAGTYPE, tmpROWidUpdate _
+                    tmpDIAGTYPE, tmpROWid _
                      }, LoadOption.Upsert)
 
                     Me.ToolStripProgressBar1.PerformStep()
@@ -590,12 +586,11 @@ Public Class frmImportOP
                         Dim tmpCLINIC As String = strsFields4(5)
                         Dim tmpPROCED As String = strsFields4(6)
                         Dim tmpOPER_ID As String = strsFields4(7).Replace(vbCr, "")
-                        Dim tmpROWidUpdate = tmpROWid
 
                         tmpError = tmpPCUCODE & "," & tmpPID & "," & tmpDateserv & "," & tmpTime_serv & "," & tmpSEQ & "..."
                         DTtxt4.LoadDataRow(New String() _
                         {tmpos, tmpPCUCODE, tmpPID, tmpDateserv, tmpTime_serv, tmpSEQ, tmpCLINIC, tmpPROCED, _
-                         tmpOPER_ID, tmpROWidUpdate _
+                         tmpOPER_ID, tmpROWid _
                          }, LoadOption.Upsert)
 
                         Me.ToolStripProgressBar1.PerformStep()
@@ -666,11 +661,10 @@ Public Class frmImportOP
                         Dim tmpM_DRUG_ID As String = strsFields5(13).Replace(vbCr, "")
 
                         tmpError = tmpPCUCODE & "," & tmpPID & "," & tmpDateserv & "," & tmpTime_serv & "," & tmpSEQ & "..."
-                        Dim tmpROWidUpdate = tmpROWid
 
                         DTtxt5.LoadDataRow(New String() _
                         {tmpos, tmpPCUCODE, tmpPID, tmpDateserv, tmpTime_serv, tmpSEQ, tmpCLINIC, tmpDIDSTD, _
-                         tmpDrugAmount, tmpUNIT, tmpUNIT_PACK, tmpDRUGPRIC, tmpDRUGCOST, tmpPROVIDER, tmpM_DRUG_ID, tmpROWidUpdate _
+                         tmpDrugAmount, tmpUNIT, tmpUNIT_PACK, tmpDRUGPRIC, tmpDRUGCOST, tmpPROVIDER, tmpM_DRUG_ID, tmpROWid _
                           }, LoadOption.Upsert)
 
                         Me.ToolStripProgressBar1.PerformStep()

@@ -316,7 +316,6 @@ Public Class frmImportPP
                     Dim COUPLE As String = fields(30)
                     Dim Vstatus As String = fields(31)
                     Dim TYPEAREA As String = fields(32)
-                    Dim Rowid1 As String = tmpROWid
 
                     ' tmpError holds the first fields of the current line for error reporting. It
                     ' is set before LoadDataRow, so it names the row being loaded when that call
@@ -331,7 +330,7 @@ Public Class frmImportPP
                     NAMEPAT_ENG, SURNAME, SURNAME_ENG, HOUSE_ID, HOUSE_SOI, HOUSE_MOO, _
                     HOUSE, VILLAGE, TAMBON, AMPUR, CHANGWAT, ABOCODE, NAT, SEX, BIRTH, MSTATUS, _
                     OCCUPA, OCCUPA_OLD, RACE, RELIGION, EDUCATION, FSTATUS, _
-                    FAMILY_DESC, MOTHER, FATHER, COUPLE, Vstatus, TYPEAREA, Rowid1}, LoadOption.Upsert)
+                    FAMILY_DESC, MOTHER, FATHER, COUPLE, Vstatus, TYPEAREA, tmpROWid}, LoadOption.Upsert)
 
                     ToolStripProgressBar1.PerformStep()
                 End If
@@ -402,12 +401,11 @@ Public Class frmImportPP
                         Dim VCCTYPE As String = fields(4)
                         Dim VCCPLACE As String = fields(5)
                         Dim DATA_SOURCE As String = fields(6)
-                        Dim Rowid6 As String = tmpROWid
 
                         tmpError = PCUCODE & "," & PID & "," & SEQ & "," & DATE_SERV & "," & VCCTYPE & "..."
 
                         DTtxt6.LoadDataRow(New String() {EPIROWNO, PCUCODE, PID, SEQ, DATE_SERV, VCCTYPE, _
-                        VCCPLACE, DATA_SOURCE, Rowid6}, _
+                        VCCPLACE, DATA_SOURCE, tmpROWid}, _
                         LoadOption.Upsert)
 
                         ToolStripProgressBar1.PerformStep()
@@ -473,12 +471,11 @@ Public Class frmImportPP
                         Dim NOTE As String = fields(7)
                         Dim CLINIC As String = fields(8)
                         Dim DATA_SOURCE As String = fields(9)
-                        Dim Rowid7 As String = tmpROWid
 
                         tmpError = PCUCODE & "," & PID & "," & SEQ & "," & DATE_SERV & "," & APLACE & "..."
 
                         DTtxt7.LoadDataRow(New String() {ANCROWNO, PCUCODE, PID, SEQ, DATE_SERV, _
-                        APLACE, GA, ANCRES, NOTE, CLINIC, DATA_SOURCE, Rowid7}, _
+                        APLACE, GA, ANCRES, NOTE, CLINIC, DATA_SOURCE, tmpROWid}, _
                         LoadOption.Upsert)
 
                         ToolStripProgressBar1.PerformStep()
@@ -543,12 +540,11 @@ Public Class frmImportPP
                         Dim NOTE As String = fields(6)
                         Dim CLINIC As String = fields(7)
                         Dim DATA_SOURCE As String = fields(8)
-                        Dim Rowid8 As String = tmpROWid
 
                         tmpError = PCUCODE & "," & PID & "," & SEQ & "," & DATE_SERV & "," & FPTYPE & "..."
 
                         DTtxt8.LoadDataRow(New String() {FPROWNO, PCUCODE, PID, SEQ, DATE_SERV, FPTYPE, _
-                        FPPLACE, NOTE, CLINIC, DATA_SOURCE, Rowid8}, _
+                        FPPLACE, NOTE, CLINIC, DATA_SOURCE, tmpROWid}, _
                         LoadOption.Upsert)
 
                         ToolStripProgressBar1.PerformStep()
@@ -632,7 +628,6 @@ Public Class frmImportPP
                         Dim PPRES_SEC As String = fields(25)
                         Dim PPRES_REF_NO As String = fields(26)
                         Dim PPSERV_DATE As String = fields(27)
-                        Dim Rowid10 As String = tmpROWid
 
                         tmpError = PCUCODE & "," & PID & "," & SEQ & "," & DATE_SERV & "," & HN & "..."
 
@@ -641,7 +636,7 @@ Public Class frmImportPP
                         DTtxt10.LoadDataRow(New String() {MCHROWNO, PCUCODE, PID, SEQ, DATE_SERV, HN, _
                         PAYMENT, BDATE, BPLACE, BTYPE, BDOCTOR, PPCARE1, PPCARE2, PPCARE3, _
                         PPRES, PPFEED, PPDISEASE, BLEVEL, PPGA, BW, BTIME, BHEIGHT, HEADC, WEIGHTPP, _
-                        MAMATYPE, MJOB, PPRES_SEC, PPRES_REF_NO, PPSERV_DATE, Rowid10}, _
+                        MAMATYPE, MJOB, PPRES_SEC, PPRES_REF_NO, PPSERV_DATE, tmpROWid}, _
                         LoadOption.Upsert)
 
                         ToolStripProgressBar1.PerformStep()
@@ -733,7 +728,6 @@ Public Class frmImportPP
                         Dim BCRES As String = fields(14)
                         Dim NOTE As String = fields(15)
                         Dim CLINIC As String = fields(16)
-                        Dim Rowid9 As String = tmpROWid
 
                         tmpError = PCUCODE & "," & PID & "," & SEQ & "," & DATE_SERV & "," & BPLACE & "..."
 
@@ -741,7 +735,7 @@ Public Class frmImportPP
                         ' tmpROWid, in M_PP column order.
                         DTtxt9.LoadDataRow(New String() {PPROWNO, PCUCODE, PID, SEQ, DATE_SERV, BPLACE, _
                         BTYPE, BDOCTOR, BCARE1, BCARE2, BCARE3, BWEIGHT, BLEVEL, GRAVIDA, _
-                        GA, BCRES, NOTE, CLINIC, Rowid9}, _
+                        GA, BCRES, NOTE, CLINIC, tmpROWid}, _
                         LoadOption.Upsert)
 
                         ToolStripProgressBar1.PerformStep()
