@@ -31,7 +31,7 @@ Partial Class frmImportOP
         Me.StatusStrip1 = New System.Windows.Forms.StatusStrip
         Me.sbr1 = New System.Windows.Forms.ToolStripStatusLabel
         Me.ToolStripProgressBar1 = New System.Windows.Forms.ToolStripProgressBar
-        Me.test = New System.Windows.Forms.TextBox
+        Me.txtFolderName = New System.Windows.Forms.TextBox
         Me.GroupBox1.SuspendLayout()
         Me.GroupBox2.SuspendLayout()
         Me.StatusStrip1.SuspendLayout()
@@ -151,20 +151,20 @@ Partial Class frmImportOP
         Me.ToolStripProgressBar1.Name = "ToolStripProgressBar1"
         Me.ToolStripProgressBar1.Size = New System.Drawing.Size(233, 17)
         '
-        'test
+        'txtFolderName
         '
-        Me.test.Location = New System.Drawing.Point(14, 288)
-        Me.test.Name = "test"
-        Me.test.Size = New System.Drawing.Size(270, 22)
-        Me.test.TabIndex = 330
-        Me.test.Visible = False
+        Me.txtFolderName.Location = New System.Drawing.Point(14, 288)
+        Me.txtFolderName.Name = "txtFolderName"
+        Me.txtFolderName.Size = New System.Drawing.Size(270, 22)
+        Me.txtFolderName.TabIndex = 330
+        Me.txtFolderName.Visible = False
         '
         'frmImportOP
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(7.0!, 14.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(579, 355)
-        Me.Controls.Add(Me.test)
+        Me.Controls.Add(Me.txtFolderName)
         Me.Controls.Add(Me.StatusStrip1)
         Me.Controls.Add(Me.Button2)
         Me.Controls.Add(Me.Button3)
@@ -197,5 +197,5 @@ Partial Class frmImportOP
     Friend WithEvents StatusStrip1 As System.Windows.Forms.StatusStrip
     Friend WithEvents sbr1 As System.Windows.Forms.ToolStripStatusLabel
     Friend WithEvents ToolStripProgressBar1 As System.Windows.Forms.ToolStripProgressBar
-    Friend WithEvents test As System.Windows.Forms.TextBox
+    Friend WithEvents txtFolderName As System.Windows.Forms.TextBox
 End Class

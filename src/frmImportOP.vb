@@ -153,12 +153,12 @@ Public Class frmImportOP
             Next
 
             ' The folder name relative to the Import folder, used for the name match below.
-            test.Text = tmpSubDir.Replace(Application.StartupPath & "\Import" & Path.DirectorySeparatorChar, "")
+            txtFolderName.Text = tmpSubDir.Replace(Application.StartupPath & "\Import" & Path.DirectorySeparatorChar, "")
 
             ' The package must unpack into a folder named after the first 24 characters of the zip
             ' name. Any other name stops the import here, before anything is written to the
             ' database.
-            If txtFilename.Text.Substring(0, 24) <> test.Text Then 'เนื่องจากชื่อไฟล์ที่ตอนอัพต้องเป็นชื่อเดียวกับ foldername
+            If txtFilename.Text.Substring(0, 24) <> txtFolderName.Text Then 'เนื่องจากชื่อไฟล์ที่ตอนอัพต้องเป็นชื่อเดียวกับ foldername
                 MessageBox.Show("รูปแบบไฟล์ไม่ถูกต้อง  กรุณาตรวจสอบไฟล์ที่นำเข้า!!!", "คำเตือน3", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
                 Exit Sub
             End If

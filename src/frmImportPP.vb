@@ -130,15 +130,15 @@ Public Class frmImportPP
                         fileListUC(i) = Path.GetFileNameWithoutExtension(chkFileList(i)).ToUpper
                     Next
 
-                    ' The hidden test box holds the extracted folder's name relative to the Import
+                    ' The hidden txtFolderName holds the extracted folder's name relative to the Import
                     ' folder, for comparison with the package name.
-                    test.Text = tmpSubDir.Replace(Application.StartupPath & "\Import" & Path.DirectorySeparatorChar, "")
+                    txtFolderName.Text = tmpSubDir.Replace(Application.StartupPath & "\Import" & Path.DirectorySeparatorChar, "")
 
                     ' The first 24 characters of the package name must equal the extracted folder
                     ' name. With the 28-character length rule, that leaves 4 characters for an
                     ' extension such as ".zip". The length check also keeps Substring(0, 24) in
                     ' range.
-                    If txtFilename.Text.Substring(0, 24) <> test.Text Then
+                    If txtFilename.Text.Substring(0, 24) <> txtFolderName.Text Then
                         MessageBox.Show("รูปแบบไฟล์ไม่ถูกต้อง  กรุณาตรวจสอบไฟล์ที่นำเข้า!!!", "คำเตือน", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         Exit Sub
                     End If
