@@ -300,7 +300,7 @@ Public Class frmImportOP
 
                     Dim strsFields1() As String = strs1(i).Replace(vbCr, "").Split("|")
 
-                    Dim tmpos As String = CStr(i + tmpDataRowID)
+                    Dim tmpRowNo As String = CStr(i + tmpDataRowID)
                     Dim tmpPCUCODE As String = strsFields1(0)
                     Dim tmpPID As String = strsFields1(1)
                     Dim tmpPrefix11 As String = strsFields1(2)
@@ -343,7 +343,7 @@ Public Class frmImportOP
                     ' ImportDataTable_M_18: the row id comes first and the batch id last. Upsert
                     ' leaves new rows in the Added state, so AdapterUpdate inserts them.
                     DTtxt1.LoadDataRow(New String() _
-                    {tmpos, tmpPCUCODE, tmpPID, tmpPrefix11, tmpFirstname11, tmpLastname11, tmpHouseid11, tmpVillageid11, _
+                    {tmpRowNo, tmpPCUCODE, tmpPID, tmpPrefix11, tmpFirstname11, tmpLastname11, tmpHouseid11, tmpVillageid11, _
                     tmpTumbon11, tmpAmpur11, tmpChangewt11, tmpCID, tmpPrefix, tmpFirstname, tmpLastname, _
                     tmpHouseid, tmpVillageid, tmpTumbon, tmpAmpur, tmpChangewt, _
                     tmpDead, tmpMove, tmpNewid, tmpBirth, tmpSex, tmpMstatus, tmpOccupa, _
@@ -407,7 +407,7 @@ Public Class frmImportOP
                 If (strs2(i).IndexOf("|")) <> -1 Then
                     Dim strsFields2() As String = strs2(i).Replace(vbCr, "").Split("|")
 
-                    Dim tmpos As String = CStr(i + tmpDataRowID)
+                    Dim tmpRowNo As String = CStr(i + tmpDataRowID)
                     Dim tmpPCUCODE As String = strsFields2(0)
                     Dim tmpPID As String = strsFields2(1)
                     Dim tmpDateserv As String = strsFields2(2)
@@ -443,7 +443,7 @@ Public Class frmImportOP
                     ' ClinicShort and the batch id are the last two columns. The order must match
                     ' the M_SERVICE table layout.
                     DTtxt2.LoadDataRow(New String() _
-                    {tmpos, tmpPCUCODE, tmpPID, tmpDateserv, tmpTime_serv, tmpSEQ, tmpCLINIC, tmpDIAG, _
+                    {tmpRowNo, tmpPCUCODE, tmpPID, tmpDateserv, tmpTime_serv, tmpSEQ, tmpCLINIC, tmpDIAG, _
                     tmpCAUSEOUT, tmpITEMSRC, tmpPROVIDER, tmpM_SERVICE_ID, tmpREFERIN, tmpREFERINHOS, tmpCAUSEIN, _
                     tmpREFEROUT, tmpREFOUHOS, tmpCAUSEOUT1, tmpPRICE, tmpPAY, tmpSERVICE_TYPE, tmpClinicShort, tmpROWid _
                      }, LoadOption.Upsert)
@@ -502,7 +502,7 @@ Public Class frmImportOP
 
                     Dim strsFields3() As String = strs3(i).Split("|")
 
-                    Dim tmpos As String = CStr(i + tmpDataRowID)
+                    Dim tmpRowNo As String = CStr(i + tmpDataRowID)
 
                     Dim tmpPCUCODE As String = strsFields3(0)
                     Dim tmpPID As String = strsFields3(1)
@@ -517,7 +517,7 @@ Public Class frmImportOP
 
                     tmpError = tmpPCUCODE & "," & tmpPID & "," & tmpDateserv & "," & tmpTime_serv & "," & tmpSEQ & "..."
                     DTtxt3.LoadDataRow(New String() _
-                    {tmpos, tmpPCUCODE, tmpPID, tmpDateserv, tmpTime_serv, tmpSEQ, tmpCLINIC, tmpDIAG, _
+                    {tmpRowNo, tmpPCUCODE, tmpPID, tmpDateserv, tmpTime_serv, tmpSEQ, tmpCLINIC, tmpDIAG, _
                     tmpDIAGTYPE, tmpROWid _
                      }, LoadOption.Upsert)
 
@@ -577,7 +577,7 @@ Public Class frmImportOP
 
                         Dim strsFields4() As String = strs4(i).Split("|")
 
-                        Dim tmpos As String = CStr(i + tmpDataRowID)
+                        Dim tmpRowNo As String = CStr(i + tmpDataRowID)
                         Dim tmpPCUCODE As String = strsFields4(0)
                         Dim tmpPID As String = strsFields4(1)
                         Dim tmpDateserv As String = strsFields4(2)
@@ -589,7 +589,7 @@ Public Class frmImportOP
 
                         tmpError = tmpPCUCODE & "," & tmpPID & "," & tmpDateserv & "," & tmpTime_serv & "," & tmpSEQ & "..."
                         DTtxt4.LoadDataRow(New String() _
-                        {tmpos, tmpPCUCODE, tmpPID, tmpDateserv, tmpTime_serv, tmpSEQ, tmpCLINIC, tmpPROCED, _
+                        {tmpRowNo, tmpPCUCODE, tmpPID, tmpDateserv, tmpTime_serv, tmpSEQ, tmpCLINIC, tmpPROCED, _
                          tmpOPER_ID, tmpROWid _
                          }, LoadOption.Upsert)
 
@@ -643,7 +643,7 @@ Public Class frmImportOP
 
                         Dim strsFields5() As String = strs5(i).Split("|")
 
-                        Dim tmpos As String = CStr(i + tmpDataRowID)
+                        Dim tmpRowNo As String = CStr(i + tmpDataRowID)
                         Dim tmpPCUCODE As String = strsFields5(0)
                         Dim tmpPID As String = strsFields5(1)
                         Dim tmpDateserv As String = strsFields5(2)
@@ -663,7 +663,7 @@ Public Class frmImportOP
                         tmpError = tmpPCUCODE & "," & tmpPID & "," & tmpDateserv & "," & tmpTime_serv & "," & tmpSEQ & "..."
 
                         DTtxt5.LoadDataRow(New String() _
-                        {tmpos, tmpPCUCODE, tmpPID, tmpDateserv, tmpTime_serv, tmpSEQ, tmpCLINIC, tmpDIDSTD, _
+                        {tmpRowNo, tmpPCUCODE, tmpPID, tmpDateserv, tmpTime_serv, tmpSEQ, tmpCLINIC, tmpDIDSTD, _
                          tmpDrugAmount, tmpUNIT, tmpUNIT_PACK, tmpDRUGPRIC, tmpDRUGCOST, tmpPROVIDER, tmpM_DRUG_ID, tmpROWid _
                           }, LoadOption.Upsert)
 
