@@ -9,7 +9,7 @@ Imports ExpTreeLib
 Public Class frmImport18
     Private testTime As DateTime
     Private LastSelectedCSI As CShItem
-    Private Shared Event1 As New ManualResetEvent(True)
+    Private Shared IconLoadDone As New ManualResetEvent(True)
     Private tmpFilename As String
     Private tmpUploadID As String
     Private tmpSubDir As String
@@ -84,8 +84,8 @@ Public Class frmImport18
             ArrFiles = CSI.GetFiles()
         End If
         ' This blocks until the previous icon thread has handed its loop to the UI thread, before
-        ' lv1's items are cleared. Event1 starts signalled, so the first selection doesn't wait.
-        Event1.WaitOne()
+        ' lv1's items are cleared. IconLoadDone starts signalled, so the first selection doesn't wait.
+        IconLoadDone.WaitOne()
 
         ' Folders come first, then files, each group sorted.
         Dim intCount As Integer = ArrDirs.Count + ArrFiles.Count
@@ -175,15 +175,15 @@ Public Class frmImport18
         ThumbNailThread.SetApartmentState(ApartmentState.STA)
         ' The event is reset before Start, so the next selection waits on this thread. DoLoadLv
         ' sets it again when done.
-        Event1.Reset()
+        IconLoadDone.Reset()
         ThumbNailThread.Start()
     End Sub
     Private Sub DoLoadLv()
         If lv1.InvokeRequired Then
             ' lv1's items belong to the UI thread, so the loop below runs there. BeginInvoke
-            ' doesn't wait for it, as the UI thread may be waiting on Event1 in AfterNodeSelect.
+            ' doesn't wait for it, as the UI thread may be waiting on IconLoadDone in AfterNodeSelect.
             lv1.BeginInvoke(New MethodInvoker(AddressOf DoLoadLv))
-            Event1.Set()
+            IconLoadDone.Set()
             Exit Sub
         End If
         Dim lvi As ListViewItem
@@ -195,7 +195,7 @@ Public Class frmImport18
             End With
         Next
         ' This must be reached for the next AfterNodeSelect to get past WaitOne.
-        Event1.Set()
+        IconLoadDone.Set()
 
     End Sub
     ''' <summary>
