@@ -9,7 +9,7 @@ Imports ExpTreeLib
 Public Class frmImport18
     Private testTime As DateTime
     Private LastSelectedCSI As CShItem
-    Private Shared Event1 As New ManualResetEvent(True)
+    Private Shared IconLoadDone As New ManualResetEvent(True)
     Private tmpFilename As String
     Private tmpUploadID As String
     Private tmpSubDir As String
@@ -52,7 +52,7 @@ Public Class frmImport18
     ''' <summary>
     ''' The result list columns are added here. Button1 stays disabled until Import completes.
     ''' </summary>
-    Private Sub frmImportM_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmImport18_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Hidden until ImportText shows it.
         Me.ToolStripProgressBar1.Visible = False
         With lsvResult
@@ -84,8 +84,8 @@ Public Class frmImport18
             ArrFiles = CSI.GetFiles()
         End If
         ' This blocks until the previous icon thread has handed its loop to the UI thread, before
-        ' lv1's items are cleared. Event1 starts signalled, so the first selection doesn't wait.
-        Event1.WaitOne()
+        ' lv1's items are cleared. IconLoadDone starts signalled, so the first selection doesn't wait.
+        IconLoadDone.WaitOne()
 
         ' Folders come first, then files, each group sorted.
         Dim intCount As Integer = ArrDirs.Count + ArrFiles.Count
@@ -175,15 +175,15 @@ Public Class frmImport18
         ThumbNailThread.SetApartmentState(ApartmentState.STA)
         ' The event is reset before Start, so the next selection waits on this thread. DoLoadLv
         ' sets it again when done.
-        Event1.Reset()
+        IconLoadDone.Reset()
         ThumbNailThread.Start()
     End Sub
     Private Sub DoLoadLv()
         If lv1.InvokeRequired Then
             ' lv1's items belong to the UI thread, so the loop below runs there. BeginInvoke
-            ' doesn't wait for it, as the UI thread may be waiting on Event1 in AfterNodeSelect.
+            ' doesn't wait for it, as the UI thread may be waiting on IconLoadDone in AfterNodeSelect.
             lv1.BeginInvoke(New MethodInvoker(AddressOf DoLoadLv))
-            Event1.Set()
+            IconLoadDone.Set()
             Exit Sub
         End If
         Dim lvi As ListViewItem
@@ -195,7 +195,7 @@ Public Class frmImport18
             End With
         Next
         ' This must be reached for the next AfterNodeSelect to get past WaitOne.
-        Event1.Set()
+        IconLoadDone.Set()
 
     End Sub
     ''' <summary>
@@ -226,11 +226,11 @@ Public Class frmImport18
                 Dim allowedEffects As DragDropEffects
                 ' Right-button drags also allow Link.
                 If (e.Button = System.Windows.Forms.MouseButtons.Right) Then
-                    allowedEffects = allowedEffects.Copy Or allowedEffects.Move Or allowedEffects.Link
+                    allowedEffects = DragDropEffects.Copy Or DragDropEffects.Move Or DragDropEffects.Link
                 Else
-                    allowedEffects = allowedEffects.Copy Or allowedEffects.Move
+                    allowedEffects = DragDropEffects.Copy Or DragDropEffects.Move
                 End If
-                Dim dde As DragDropEffects = .DoDragDrop(dobj, allowedEffects)
+                .DoDragDrop(dobj, allowedEffects)
             End If
         End With
     End Sub
@@ -362,7 +362,6 @@ Public Class frmImport18
         StatusStrip1.Refresh()
 
         Dim strArrLine() As String
-        Dim strLine As String
         Dim ods As DataSet
 
         ' This must be copied before sbr1.Text is overwritten with the progress messages below.
@@ -493,7 +492,6 @@ Public Class frmImport18
                     ' This holds the first five fields of the line being parsed, joined by commas
                     ' and followed by "...". It is overwritten on every loaded line.
                     tmpError = str01 & "," & str02 & "," & str03 & "," & str04 & "," & str05 & "..."
-                    Dim tmpSPROVIDER As String = tmpRowID
                     ' After the row id, values go in file field order, with the batch id last: 35
                     ' values for 33 fields. The DataTable's columns must line up with this array.
                     ' LoadOption.Upsert adds a row in the Added state unless the table's key
@@ -501,7 +499,7 @@ Public Class frmImport18
                     DTtxt1.LoadDataRow(New Object() {strRowID, str01, str02, str03, str04, str05, str06, str07, str08, str09, str10 _
                     , str11, str12, str13, str14, str15, str16, str17, str18, str19, str20, str21 _
                     , str22, str23, str24, str25, str26, str27, str28, str29, str30, str31 _
-                    , str32, str33, tmpSPROVIDER}, LoadOption.Upsert)
+                    , str32, str33, tmpRowID}, LoadOption.Upsert)
                     Me.ToolStripProgressBar1.PerformStep()
                 End If
             Next
@@ -590,19 +588,17 @@ Public Class frmImport18
                     Dim str20 As String = strArrValue(18)
                     Dim str21 As String = strArrValue(19)
                     Dim strCLINIC As String
-                    If Not str19.ToString.Trim = "" Then
-                        strCLINIC = Mid(strArrValue(17).ToString, 1, 3)
+                    If Not str19.Trim = "" Then
+                        strCLINIC = Mid(strArrValue(17), 1, 3)
                     Else
                         strCLINIC = ""
                     End If
-                    Dim tmpSERVICE As String = strCLINIC
                     tmpError = str01 & "," & str02 & "," & str09 & "," & str11 & "," & str12 & "..."
-                    Dim tmpSPROVIDER As String = tmpRowID
-                    ' The array restores file order 0 to 19, then adds tmpSERVICE and the batch
+                    ' The array restores file order 0 to 19, then adds strCLINIC and the batch
                     ' id, for 23 values. Keep this order in step with the reads above when editing
                     ' either.
                     DTtxt2.LoadDataRow(New Object() {strSetRowID, str01, str02, str09, str11, str12, str13, str14, str15, str16, str17 _
-                    , str03, str04, str05, str06, str07, str08, str18, str19, str20, str21, tmpSERVICE, tmpSPROVIDER}, LoadOption.Upsert)
+                    , str03, str04, str05, str06, str07, str08, str18, str19, str20, str21, strCLINIC, tmpRowID}, LoadOption.Upsert)
                     Me.ToolStripProgressBar1.PerformStep()
                 End If
             Next
@@ -669,13 +665,12 @@ Public Class frmImport18
                     Dim str07 As String = strArrValue(6)
                     ' DIAG, PROCED and DRUG strip the carriage return from the last field they
                     ' read; the other files strip it from the line before it is split.
-                    Dim str08 As String = strArrValue(7).ToString.Replace(vbCr, "")
+                    Dim str08 As String = strArrValue(7).Replace(vbCr, "")
 
                     tmpError = str01 & "," & str02 & "," & str03 & "," & str04 & "," & str05 & "..."
-                    Dim tmpSPROVIDER As String = tmpRowID
                     ' 8 fields plus the row id and batch id make 10 values.
                     DTtxt3.LoadDataRow(New Object() {strRowID, str01, str02, str03, str04 _
-                    , str05, str06, str07, str08, tmpSPROVIDER}, LoadOption.Upsert)
+                    , str05, str06, str07, str08, tmpRowID}, LoadOption.Upsert)
 
                     Me.ToolStripProgressBar1.PerformStep()
                 End If
@@ -729,12 +724,11 @@ Public Class frmImport18
                     Dim str05 As String = strArrValue(4)
                     Dim str06 As String = strArrValue(5)
                     Dim str07 As String = strArrValue(6)
-                    Dim str08 As String = strArrValue(7).ToString.Replace(vbCr, "")
+                    Dim str08 As String = strArrValue(7).Replace(vbCr, "")
 
                     tmpError = str01 & "," & str02 & "," & str03 & "," & str04 & "," & str05 & "..."
-                    Dim tmpSPROVIDER As String = tmpRowID
                     DTtxt4.LoadDataRow(New Object() {strRowID, str01, str02, str03, str04 _
-                    , str05, str06, str07, str08, tmpSPROVIDER}, LoadOption.Upsert)
+                    , str05, str06, str07, str08, tmpRowID}, LoadOption.Upsert)
                     Me.ToolStripProgressBar1.PerformStep()
                 End If
             Next
@@ -796,14 +790,13 @@ Public Class frmImport18
                     Dim str07 As String = strArrValue(10)
                     Dim str08 As String = strArrValue(11)
                     Dim str09 As String = strArrValue(12)
-                    Dim str10 As String = strArrValue(13).ToString.Replace(vbCr, "")
+                    Dim str10 As String = strArrValue(13).Replace(vbCr, "")
 
                     tmpError = str01 & "," & str02 & "," & str11 & "," & str12 & "," & str13 & "..."
-                    Dim tmpSPROVIDER As String = tmpRowID
                     ' The array restores file order 0 to 13 and adds the row id and batch id, for
                     ' 16 values.
                     DTtxt5.LoadDataRow(New Object() {strRowID, str01, str02, str11, str12, str13, str14, str03, str04, str05 _
-                        , str06, str07, str08, str09, str10, tmpSPROVIDER}, LoadOption.Upsert)
+                        , str06, str07, str08, str09, str10, tmpRowID}, LoadOption.Upsert)
                     Me.ToolStripProgressBar1.PerformStep()
                 End If
             Next
@@ -865,9 +858,8 @@ Public Class frmImport18
                     Dim str07 As String = strArrValue(6)
 
                     tmpError = str01 & "," & str02 & "," & str03 & "," & str04 & "," & str05 & "..."
-                    Dim tmpSPROVIDER As String = tmpRowID
                     ' 7 fields plus the row id and batch id make 9 values.
-                    DTtxt6.LoadDataRow(New Object() {strRowID, str01, str02, str03, str04, str05, str06, str07, tmpSPROVIDER}, LoadOption.Upsert)
+                    DTtxt6.LoadDataRow(New Object() {strRowID, str01, str02, str03, str04, str05, str06, str07, tmpRowID}, LoadOption.Upsert)
                     Me.ToolStripProgressBar1.PerformStep()
                 End If
             Next
@@ -927,10 +919,9 @@ Public Class frmImport18
                     Dim str10 As String = strArrValue(9)
 
                     tmpError = str01 & "," & str02 & "," & str03 & "," & str04 & "," & str05 & "..."
-                    Dim tmpSPROVIDER As String = tmpRowID
                     ' 10 fields plus the row id and batch id make 12 values.
                     DTtxt7.LoadDataRow(New Object() {strRowID, str01, str02, str03, str04, str05, str06, str07, str08, str09 _
-                    , str10, tmpSPROVIDER}, LoadOption.Upsert)
+                    , str10, tmpRowID}, LoadOption.Upsert)
                     Me.ToolStripProgressBar1.PerformStep()
                 End If
             Next
@@ -988,10 +979,9 @@ Public Class frmImport18
                     Dim str08 As String = strArrValue(7)
                     Dim str09 As String = strArrValue(8)
                     tmpError = str01 & "," & str02 & "," & str03 & "," & str04 & "," & str05 & "..."
-                    Dim tmpSPROVIDER As String = tmpRowID
                     ' 9 fields plus the row id and batch id make 11 values.
                     DTtxt8.LoadDataRow(New Object() {strRowID, str01, str02, str03, str04, str05, str06, str07, str08, str09 _
-                    , tmpSPROVIDER}, LoadOption.Upsert)
+                    , tmpRowID}, LoadOption.Upsert)
                     Me.ToolStripProgressBar1.PerformStep()
                 End If
             Next
@@ -1059,12 +1049,11 @@ Public Class frmImport18
                     Dim str17 As String = strArrValue(16)
 
                     tmpError = str01 & "," & str02 & "," & str03 & "," & str04 & "," & str05 & "..."
-                    Dim tmpSPROVIDER As String = tmpRowID
                     ' 17 fields plus the row id and batch id make 19 values.
                     DTtxt9.LoadDataRow(New Object() {strRowID, str01, str02, str03, str04 _
                     , str05, str06, str07, str08, str09, str10 _
                     , str11, str12, str13, str14, str15 _
-                    , str16, str17, tmpSPROVIDER}, LoadOption.Upsert)
+                    , str16, str17, tmpRowID}, LoadOption.Upsert)
                     Me.ToolStripProgressBar1.PerformStep()
                 End If
             Next
@@ -1153,7 +1142,6 @@ Public Class frmImport18
                     Dim str28 As String = strArrValue(27)
 
                     tmpError = str01 & "," & str02 & "," & str18 & "," & str03 & "," & str04 & "..."
-                    Dim tmpSPROVIDER As String = tmpRowID
                     ' The array restores file order 0 to 27 and adds the row id and batch id, for
                     ' 30 values.
                     DTtxt10.LoadDataRow(New Object() {strRowID, str01, str02, str18, str03, str04 _
@@ -1161,7 +1149,7 @@ Public Class frmImport18
                     , str10, str11, str12, str13, str14 _
                     , str15, str16, str17, str19, str20 _
                     , str21, str22, str23, str24, str25 _
-                    , str26, str27, str28, tmpSPROVIDER}, LoadOption.Upsert)
+                    , str26, str27, str28, tmpRowID}, LoadOption.Upsert)
 
 
                     Me.ToolStripProgressBar1.PerformStep()
@@ -1234,7 +1222,6 @@ Public Class frmImport18
     ''' </summary>
     Private Sub DisplayData(ByVal ds As DataSet)
         Dim dr As DataRow = Nothing
-        Dim meXname As String() = Nothing
         Try
             lsvResult.Items.Clear()
 
@@ -1246,7 +1233,7 @@ Public Class frmImport18
                 lvi.SubItems.Add(dr("TYPE_DESC"))
                 lvi.SubItems.Add(dr("DATE_SEND"))
 
-                If CInt(lvi.Index Mod 2) = 0 Then
+                If lvi.Index Mod 2 = 0 Then
                     lvi.BackColor = Color.MintCream
                 End If
             Next
@@ -1255,7 +1242,7 @@ Public Class frmImport18
         End Try
     End Sub
 
-    Private Sub txtCancle_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtCancle.Click
+    Private Sub cmdExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdExit.Click
         Me.Close()
     End Sub
 

@@ -1,9 +1,5 @@
 Imports System.IO
 Imports System.Data
-Imports MySql.Data.MySqlClient
-Imports MySql.Data
-Imports ZipForge2003
-Imports ICSharpCode.SharpZipLib.Zip
 Public Class frmImport18zip
 
     ''' <summary>
@@ -272,16 +268,16 @@ Public Class frmImport18zip
     Public Sub ImportText()
         ToolStripProgressBar1.Visible = True
         StatusStrip1.Refresh()
-        Dim fileName1 As String
-        Dim filename2 As String
-        Dim filename3 As String
-        Dim filename4 As String
-        Dim filename5 As String
-        Dim filename6 As String
-        Dim filename7 As String
-        Dim filename8 As String
-        Dim filename9 As String
-        Dim filename10 As String
+        Dim tmpSourceDrug As String
+        Dim tmpSourceEpi As String
+        Dim tmpSourceDiag As String
+        Dim tmpSourceSer As String
+        Dim tmpSourceProc As String
+        Dim tmpSourceAnc As String
+        Dim tmpSourceFp As String
+        Dim tmpSourceMch As String
+        Dim tmpSourcePp As String
+        Dim tmpSourcePers As String
         Dim ds As DataSet
 
         Try
@@ -290,32 +286,30 @@ Public Class frmImport18zip
             ' stops before InstTables_M_FILE_UPLOAD is called. Only PERSON, SERVICE and DIAG get
             ' their own message in cmdImport_Click; a missing optional file shows just the
             ' exception text.
-            filename10 = chkFileList(Array.IndexOf(fileListUC, "PERSON"))            '- PERSON
-            filename4 = chkFileList(Array.IndexOf(fileListUC, "SERVICE"))           '- SERVICE
-            filename3 = chkFileList(Array.IndexOf(fileListUC, "DIAG"))              '- DIAG
-            filename5 = chkFileList(Array.IndexOf(fileListUC, "PROCED"))
+            tmpSourcePers = chkFileList(Array.IndexOf(fileListUC, "PERSON"))
+            tmpSourceSer = chkFileList(Array.IndexOf(fileListUC, "SERVICE"))
+            tmpSourceDiag = chkFileList(Array.IndexOf(fileListUC, "DIAG"))
+            tmpSourceProc = chkFileList(Array.IndexOf(fileListUC, "PROCED"))
 
-            filename1 = chkFileList(Array.IndexOf(fileListUC, "DRUG"))
-            filename2 = chkFileList(Array.IndexOf(fileListUC, "EPI"))
-            filename6 = chkFileList(Array.IndexOf(fileListUC, "ANC"))
-            filename7 = chkFileList(Array.IndexOf(fileListUC, "FP"))
-            filename8 = chkFileList(Array.IndexOf(fileListUC, "MCH"))
-            filename9 = chkFileList(Array.IndexOf(fileListUC, "PP"))
-            ' fileTextN follows the section order and DTtxtN, not the filenameN numbering.
-            ' fileText1 is read from filename10 (PERSON), fileText9 from filename9 (PP) and
-            ' fileText10 from filename8 (MCH). Keep the pairs in step when adding or moving a
-            ' file. Encoding.Default is the machine's ANSI code page, so text decodes correctly
+            tmpSourceDrug = chkFileList(Array.IndexOf(fileListUC, "DRUG"))
+            tmpSourceEpi = chkFileList(Array.IndexOf(fileListUC, "EPI"))
+            tmpSourceAnc = chkFileList(Array.IndexOf(fileListUC, "ANC"))
+            tmpSourceFp = chkFileList(Array.IndexOf(fileListUC, "FP"))
+            tmpSourceMch = chkFileList(Array.IndexOf(fileListUC, "MCH"))
+            tmpSourcePp = chkFileList(Array.IndexOf(fileListUC, "PP"))
+            ' fileTextN follows the section order and DTtxtN: fileText9 is PP and fileText10 is
+            ' MCH. Encoding.Default is the machine's ANSI code page, so text decodes correctly
             ' only when the file was written in that code page.
-            fileText1 = My.Computer.FileSystem.ReadAllText(filename10, System.Text.Encoding.Default)
-            fileText2 = My.Computer.FileSystem.ReadAllText(filename4, System.Text.Encoding.Default)
-            fileText3 = My.Computer.FileSystem.ReadAllText(filename3, System.Text.Encoding.Default)
-            fileText4 = My.Computer.FileSystem.ReadAllText(filename5, System.Text.Encoding.Default)
-            fileText5 = My.Computer.FileSystem.ReadAllText(filename1, System.Text.Encoding.Default)
-            fileText6 = My.Computer.FileSystem.ReadAllText(filename2, System.Text.Encoding.Default)
-            fileText7 = My.Computer.FileSystem.ReadAllText(filename6, System.Text.Encoding.Default)
-            fileText8 = My.Computer.FileSystem.ReadAllText(filename7, System.Text.Encoding.Default)
-            fileText9 = My.Computer.FileSystem.ReadAllText(filename9, System.Text.Encoding.Default)
-            fileText10 = My.Computer.FileSystem.ReadAllText(filename8, System.Text.Encoding.Default)
+            fileText1 = My.Computer.FileSystem.ReadAllText(tmpSourcePers, System.Text.Encoding.Default)
+            fileText2 = My.Computer.FileSystem.ReadAllText(tmpSourceSer, System.Text.Encoding.Default)
+            fileText3 = My.Computer.FileSystem.ReadAllText(tmpSourceDiag, System.Text.Encoding.Default)
+            fileText4 = My.Computer.FileSystem.ReadAllText(tmpSourceProc, System.Text.Encoding.Default)
+            fileText5 = My.Computer.FileSystem.ReadAllText(tmpSourceDrug, System.Text.Encoding.Default)
+            fileText6 = My.Computer.FileSystem.ReadAllText(tmpSourceEpi, System.Text.Encoding.Default)
+            fileText7 = My.Computer.FileSystem.ReadAllText(tmpSourceAnc, System.Text.Encoding.Default)
+            fileText8 = My.Computer.FileSystem.ReadAllText(tmpSourceFp, System.Text.Encoding.Default)
+            fileText9 = My.Computer.FileSystem.ReadAllText(tmpSourcePp, System.Text.Encoding.Default)
+            fileText10 = My.Computer.FileSystem.ReadAllText(tmpSourceMch, System.Text.Encoding.Default)
 
             clsDataAccess.Lc_DataAcc.getDB_Conn()
             ds = clsBusiness.Lc_Business.countM_FILE_UPLOAD("M_FILES_UPLOAD")
@@ -397,13 +391,12 @@ Public Class frmImport18zip
                     Dim P1_34 As String = strArr2(32)
 
                     tmpError = P1_2 & "," & P1_3 & "," & P1_4 & "," & P1_5 & "," & P1_6 & "..."
-                    Dim ampcode_add As String = tmpROWID
                     ' Values go to columns by position. This array must follow the column order of
                     ' the table from ImportDataTable_M_18: row key first, then the file fields,
                     ' then the batch id last. With LoadOption.Upsert, if DTtxt1 has a primary key
                     ' and already holds a row with that key, that row is updated instead of a new
                     ' one being added.
-                    DTtxt1.LoadDataRow(New String() {P1_1, P1_2, P1_3, P1_4, P1_5, P1_6, P1_7, P1_8, P1_9, P1_10, P1_11, P1_12, P1_13, P1_14, P1_15, P1_16, P1_17, P1_18, P1_19, P1_20, P1_21, P1_22, P1_23, P1_24, P1_25, P1_26, P1_27, P1_28, P1_29, P1_30, P1_31, P1_32, P1_33, P1_34, ampcode_add}, _
+                    DTtxt1.LoadDataRow(New String() {P1_1, P1_2, P1_3, P1_4, P1_5, P1_6, P1_7, P1_8, P1_9, P1_10, P1_11, P1_12, P1_13, P1_14, P1_15, P1_16, P1_17, P1_18, P1_19, P1_20, P1_21, P1_22, P1_23, P1_24, P1_25, P1_26, P1_27, P1_28, P1_29, P1_30, P1_31, P1_32, P1_33, P1_34, tmpROWID}, _
                                 LoadOption.Upsert)
 
                     ToolStripProgressBar1.PerformStep()
@@ -481,17 +474,16 @@ Public Class frmImport18zip
                     Dim S2_20 As String = strArr5(18)
                     Dim S2_21 As String = strArr5(19)
                     'MODIFY 10.01to11
-                    If S2_19.ToString.Trim <> "" Then
-                        tmpDataClinic = Mid(strArr5(17).ToString, 1, 3)
+                    If S2_19.Trim <> "" Then
+                        tmpDataClinic = Mid(strArr5(17), 1, 3)
                     Else
                         tmpDataClinic = ""
                     End If
                     Dim S2_22 As String = tmpDataClinic
                     tmpError = S2_2 & "," & S2_3 & "," & S2_4 & "," & S2_5 & "," & S2_6 & "..."
-                    Dim ampcode_add As String = tmpROWID
                     ' SERVICE rows hold 21 file fields, then tmpDataClinic, then the batch id, in
                     ' that column order.
-                    DTtxt2.LoadDataRow(New String() {S2_1, S2_2, S2_3, S2_4, S2_5, S2_6, S2_7, S2_8, S2_9, S2_10, S2_11, S2_12, S2_13, S2_14, S2_15, S2_16, S2_17, S2_18, S2_19, S2_20, S2_21, S2_22, ampcode_add}, _
+                    DTtxt2.LoadDataRow(New String() {S2_1, S2_2, S2_3, S2_4, S2_5, S2_6, S2_7, S2_8, S2_9, S2_10, S2_11, S2_12, S2_13, S2_14, S2_15, S2_16, S2_17, S2_18, S2_19, S2_20, S2_21, S2_22, tmpROWID}, _
                     LoadOption.Upsert)
                     ToolStripProgressBar1.PerformStep()
                 End If
@@ -553,10 +545,9 @@ Public Class frmImport18zip
                     Dim D3_6 As String = strArr7(4)
                     Dim D3_7 As String = strArr7(5)
                     Dim D3_8 As String = strArr7(6)
-                    Dim D3_9 As String = strArr7(7).ToString.Replace(vbCr, "")
+                    Dim D3_9 As String = strArr7(7).Replace(vbCr, "")
                     tmpError = D3_2 & "," & D3_3 & "," & D3_4 & "," & D3_5 & "," & D3_6 & "..."
-                    Dim ampcode_add As String = tmpROWID
-                    DTtxt3.LoadDataRow(New String() {D3_1, D3_2, D3_3, D3_4, D3_5, D3_6, D3_7, D3_8, D3_9, ampcode_add}, _
+                    DTtxt3.LoadDataRow(New String() {D3_1, D3_2, D3_3, D3_4, D3_5, D3_6, D3_7, D3_8, D3_9, tmpROWID}, _
                                 LoadOption.Upsert)
                     ToolStripProgressBar1.PerformStep()
                 End If
@@ -611,10 +602,9 @@ Public Class frmImport18zip
                     Dim X4_7 As String = strArr9(5)
                     Dim X4_8 As String = strArr9(6)
 
-                    Dim X4_9 As String = strArr9(7).ToString.Replace(vbCr, "")
+                    Dim X4_9 As String = strArr9(7).Replace(vbCr, "")
                     tmpError = X4_2 & "," & X4_3 & "," & X4_4 & "," & X4_5 & "," & X4_6 & "..."
-                    Dim ampcode_add As String = tmpROWID
-                    DTtxt4.LoadDataRow(New String() {X4_1, X4_2, X4_3, X4_4, X4_5, X4_6, X4_7, X4_8, X4_9, ampcode_add}, _
+                    DTtxt4.LoadDataRow(New String() {X4_1, X4_2, X4_3, X4_4, X4_5, X4_6, X4_7, X4_8, X4_9, tmpROWID}, _
                                 LoadOption.Upsert)
                     ToolStripProgressBar1.PerformStep()
                 End If
@@ -672,9 +662,8 @@ Public Class frmImport18zip
                     Dim R1_14 As String = strArr11(12)
 
                     tmpError = R1_2 & "," & R1_3 & "," & R1_4 & "," & R1_5 & "," & R1_6 & "..."
-                    Dim R1_15 As String = strArr11(13).ToString.Replace(vbCr, "")
-                    Dim ampcode_add As String = tmpROWID
-                    DTtxt5.LoadDataRow(New String() {R1_1, R1_2, R1_3, R1_4, R1_5, R1_6, R1_7, R1_8, R1_9, R1_10, R1_11, R1_12, R1_13, R1_14, R1_15, ampcode_add}, _
+                    Dim R1_15 As String = strArr11(13).Replace(vbCr, "")
+                    DTtxt5.LoadDataRow(New String() {R1_1, R1_2, R1_3, R1_4, R1_5, R1_6, R1_7, R1_8, R1_9, R1_10, R1_11, R1_12, R1_13, R1_14, R1_15, tmpROWID}, _
                                 LoadOption.Upsert)
                     ToolStripProgressBar1.PerformStep()
                 End If
@@ -732,8 +721,7 @@ Public Class frmImport18zip
                     Dim E5_8 As String = strArr13(6)
 
                     tmpError = E5_2 & "," & E5_3 & "," & E5_4 & "," & E5_5 & "," & E5_6 & "..."
-                    Dim ampcode_add As String = tmpROWID
-                    DTtxt6.LoadDataRow(New String() {E5_1, E5_2, E5_3, E5_4, E5_5, E5_6, E5_7, E5_8, ampcode_add}, _
+                    DTtxt6.LoadDataRow(New String() {E5_1, E5_2, E5_3, E5_4, E5_5, E5_6, E5_7, E5_8, tmpROWID}, _
                     LoadOption.Upsert)
                     ToolStripProgressBar1.PerformStep()
                 End If
@@ -790,8 +778,7 @@ Public Class frmImport18zip
                     Dim E6_10 As String = strArr15(8)
                     Dim E6_11 As String = strArr15(9)
                     tmpError = E6_2 & "," & E6_3 & "," & E6_4 & "," & E6_5 & "," & E6_6 & "..."
-                    Dim ampcode_add As String = tmpROWID
-                    DTtxt7.LoadDataRow(New String() {E6_1, E6_2, E6_3, E6_4, E6_5, E6_6, E6_7, E6_8, E6_9, E6_10, E6_11, ampcode_add}, _
+                    DTtxt7.LoadDataRow(New String() {E6_1, E6_2, E6_3, E6_4, E6_5, E6_6, E6_7, E6_8, E6_9, E6_10, E6_11, tmpROWID}, _
                     LoadOption.Upsert)
                     ToolStripProgressBar1.PerformStep()
                 End If
@@ -849,8 +836,7 @@ Public Class frmImport18zip
                     Dim E7_9 As String = strArr17(7)
                     Dim E7_10 As String = strArr17(8)
                     tmpError = E7_2 & "," & E7_3 & "," & E7_4 & "," & E7_5 & "," & E7_6 & "..."
-                    Dim ampcode_add As String = tmpROWID
-                    DTtxt8.LoadDataRow(New String() {E7_1, E7_2, E7_3, E7_4, E7_5, E7_6, E7_7, E7_8, E7_9, E7_10, ampcode_add}, _
+                    DTtxt8.LoadDataRow(New String() {E7_1, E7_2, E7_3, E7_4, E7_5, E7_6, E7_7, E7_8, E7_9, E7_10, tmpROWID}, _
                     LoadOption.Upsert)
                     ToolStripProgressBar1.PerformStep()
                 End If
@@ -913,8 +899,7 @@ Public Class frmImport18zip
                     Dim E8_17 As String = strArr19(15)
                     Dim E8_18 As String = strArr19(16)
                     tmpError = E8_2 & "," & E8_3 & "," & E8_4 & "," & E8_5 & "," & E8_6 & "..."
-                    Dim ampcode_add As String = tmpROWID
-                    DTtxt9.LoadDataRow(New String() {E8_1, E8_2, E8_3, E8_4, E8_5, E8_6, E8_7, E8_8, E8_9, E8_10, E8_11, E8_12, E8_13, E8_14, E8_15, E8_16, E8_17, E8_18, ampcode_add}, _
+                    DTtxt9.LoadDataRow(New String() {E8_1, E8_2, E8_3, E8_4, E8_5, E8_6, E8_7, E8_8, E8_9, E8_10, E8_11, E8_12, E8_13, E8_14, E8_15, E8_16, E8_17, E8_18, tmpROWID}, _
                     LoadOption.Upsert)
                     ToolStripProgressBar1.PerformStep()
                 End If
@@ -995,8 +980,7 @@ Public Class frmImport18zip
                     Dim M1_29 As String = strArr21(27)
 
                     tmpError = M1_2 & "," & M1_3 & "," & M1_4 & "," & M1_5 & "," & M1_6 & "..."
-                    Dim ampcode_add As String = tmpROWID
-                    DTtxt10.LoadDataRow(New String() {M1_1, M1_2, M1_3, M1_4, M1_5, M1_6, M1_7, M1_8, M1_9, M1_10, M1_11, M1_12, M1_13, M1_14, M1_15, M1_16, M1_17, M1_18, M1_19, M1_20, M1_21, M1_22, M1_23, M1_24, M1_25, M1_26, M1_27, M1_28, M1_29, ampcode_add}, _
+                    DTtxt10.LoadDataRow(New String() {M1_1, M1_2, M1_3, M1_4, M1_5, M1_6, M1_7, M1_8, M1_9, M1_10, M1_11, M1_12, M1_13, M1_14, M1_15, M1_16, M1_17, M1_18, M1_19, M1_20, M1_21, M1_22, M1_23, M1_24, M1_25, M1_26, M1_27, M1_28, M1_29, tmpROWID}, _
                     LoadOption.Upsert)
                     ToolStripProgressBar1.PerformStep()
                 End If

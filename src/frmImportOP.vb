@@ -1,7 +1,4 @@
-Imports System.Data.SqlClient
 Imports System.IO
-Imports ClsUnZip
-Imports IOFile.Classes
 Public Class frmImportOP
 
     ''' <summary>
@@ -55,7 +52,7 @@ Public Class frmImportOP
     Dim tableList() As String = {"PER", "SER", "DIA", "PRO"}
 
    
-    Private Sub frmImportM_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmImportOP_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.ToolStripProgressBar1.Visible = False  '*** เอาไว้ Reset แถบ Progressbar
         With Me.lsvResult
             .Columns.Add("แฟ้ม", 100, HorizontalAlignment.Center)
@@ -156,12 +153,12 @@ Public Class frmImportOP
             Next
 
             ' The folder name relative to the Import folder, used for the name match below.
-            test.Text = tmpSubDir.ToString.Replace(Application.StartupPath & "\Import" & Path.DirectorySeparatorChar, "")
+            txtFolderName.Text = tmpSubDir.Replace(Application.StartupPath & "\Import" & Path.DirectorySeparatorChar, "")
 
             ' The package must unpack into a folder named after the first 24 characters of the zip
             ' name. Any other name stops the import here, before anything is written to the
             ' database.
-            If txtFilename.Text.Substring(0, 24) <> test.Text Then 'เนื่องจากชื่อไฟล์ที่ตอนอัพต้องเป็นชื่อเดียวกับ foldername
+            If txtFilename.Text.Substring(0, 24) <> txtFolderName.Text Then 'เนื่องจากชื่อไฟล์ที่ตอนอัพต้องเป็นชื่อเดียวกับ foldername
                 MessageBox.Show("รูปแบบไฟล์ไม่ถูกต้อง  กรุณาตรวจสอบไฟล์ที่นำเข้า!!!", "คำเตือน3", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
                 Exit Sub
             End If
@@ -193,7 +190,7 @@ Public Class frmImportOP
     ''' skipped silently. tmpSubDir ends as the last subfolder pushed, which is what the caller
     ''' relies on.
     ''' </summary>
-    Private Function GetFilesRecursive(ByVal initial As String) As List(Of [String])
+    Private Function GetFilesRecursive(ByVal initial As String) As List(Of String)
         Dim result As New List(Of String)
         Dim stack As New Stack(Of String)
         stack.Push(initial)
@@ -251,21 +248,21 @@ Public Class frmImportOP
         Me.ToolStripProgressBar1.Visible = True '*** เอาไว้ Reset แถบ Progressbar
         Me.StatusStrip1.Refresh()
 
-        Dim Filedataset_person As String
-        Dim Filedataset_service As String
-        Dim Filedataset_diag As String
+        Dim fPERSON As String
+        Dim fSERVICE As String
+        Dim fDIAG As String
 
         Try
 
-            Filedataset_person = chkFileList(Array.IndexOf(fileListUC, "PERSON"))
-            Filedataset_service = chkFileList(Array.IndexOf(fileListUC, "SERVICE"))
-            Filedataset_diag = chkFileList(Array.IndexOf(fileListUC, "DIAG"))
+            fPERSON = chkFileList(Array.IndexOf(fileListUC, "PERSON"))
+            fSERVICE = chkFileList(Array.IndexOf(fileListUC, "SERVICE"))
+            fDIAG = chkFileList(Array.IndexOf(fileListUC, "DIAG"))
 
             ' Encoding.Default is the system ANSI code page, so the text files must be saved in
             ' that code page for the Thai text to read correctly.
-            fileText1 = My.Computer.FileSystem.ReadAllText(Filedataset_person, System.Text.Encoding.Default)
-            fileText2 = My.Computer.FileSystem.ReadAllText(Filedataset_service, System.Text.Encoding.Default)
-            fileText3 = My.Computer.FileSystem.ReadAllText(Filedataset_diag, System.Text.Encoding.Default)
+            fileText1 = My.Computer.FileSystem.ReadAllText(fPERSON, System.Text.Encoding.Default)
+            fileText2 = My.Computer.FileSystem.ReadAllText(fSERVICE, System.Text.Encoding.Default)
+            fileText3 = My.Computer.FileSystem.ReadAllText(fDIAG, System.Text.Encoding.Default)
           
             clsDataAccess.Lc_DataAcc.getDB_Conn()
             Dim ds As DataSet
@@ -303,7 +300,7 @@ Public Class frmImportOP
 
                     Dim strsFields1() As String = strs1(i).Replace(vbCr, "").Split("|")
 
-                    Dim tmpos As String = CStr(i + tmpDataRowID).ToString
+                    Dim tmpRowNo As String = CStr(i + tmpDataRowID)
                     Dim tmpPCUCODE As String = strsFields1(0)
                     Dim tmpPID As String = strsFields1(1)
                     Dim tmpPrefix11 As String = strsFields1(2)
@@ -338,8 +335,6 @@ Public Class frmImportOP
                     Dim tmpDeathDate As String = strsFields1(31)
                     Dim tmpDual_Card_ID As String = strsFields1(32)
 
-                    Dim tmpROWidUpdate = tmpROWid
-
                     ' tmpError is set before the row is loaded so that a failure on this line
                     ' shows its leading fields in the error message.
                     tmpError = tmpPCUCODE & "," & tmpPID & "," & tmpPrefix11 & "," & tmpFirstname11 & "," & tmpLastname11 & "..."
@@ -348,11 +343,11 @@ Public Class frmImportOP
                     ' ImportDataTable_M_18: the row id comes first and the batch id last. Upsert
                     ' leaves new rows in the Added state, so AdapterUpdate inserts them.
                     DTtxt1.LoadDataRow(New String() _
-                    {tmpos, tmpPCUCODE, tmpPID, tmpPrefix11, tmpFirstname11, tmpLastname11, tmpHouseid11, tmpVillageid11, _
+                    {tmpRowNo, tmpPCUCODE, tmpPID, tmpPrefix11, tmpFirstname11, tmpLastname11, tmpHouseid11, tmpVillageid11, _
                     tmpTumbon11, tmpAmpur11, tmpChangewt11, tmpCID, tmpPrefix, tmpFirstname, tmpLastname, _
                     tmpHouseid, tmpVillageid, tmpTumbon, tmpAmpur, tmpChangewt, _
                     tmpDead, tmpMove, tmpNewid, tmpBirth, tmpSex, tmpMstatus, tmpOccupa, _
-                    tmpNation, tmpPerson_ID, tmpE_Mail, tmpTypearea, tmpCard_ID, tmpDeathDate, tmpDual_Card_ID, tmpROWidUpdate _
+                    tmpNation, tmpPerson_ID, tmpE_Mail, tmpTypearea, tmpCard_ID, tmpDeathDate, tmpDual_Card_ID, tmpROWid _
                     }, LoadOption.Upsert)
 
                     Me.ToolStripProgressBar1.PerformStep()
@@ -412,7 +407,7 @@ Public Class frmImportOP
                 If (strs2(i).IndexOf("|")) <> -1 Then
                     Dim strsFields2() As String = strs2(i).Replace(vbCr, "").Split("|")
 
-                    Dim tmpos As String = CStr(i + tmpDataRowID).ToString
+                    Dim tmpRowNo As String = CStr(i + tmpDataRowID)
                     Dim tmpPCUCODE As String = strsFields2(0)
                     Dim tmpPID As String = strsFields2(1)
                     Dim tmpDateserv As String = strsFields2(2)
@@ -433,25 +428,24 @@ Public Class frmImportOP
                     Dim tmpPRICE As String = strsFields2(17)
                     Dim tmpPAY As String = strsFields2(18)
                     Dim tmpSERVICE_TYPE As String = strsFields2(19)
-                    If tmpPRICE.ToString.Trim <> "" Then
+                    If tmpPRICE.Trim <> "" Then
                         ' ClinicShort takes the first three characters of field 17 (all of a
                         ' shorter value) and is empty when that field is blank.
-                        tmpDataClinic = Mid(strsFields2(17).ToString, 1, 3)
+                        tmpDataClinic = Mid(strsFields2(17), 1, 3)
                     Else
                         tmpDataClinic = ""
                     End If
 
                     Dim tmpClinicShort As String = tmpDataClinic
-                    Dim tmpROWidUpdate = tmpROWid
 
                     tmpError = tmpPCUCODE & "," & tmpPID & "," & tmpDateserv & "," & tmpTime_serv & "," & tmpSEQ & "..."
 
                     ' ClinicShort and the batch id are the last two columns. The order must match
                     ' the M_SERVICE table layout.
                     DTtxt2.LoadDataRow(New String() _
-                    {tmpos, tmpPCUCODE, tmpPID, tmpDateserv, tmpTime_serv, tmpSEQ, tmpCLINIC, tmpDIAG, _
+                    {tmpRowNo, tmpPCUCODE, tmpPID, tmpDateserv, tmpTime_serv, tmpSEQ, tmpCLINIC, tmpDIAG, _
                     tmpCAUSEOUT, tmpITEMSRC, tmpPROVIDER, tmpM_SERVICE_ID, tmpREFERIN, tmpREFERINHOS, tmpCAUSEIN, _
-                    tmpREFEROUT, tmpREFOUHOS, tmpCAUSEOUT1, tmpPRICE, tmpPAY, tmpSERVICE_TYPE, tmpClinicShort, tmpROWidUpdate _
+                    tmpREFEROUT, tmpREFOUHOS, tmpCAUSEOUT1, tmpPRICE, tmpPAY, tmpSERVICE_TYPE, tmpClinicShort, tmpROWid _
                      }, LoadOption.Upsert)
 
                     Me.ToolStripProgressBar1.PerformStep()
@@ -508,7 +502,7 @@ Public Class frmImportOP
 
                     Dim strsFields3() As String = strs3(i).Split("|")
 
-                    Dim tmpos As String = CStr(i + tmpDataRowID).ToString
+                    Dim tmpRowNo As String = CStr(i + tmpDataRowID)
 
                     Dim tmpPCUCODE As String = strsFields3(0)
                     Dim tmpPID As String = strsFields3(1)
@@ -519,13 +513,12 @@ Public Class frmImportOP
                     Dim tmpDIAG As String = strsFields3(6)
                     ' DIAGTYPE is the last field, so the trailing CR from CRLF lines is removed
                     ' before the value is compared against '1' to '5'.
-                    Dim tmpDIAGTYPE As String = strsFields3(7).ToString.Replace(vbCr, "")
-                    Dim tmpROWidUpdate = tmpROWid
+                    Dim tmpDIAGTYPE As String = strsFields3(7).Replace(vbCr, "")
 
                     tmpError = tmpPCUCODE & "," & tmpPID & "," & tmpDateserv & "," & tmpTime_serv & "," & tmpSEQ & "..."
                     DTtxt3.LoadDataRow(New String() _
-                    {tmpos, tmpPCUCODE, tmpPID, tmpDateserv, tmpTime_serv, tmpSEQ, tmpCLINIC, tmpDIAG, _
-                    tmpDIAGTYPE, tmpROWidUpdate _
+                    {tmpRowNo, tmpPCUCODE, tmpPID, tmpDateserv, tmpTime_serv, tmpSEQ, tmpCLINIC, tmpDIAG, _
+                    tmpDIAGTYPE, tmpROWid _
                      }, LoadOption.Upsert)
 
                     Me.ToolStripProgressBar1.PerformStep()
@@ -572,8 +565,8 @@ Public Class frmImportOP
                     tmpDataRowID = 0
                 End If
 
-                Dim Filedataset4 As String = chkFileList(Array.IndexOf(fileListUC, "PROCED"))
-                fileText4 = My.Computer.FileSystem.ReadAllText(Filedataset4, System.Text.Encoding.Default)
+                Dim fPROCED As String = chkFileList(Array.IndexOf(fileListUC, "PROCED"))
+                fileText4 = My.Computer.FileSystem.ReadAllText(fPROCED, System.Text.Encoding.Default)
 
                 DTtxt4 = ClsBusiness.Lc_Business.ImportDataTable_M_18("M_PROCED").Tables(0)
                 Dim strs4() As String = fileText4.Split(vbLf)
@@ -584,7 +577,7 @@ Public Class frmImportOP
 
                         Dim strsFields4() As String = strs4(i).Split("|")
 
-                        Dim tmpos As String = CStr(i + tmpDataRowID).ToString
+                        Dim tmpRowNo As String = CStr(i + tmpDataRowID)
                         Dim tmpPCUCODE As String = strsFields4(0)
                         Dim tmpPID As String = strsFields4(1)
                         Dim tmpDateserv As String = strsFields4(2)
@@ -592,13 +585,12 @@ Public Class frmImportOP
                         Dim tmpSEQ As String = strsFields4(4)
                         Dim tmpCLINIC As String = strsFields4(5)
                         Dim tmpPROCED As String = strsFields4(6)
-                        Dim tmpOPER_ID As String = strsFields4(7).ToString.Replace(vbCr, "")
-                        Dim tmpROWidUpdate = tmpROWid
+                        Dim tmpOPER_ID As String = strsFields4(7).Replace(vbCr, "")
 
                         tmpError = tmpPCUCODE & "," & tmpPID & "," & tmpDateserv & "," & tmpTime_serv & "," & tmpSEQ & "..."
                         DTtxt4.LoadDataRow(New String() _
-                        {tmpos, tmpPCUCODE, tmpPID, tmpDateserv, tmpTime_serv, tmpSEQ, tmpCLINIC, tmpPROCED, _
-                         tmpOPER_ID, tmpROWidUpdate _
+                        {tmpRowNo, tmpPCUCODE, tmpPID, tmpDateserv, tmpTime_serv, tmpSEQ, tmpCLINIC, tmpPROCED, _
+                         tmpOPER_ID, tmpROWid _
                          }, LoadOption.Upsert)
 
                         Me.ToolStripProgressBar1.PerformStep()
@@ -631,8 +623,8 @@ Public Class frmImportOP
             If Array.IndexOf(fileListUC, "DRUG") = -1 Then
             Else
                 Me.ToolStripProgressBar1.Value = 0
-                Dim Filedataset5 As String = chkFileList(Array.IndexOf(fileListUC, "DRUG"))
-                fileText5 = My.Computer.FileSystem.ReadAllText(Filedataset5, System.Text.Encoding.Default)
+                Dim fDRUG As String = chkFileList(Array.IndexOf(fileListUC, "DRUG"))
+                fileText5 = My.Computer.FileSystem.ReadAllText(fDRUG, System.Text.Encoding.Default)
 
                 sbr1.Text = "นำเข้าแฟ้ม DRUG"
                 Me.StatusStrip1.Refresh()
@@ -651,7 +643,7 @@ Public Class frmImportOP
 
                         Dim strsFields5() As String = strs5(i).Split("|")
 
-                        Dim tmpos As String = CStr(i + tmpDataRowID).ToString
+                        Dim tmpRowNo As String = CStr(i + tmpDataRowID)
                         Dim tmpPCUCODE As String = strsFields5(0)
                         Dim tmpPID As String = strsFields5(1)
                         Dim tmpDateserv As String = strsFields5(2)
@@ -666,14 +658,13 @@ Public Class frmImportOP
                         Dim tmpDRUGCOST As String = strsFields5(11)
                         Dim tmpPROVIDER As String = strsFields5(12)
                         ' The last DRUG field loses its trailing CR before it is stored.
-                        Dim tmpM_DRUG_ID As String = strsFields5(13).ToString.Replace(vbCr, "")
+                        Dim tmpM_DRUG_ID As String = strsFields5(13).Replace(vbCr, "")
 
                         tmpError = tmpPCUCODE & "," & tmpPID & "," & tmpDateserv & "," & tmpTime_serv & "," & tmpSEQ & "..."
-                        Dim tmpROWidUpdate = tmpROWid
 
                         DTtxt5.LoadDataRow(New String() _
-                        {tmpos, tmpPCUCODE, tmpPID, tmpDateserv, tmpTime_serv, tmpSEQ, tmpCLINIC, tmpDIDSTD, _
-                         tmpDrugAmount, tmpUNIT, tmpUNIT_PACK, tmpDRUGPRIC, tmpDRUGCOST, tmpPROVIDER, tmpM_DRUG_ID, tmpROWidUpdate _
+                        {tmpRowNo, tmpPCUCODE, tmpPID, tmpDateserv, tmpTime_serv, tmpSEQ, tmpCLINIC, tmpDIDSTD, _
+                         tmpDrugAmount, tmpUNIT, tmpUNIT_PACK, tmpDRUGPRIC, tmpDRUGCOST, tmpPROVIDER, tmpM_DRUG_ID, tmpROWid _
                           }, LoadOption.Upsert)
 
                         Me.ToolStripProgressBar1.PerformStep()
@@ -728,7 +719,6 @@ Public Class frmImportOP
     ''' Error002. Even rows get a tint.
     ''' </summary>
     Private Sub DisplayData(ByVal ds As DataSet)
-        Dim arr As String() = Nothing
         Dim oRow As DataRow
         Dim LItem As ListViewItem
         Try

@@ -1,9 +1,6 @@
 Imports System.IO
-Imports System.Data.OleDb
 Imports System
 Imports Microsoft.VisualBasic
-Imports System.Text
-Imports System.Data.SqlClient
 Imports FENTEZA.ClsUnZip
 
 ''' <summary>
@@ -36,7 +33,7 @@ Public Class frmImportPP
     ''' The four columns line up with the FILENAME, AMOUNT, TYPE_DESC and DATE_SEND values added in
     ''' DisplayData.
     ''' </summary>
-    Private Sub frmImportM_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmImportPP_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ToolStripProgressBar1.Visible = False
 
         With lsvResult
@@ -133,15 +130,15 @@ Public Class frmImportPP
                         fileListUC(i) = Path.GetFileNameWithoutExtension(chkFileList(i)).ToUpper
                     Next
 
-                    ' The hidden test box holds the extracted folder's name relative to the Import
+                    ' The hidden txtFolderName holds the extracted folder's name relative to the Import
                     ' folder, for comparison with the package name.
-                    test.Text = tmpSubDir.ToString.Replace(Application.StartupPath & "\Import" & Path.DirectorySeparatorChar, "")
+                    txtFolderName.Text = tmpSubDir.Replace(Application.StartupPath & "\Import" & Path.DirectorySeparatorChar, "")
 
                     ' The first 24 characters of the package name must equal the extracted folder
                     ' name. With the 28-character length rule, that leaves 4 characters for an
                     ' extension such as ".zip". The length check also keeps Substring(0, 24) in
                     ' range.
-                    If txtFilename.Text.Substring(0, 24) <> test.Text Then
+                    If txtFilename.Text.Substring(0, 24) <> txtFolderName.Text Then
                         MessageBox.Show("รูปแบบไฟล์ไม่ถูกต้อง  กรุณาตรวจสอบไฟล์ที่นำเข้า!!!", "คำเตือน", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         Exit Sub
                     End If
@@ -285,7 +282,7 @@ Public Class frmImportPP
                     ' including lines that were skipped. Example: if AMOUNT returns 100, the first
                     ' line gets 101 and the fourth line gets 104. A skipped second line leaves 102
                     ' unused.
-                    Dim PERSONROWNO As String = CStr(i + tmpDataRowID).ToString
+                    Dim PERSONROWNO As String = CStr(i + tmpDataRowID)
                     Dim PCUCODE As String = fields(0)
                     Dim CID As String = fields(1)
                     Dim PID As String = fields(2)
@@ -319,7 +316,6 @@ Public Class frmImportPP
                     Dim COUPLE As String = fields(30)
                     Dim Vstatus As String = fields(31)
                     Dim TYPEAREA As String = fields(32)
-                    Dim Rowid1 As String = tmpROWid
 
                     ' tmpError holds the first fields of the current line for error reporting. It
                     ' is set before LoadDataRow, so it names the row being loaded when that call
@@ -334,7 +330,7 @@ Public Class frmImportPP
                     NAMEPAT_ENG, SURNAME, SURNAME_ENG, HOUSE_ID, HOUSE_SOI, HOUSE_MOO, _
                     HOUSE, VILLAGE, TAMBON, AMPUR, CHANGWAT, ABOCODE, NAT, SEX, BIRTH, MSTATUS, _
                     OCCUPA, OCCUPA_OLD, RACE, RELIGION, EDUCATION, FSTATUS, _
-                    FAMILY_DESC, MOTHER, FATHER, COUPLE, Vstatus, TYPEAREA, Rowid1}, LoadOption.Upsert)
+                    FAMILY_DESC, MOTHER, FATHER, COUPLE, Vstatus, TYPEAREA, tmpROWid}, LoadOption.Upsert)
 
                     ToolStripProgressBar1.PerformStep()
                 End If
@@ -397,7 +393,7 @@ Public Class frmImportPP
                     If Data6(i).IndexOf("|") = -1 Then
                     Else
                         Dim fields As String() = Data6(i).Replace(vbCr, "").Split("|")
-                        Dim EPIROWNO As String = CStr(i + tmpDataRowID).ToString
+                        Dim EPIROWNO As String = CStr(i + tmpDataRowID)
                         Dim PCUCODE As String = fields(0)
                         Dim PID As String = fields(1)
                         Dim SEQ As String = fields(2)
@@ -405,12 +401,11 @@ Public Class frmImportPP
                         Dim VCCTYPE As String = fields(4)
                         Dim VCCPLACE As String = fields(5)
                         Dim DATA_SOURCE As String = fields(6)
-                        Dim Rowid6 As String = tmpROWid
 
                         tmpError = PCUCODE & "," & PID & "," & SEQ & "," & DATE_SERV & "," & VCCTYPE & "..."
 
                         DTtxt6.LoadDataRow(New String() {EPIROWNO, PCUCODE, PID, SEQ, DATE_SERV, VCCTYPE, _
-                        VCCPLACE, DATA_SOURCE, Rowid6}, _
+                        VCCPLACE, DATA_SOURCE, tmpROWid}, _
                         LoadOption.Upsert)
 
                         ToolStripProgressBar1.PerformStep()
@@ -465,7 +460,7 @@ Public Class frmImportPP
                     If Data7(i).IndexOf("|") = -1 Then
                     Else
                         Dim fields As String() = Data7(i).Replace(vbCr, "").Split("|")
-                        Dim ANCROWNO As String = CStr(i + tmpDataRowID).ToString
+                        Dim ANCROWNO As String = CStr(i + tmpDataRowID)
                         Dim PCUCODE As String = fields(0)
                         Dim PID As String = fields(1)
                         Dim SEQ As String = fields(2)
@@ -476,12 +471,11 @@ Public Class frmImportPP
                         Dim NOTE As String = fields(7)
                         Dim CLINIC As String = fields(8)
                         Dim DATA_SOURCE As String = fields(9)
-                        Dim Rowid7 As String = tmpROWid
 
                         tmpError = PCUCODE & "," & PID & "," & SEQ & "," & DATE_SERV & "," & APLACE & "..."
 
                         DTtxt7.LoadDataRow(New String() {ANCROWNO, PCUCODE, PID, SEQ, DATE_SERV, _
-                        APLACE, GA, ANCRES, NOTE, CLINIC, DATA_SOURCE, Rowid7}, _
+                        APLACE, GA, ANCRES, NOTE, CLINIC, DATA_SOURCE, tmpROWid}, _
                         LoadOption.Upsert)
 
                         ToolStripProgressBar1.PerformStep()
@@ -536,7 +530,7 @@ Public Class frmImportPP
                     If Data8(i).IndexOf("|") = -1 Then
                     Else
                         Dim fields As String() = Data8(i).Replace(vbCr, "").Split("|")
-                        Dim FPROWNO As String = CStr(i + tmpDataRowID).ToString
+                        Dim FPROWNO As String = CStr(i + tmpDataRowID)
                         Dim PCUCODE As String = fields(0)
                         Dim PID As String = fields(1)
                         Dim SEQ As String = fields(2)
@@ -546,12 +540,11 @@ Public Class frmImportPP
                         Dim NOTE As String = fields(6)
                         Dim CLINIC As String = fields(7)
                         Dim DATA_SOURCE As String = fields(8)
-                        Dim Rowid8 As String = tmpROWid
 
                         tmpError = PCUCODE & "," & PID & "," & SEQ & "," & DATE_SERV & "," & FPTYPE & "..."
 
                         DTtxt8.LoadDataRow(New String() {FPROWNO, PCUCODE, PID, SEQ, DATE_SERV, FPTYPE, _
-                        FPPLACE, NOTE, CLINIC, DATA_SOURCE, Rowid8}, _
+                        FPPLACE, NOTE, CLINIC, DATA_SOURCE, tmpROWid}, _
                         LoadOption.Upsert)
 
                         ToolStripProgressBar1.PerformStep()
@@ -606,7 +599,7 @@ Public Class frmImportPP
                     If Data10(i).IndexOf("|") = -1 Then
                     Else
                         Dim fields As String() = Data10(i).Replace(vbCr, "").Split("|")
-                        Dim MCHROWNO As String = CStr(i + tmpDataRowID).ToString
+                        Dim MCHROWNO As String = CStr(i + tmpDataRowID)
                         Dim PCUCODE As String = fields(0)
                         Dim PID As String = fields(1)
                         Dim SEQ As String = fields(2)
@@ -635,7 +628,6 @@ Public Class frmImportPP
                         Dim PPRES_SEC As String = fields(25)
                         Dim PPRES_REF_NO As String = fields(26)
                         Dim PPSERV_DATE As String = fields(27)
-                        Dim Rowid10 As String = tmpROWid
 
                         tmpError = PCUCODE & "," & PID & "," & SEQ & "," & DATE_SERV & "," & HN & "..."
 
@@ -644,7 +636,7 @@ Public Class frmImportPP
                         DTtxt10.LoadDataRow(New String() {MCHROWNO, PCUCODE, PID, SEQ, DATE_SERV, HN, _
                         PAYMENT, BDATE, BPLACE, BTYPE, BDOCTOR, PPCARE1, PPCARE2, PPCARE3, _
                         PPRES, PPFEED, PPDISEASE, BLEVEL, PPGA, BW, BTIME, BHEIGHT, HEADC, WEIGHTPP, _
-                        MAMATYPE, MJOB, PPRES_SEC, PPRES_REF_NO, PPSERV_DATE, Rowid10}, _
+                        MAMATYPE, MJOB, PPRES_SEC, PPRES_REF_NO, PPSERV_DATE, tmpROWid}, _
                         LoadOption.Upsert)
 
                         ToolStripProgressBar1.PerformStep()
@@ -718,7 +710,7 @@ Public Class frmImportPP
                     If Data9(i).IndexOf("|") = -1 Then
                     Else
                         Dim fields As String() = Data9(i).Replace(vbCr, "").Split("|")
-                        Dim PPROWNO As String = CStr(i + tmpDataRowID).ToString
+                        Dim PPROWNO As String = CStr(i + tmpDataRowID)
                         Dim PCUCODE As String = fields(0)
                         Dim PID As String = fields(1)
                         Dim SEQ As String = fields(2)
@@ -736,7 +728,6 @@ Public Class frmImportPP
                         Dim BCRES As String = fields(14)
                         Dim NOTE As String = fields(15)
                         Dim CLINIC As String = fields(16)
-                        Dim Rowid9 As String = tmpROWid
 
                         tmpError = PCUCODE & "," & PID & "," & SEQ & "," & DATE_SERV & "," & BPLACE & "..."
 
@@ -744,7 +735,7 @@ Public Class frmImportPP
                         ' tmpROWid, in M_PP column order.
                         DTtxt9.LoadDataRow(New String() {PPROWNO, PCUCODE, PID, SEQ, DATE_SERV, BPLACE, _
                         BTYPE, BDOCTOR, BCARE1, BCARE2, BCARE3, BWEIGHT, BLEVEL, GRAVIDA, _
-                        GA, BCRES, NOTE, CLINIC, Rowid9}, _
+                        GA, BCRES, NOTE, CLINIC, tmpROWid}, _
                         LoadOption.Upsert)
 
                         ToolStripProgressBar1.PerformStep()
@@ -801,7 +792,6 @@ Public Class frmImportPP
     ''' </summary>
     Private Sub DisplayData(ByVal ds As DataSet)
         Dim row As DataRow
-        Dim strSection As String() = Nothing
         Dim lvItem As ListViewItem
 
         Try
