@@ -37,8 +37,6 @@ Partial Public Class frmExport
     Dim tmpFolder As String = ""
     Dim ds As DataSet
 
-    Private Declare Function ShellExecute Lib "shell32.dll" Alias "ShellExecuteA" (ByVal hwnd As Long, ByVal lpOperation As String, ByVal lpFile As String, ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Long) As Long
-
     Public Sub New()
         InitializeComponent()
     End Sub
